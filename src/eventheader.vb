@@ -9,7 +9,7 @@ Partial Public Class eventheader
     Friend WithEvents Button7 As System.Windows.Forms.Button
 
     Public Eventdata() As Byte
-    Dim EditLocationNew As EditLocation
+    Dim EditLocationNew As New EditLocation
 
     Private Sub eventheader_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
 

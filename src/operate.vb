@@ -1,0 +1,7 @@
+'Shell: filled by issue 4.
+Public Class operate
+
+    Private Sub operate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        MdiParent = vib9000Parent
+    End Sub
+End Class

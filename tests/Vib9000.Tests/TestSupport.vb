@@ -1,0 +1,60 @@
+' Shared setup for the tests: a fresh working folder (Keycheck writes vib.key there), the main
+' window shown once through its default instance, and helpers that pump the message loop and
+' answer the modal message boxes and dialogs the program opens.
+Imports System.IO
+Imports System.Reflection
+
+<SetUpFixture>
+Public Class TestSupport
+    Public Shared WorkDir As String
+    ''' <summary>Texts of the message boxes closed by the catcher, newest last.</summary>
+    Public Shared Messages As New List(Of String)
+    Private Shared WithEvents Catcher As Timer
+
+    <OneTimeSetUp>
+    Public Sub StartProgram()
+        WorkDir = Path.Combine(Path.GetTempPath(), "vib9000-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(WorkDir)
+        Environment.CurrentDirectory = WorkDir
+        ' My.Settings are kept under the XDG folders: the tests keep theirs in the working folder.
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", WorkDir)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", WorkDir)
+        Vib9000.My.MyProject.Forms.vib9000Parent.Show()
+        Pump(300)
+        Catcher = New Timer With {.Interval = 100}
+        Catcher.Start()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopProgram()
+        Catcher.Stop()
+        Vib9000.My.MyProject.Forms.vib9000Parent.Close()
+        Pump(100)
+    End Sub
+
+    Public Shared ReadOnly Property Main As Vib9000.vib9000Parent
+        Get
+            Return Vib9000.My.MyProject.Forms.vib9000Parent
+        End Get
+    End Property
+
+    ''' <summary>Runs the message loop for ms milliseconds.</summary>
+    Public Shared Sub Pump(ByVal ms As Integer)
+        Dim until As DateTime = DateTime.Now.AddMilliseconds(ms)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop While DateTime.Now < until
+    End Sub
+
+    ''' <summary>Closes every open message box, keeping its text in Messages.</summary>
+    Private Shared Sub Catcher_Tick(sender As Object, e As EventArgs) Handles Catcher.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim fld As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Messages.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
+                f.Close()
+            End If
+        Next
+    End Sub
+End Class
