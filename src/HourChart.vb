@@ -12,6 +12,13 @@ Public Class HourChart
     Dim Evmode As Integer
     Friend Page As New ChartPage
 
+    Public Sub New()
+        InitializeComponent()
+        ' Under Mono a form made an MDI child after its window exists leaves a stray top-level
+        ' window behind (X11 BadMatch), so the parent is set before the window is created too.
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub HourChart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
     End Sub

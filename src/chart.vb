@@ -15,6 +15,13 @@ Public Class chart
     Friend Recs As EvRecords
     Friend Page As New ChartPage
 
+    Public Sub New()
+        InitializeComponent()
+        ' Under Mono a form made an MDI child after its window exists leaves a stray top-level
+        ' window behind (X11 BadMatch), so the parent is set before the window is created too.
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub chart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
     End Sub
