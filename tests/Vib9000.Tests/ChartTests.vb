@@ -234,4 +234,38 @@ Public Class ChartTests
         Assert.That(h.Page.Strips(0)(0).Y, [Is].EqualTo({0.01}).Within(0.0001))
         h.Close()
     End Sub
+    ' Job 7 for the index and the system log: File > Print and File > Print Setup (printer
+    ' dialog answered) reach them through Tag and a Text change; with the PDF printer each page
+    ' goes to its file; Print Preview shows one page.
+    <Test>
+    Public Sub FileMenuPrintsIndexAndSystemLog()
+        Dim m = TestSupport.Main
+        m.CloseAllToolStripMenuItem.PerformClick()
+        Util1.LoggerID = "V9000 test      1234 "
+        Util1.StatData = New Byte(63) {}
+        Util1.VibFilePath = TestSupport.WorkDir
+        Util1.PrName = "PDF"
+        m.Activate()
+        For Each f As Form In {Vib9000.My.MyProject.Forms.SysLog, Vib9000.My.MyProject.Forms.index}
+            ' Made an MDI child only in Load, Mono leaves a stray window (X11 BadMatch) that later
+            ' takes the activation: the parent is set first, as File > Open does for its windows.
+            f.MdiParent = m
+            f.Show()
+            f.Activate()
+            FocusMain()
+            Assert.That(m.ActiveMdiChild, [Is].SameAs(f))
+            Dim fn = Util1.VibFilePath & "\testPDF " & If(TypeOf f Is index, "Index1", "Syslog1") & ".pdf"
+            m.PrintToolStripMenuItem.PerformClick()
+            Assert.That(New IO.FileInfo(fn).Length, [Is].GreaterThan(1000), fn)
+            IO.File.Delete(fn)
+            Util1.PrName = ""
+            m.PrintSetupToolStripMenuItem.PerformClick()
+            Assert.That(Util1.PrName, [Is].EqualTo("PDF"))
+            Assert.That(IO.File.Exists(fn), fn)
+            PreviewPages.Clear()
+            m.PrintPreviewToolStripMenuItem.PerformClick()
+            Assert.That(PreviewPages, [Is].EqualTo({1}))
+            f.Close()
+        Next
+    End Sub
 End Class
