@@ -50,6 +50,11 @@ Module ChartDraw
         End If
         If xmin > xmax Then xmin = 0 : xmax = 1
         If xmax = xmin Then xmax = xmin + 1
+        ' bars and points keep clear of the frame
+        If Not p.LogX AndAlso p.Strips.Exists(Function(s) s.Exists(Function(t) t.Style <> 0)) Then
+            Dim pad As Double = (xmax - xmin) * 0.03
+            xmin -= pad : xmax += pad
+        End If
         Dim lab As Single = 110
         Dim bottom As Single = r.Bottom - 2 * font8.GetHeight(g) - 4
         Dim sh As Single = (bottom - y - 4) / p.Strips.Count
@@ -64,12 +69,13 @@ Module ChartDraw
                 Next
             Next
             If ymax = 0 Then ymax = 1
+            ymax *= 1.05
             Dim ymin As Double = If(neg, -ymax, 0)
             g.DrawRectangle(Pens.Gray, box.X, box.Y, box.Width, box.Height)
             Dim zy As Single = CSng(box.Bottom - (0 - ymin) / (ymax - ymin) * box.Height)
             g.DrawLine(Pens.LightGray, box.Left, zy, box.Right, zy)
             g.DrawString(p.StripNames(si), font8, Brushes.Black, r.Left, box.Y)
-            g.DrawString(Eformat(ymax), font8, Brushes.Black, r.Left, box.Y + font8.GetHeight(g) + 1)
+            g.DrawString(Eformat(ymax / 1.05), font8, Brushes.Black, r.Left, box.Y + font8.GetHeight(g) + 1)
             Dim ty As Single = box.Y + 2 * font8.GetHeight(g) + 2
             For Each t In p.Strips(si)
                 If p.Strips(si).Count > 1 Then
@@ -120,9 +126,9 @@ Module ChartDraw
         ev.HasMorePages = False
     End Sub
 
-    Public Function NewDocument(ByVal handler As PrintPageEventHandler, ByVal landscape As Boolean) As PrintDocument
+    ''' <summary>A portrait page (Mono's preview draws landscape pages as portrait ones).</summary>
+    Public Function NewDocument(ByVal handler As PrintPageEventHandler) As PrintDocument
         Dim pd As New PrintDocument
-        pd.DefaultPageSettings.Landscape = landscape
         AddHandler pd.PrintPage, handler
         Return pd
     End Function

@@ -123,7 +123,7 @@ Public Class FreqChart
     End Sub
 
     Friend Function Document() As PrintDocument
-        Return NewDocument(Sub(s, ev) PrintPage(Page, ev), True)
+        Return NewDocument(Sub(s, ev) PrintPage(Page, ev))
     End Function
 
     Public Sub printpreview()

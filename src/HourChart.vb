@@ -94,7 +94,7 @@ Public Class HourChart
     End Sub
 
     Friend Function Document() As PrintDocument
-        Return NewDocument(Sub(s, ev) PrintPage(Page, ev), True)
+        Return NewDocument(Sub(s, ev) PrintPage(Page, ev))
     End Function
 
     Public Sub printpreview()
