@@ -10,6 +10,8 @@ Public Class TestSupport
     ''' <summary>Texts of the message boxes closed by the catcher, newest last.</summary>
     Public Shared Messages As New List(Of String)
     Private Shared WithEvents Catcher As Timer
+    ''' <summary>Set to a path: the catcher answers the next file dialog with it (Open / Save).</summary>
+    Public Shared FileAnswer As String
 
     <OneTimeSetUp>
     Public Sub StartProgram()
@@ -54,6 +56,10 @@ Public Class TestSupport
                 Dim fld As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
                 f.Close()
+            ElseIf FileAnswer IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
+                f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileAnswer
+                FileAnswer = Nothing
+                f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
             End If
         Next
     End Sub
