@@ -1,15 +1,12 @@
 ' Factory commands of the engineering tools (logcalibrate, LogIdent, LogType, logSerial, LogBSN,
 ' PSDLModemUtil), shaped as BatCalib's: 254, letter, length, serial low, serial high, payload,
 ' checksum. The length byte counts every byte sent, checksum included.
-' The reply has the same layout and length, with the serial number the logger holds in bytes 3-4;
-' the logger applies the command only when the serial numbers match, so a confirmed reply echoes
-' the command's serial and payload.
+' The logger answers only a command carrying its own serial number, with the same layout and
+' length: the command's first five bytes, the value it now holds in the payload's place, checksum.
+' The command is confirmed when that value is the one sent.
 Module LogFactory
-    Public Const FactoryDone As Integer = 0
-    Public Const FactoryRefused As Integer = 1 'serial number does not match the logger
-    Public Const FactoryNoReply As Integer = 2
 
-    Public Function FactoryCommand(ByVal letter As Char, ByVal serial As Integer, ByVal payload() As Byte) As Integer
+    Public Function FactoryCommand(ByVal letter As Char, ByVal serial As Integer, ByVal payload() As Byte) As Boolean
         Dim count As Integer
         Dim i As Integer
         count = 6 + payload.Length
@@ -27,25 +24,21 @@ Module LogFactory
 
         comm(CommPortNumber, cout, count, count)
 
-        If Incount < count Then Return FactoryNoReply
-        If Inbytes(0) <> 254 Or Inbytes(1) <> Asc(letter) Then Return FactoryNoReply
-        If Inbytes(count - 1) <> csumbyte(Inbytes, count - 2) Then Return FactoryNoReply
-        If Inbytes(3) <> cout(4) Or Inbytes(4) <> cout(5) Then Return FactoryRefused
+        If Incount < count Then Return False
+        If Inbytes(0) <> 254 Or Inbytes(1) <> Asc(letter) Then Return False
+        If Inbytes(count - 1) <> csumbyte(Inbytes, count - 2) Then Return False
         For i = 0 To payload.Length - 1
-            If Inbytes(5 + i) <> payload(i) Then Return FactoryNoReply
+            If Inbytes(5 + i) <> payload(i) Then Return False
         Next
-        Return FactoryDone
+        Return True
     End Function
 
     ''' <summary>Message for a factory command's result; what = the value set, e.g. "Serial number".</summary>
-    Public Sub FactoryReport(ByVal result As Integer, ByVal what As String)
-        Select Case result
-            Case FactoryDone
-                MsgBox(what & " set")
-            Case FactoryRefused
-                MsgBox("Serial number does not match the logger: " & what & " not set")
-            Case Else
-                MsgBox(what & " not confirmed")
-        End Select
+    Public Sub FactoryReport(ByVal confirmed As Boolean, ByVal what As String)
+        If confirmed Then
+            MsgBox(what & " set")
+        Else
+            MsgBox(what & " not confirmed: check the serial number")
+        End If
     End Sub
 End Module

@@ -23,15 +23,13 @@ Partial Class LogType
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.CheckBox1 = New System.Windows.Forms.CheckBox()
-        Me.CheckBox2 = New System.Windows.Forms.CheckBox()
-        Me.CheckBox3 = New System.Windows.Forms.CheckBox()
-        Me.CheckBox4 = New System.Windows.Forms.CheckBox()
-        Me.CheckBox5 = New System.Windows.Forms.CheckBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.NumericUpDown1 = New System.Windows.Forms.NumericUpDown()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.NumericUpDown3 = New System.Windows.Forms.NumericUpDown()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
+        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.NumericUpDown3, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -43,87 +41,53 @@ Partial Class LogType
         Me.Label1.TabIndex = 0
         Me.Label1.Text = "Logger type:"
         '
-        'CheckBox1
+        'Label2
         '
-        Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(24, 50)
-        Me.CheckBox1.Name = "CheckBox1"
-        Me.CheckBox1.Size = New System.Drawing.Size(200, 17)
-        Me.CheckBox1.TabIndex = 1
-        Me.CheckBox1.Text = "Channel B"
-        Me.CheckBox1.UseVisualStyleBackColor = True
+        Me.Label2.Location = New System.Drawing.Point(24, 58)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(90, 13)
+        Me.Label2.TabIndex = 1
+        Me.Label2.Text = "New type"
         '
-        'CheckBox2
+        'NumericUpDown1
         '
-        Me.CheckBox2.AutoSize = True
-        Me.CheckBox2.Location = New System.Drawing.Point(24, 72)
-        Me.CheckBox2.Name = "CheckBox2"
-        Me.CheckBox2.Size = New System.Drawing.Size(200, 17)
-        Me.CheckBox2.TabIndex = 2
-        Me.CheckBox2.Text = "Air overpressure"
-        Me.CheckBox2.UseVisualStyleBackColor = True
-        '
-        'CheckBox3
-        '
-        Me.CheckBox3.AutoSize = True
-        Me.CheckBox3.Location = New System.Drawing.Point(24, 94)
-        Me.CheckBox3.Name = "CheckBox3"
-        Me.CheckBox3.Size = New System.Drawing.Size(200, 17)
-        Me.CheckBox3.TabIndex = 3
-        Me.CheckBox3.Text = "VDV"
-        Me.CheckBox3.UseVisualStyleBackColor = True
-        '
-        'CheckBox4
-        '
-        Me.CheckBox4.AutoSize = True
-        Me.CheckBox4.Location = New System.Drawing.Point(24, 116)
-        Me.CheckBox4.Name = "CheckBox4"
-        Me.CheckBox4.Size = New System.Drawing.Size(200, 17)
-        Me.CheckBox4.TabIndex = 4
-        Me.CheckBox4.Text = "Modem"
-        Me.CheckBox4.UseVisualStyleBackColor = True
-        '
-        'CheckBox5
-        '
-        Me.CheckBox5.AutoSize = True
-        Me.CheckBox5.Location = New System.Drawing.Point(24, 138)
-        Me.CheckBox5.Name = "CheckBox5"
-        Me.CheckBox5.Size = New System.Drawing.Size(200, 17)
-        Me.CheckBox5.TabIndex = 5
-        Me.CheckBox5.Text = "GPS"
-        Me.CheckBox5.UseVisualStyleBackColor = True
+        Me.NumericUpDown1.Location = New System.Drawing.Point(120, 56)
+        Me.NumericUpDown1.Maximum = New Decimal(New Integer() {255, 0, 0, 0})
+        Me.NumericUpDown1.Name = "NumericUpDown1"
+        Me.NumericUpDown1.Size = New System.Drawing.Size(102, 20)
+        Me.NumericUpDown1.TabIndex = 2
         '
         'Label3
         '
-        Me.Label3.Location = New System.Drawing.Point(24, 178)
+        Me.Label3.Location = New System.Drawing.Point(24, 88)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(90, 13)
-        Me.Label3.TabIndex = 6
+        Me.Label3.TabIndex = 3
         Me.Label3.Text = "Serial Number"
         '
         'NumericUpDown3
         '
-        Me.NumericUpDown3.Location = New System.Drawing.Point(120, 176)
+        Me.NumericUpDown3.Location = New System.Drawing.Point(120, 86)
         Me.NumericUpDown3.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.NumericUpDown3.Name = "NumericUpDown3"
         Me.NumericUpDown3.Size = New System.Drawing.Size(102, 20)
-        Me.NumericUpDown3.TabIndex = 7
+        Me.NumericUpDown3.TabIndex = 4
         '
         'Button1
         '
-        Me.Button1.Location = New System.Drawing.Point(24, 220)
+        Me.Button1.Location = New System.Drawing.Point(24, 130)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(90, 23)
-        Me.Button1.TabIndex = 8
+        Me.Button1.TabIndex = 5
         Me.Button1.Text = "Set"
         Me.Button1.UseVisualStyleBackColor = True
         '
         'Button2
         '
-        Me.Button2.Location = New System.Drawing.Point(150, 220)
+        Me.Button2.Location = New System.Drawing.Point(150, 130)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(90, 23)
-        Me.Button2.TabIndex = 9
+        Me.Button2.TabIndex = 6
         Me.Button2.Text = "Exit"
         Me.Button2.UseVisualStyleBackColor = True
         '
@@ -131,30 +95,25 @@ Partial Class LogType
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(284, 265)
+        Me.ClientSize = New System.Drawing.Size(284, 175)
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.NumericUpDown3)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.CheckBox5)
-        Me.Controls.Add(Me.CheckBox4)
-        Me.Controls.Add(Me.CheckBox3)
-        Me.Controls.Add(Me.CheckBox2)
-        Me.Controls.Add(Me.CheckBox1)
+        Me.Controls.Add(Me.NumericUpDown1)
+        Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
         Me.Name = "LogType"
         Me.Text = "Logger Type"
+        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.NumericUpDown3, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
-    Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents NumericUpDown3 As System.Windows.Forms.NumericUpDown
     Friend WithEvents Button1 As System.Windows.Forms.Button

@@ -11,7 +11,7 @@ Module PSDLModemUtil
         If OpenFileDialog.ShowDialog(vib9000Parent) <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         Dim data() As Byte = System.IO.File.ReadAllBytes(OpenFileDialog.FileName)
-        Dim blocks, blk, n, i, serial, result As Integer
+        Dim blocks, blk, n, i, serial As Integer
         Dim payload() As Byte
 
         logstatus(0)
@@ -30,8 +30,7 @@ Module PSDLModemUtil
                 payload(2 + i) = data(blk * ModemBlockSize + i)
             Next
             DisplayError("Modem update: block " & (blk + 1) & " of " & blocks, 0)
-            result = FactoryCommand("u"c, serial, payload)
-            If result <> FactoryDone Then
+            If Not FactoryCommand("u"c, serial, payload) Then
                 DisplayError("Modem update stopped at block " & (blk + 1) & " of " & blocks, 1)
                 MsgBox("Modem update stopped: block " & (blk + 1) & " of " & blocks & " not confirmed")
                 Exit Sub

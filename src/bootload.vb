@@ -1,7 +1,7 @@
 ' Programme V9000: sends a firmware file (Intel HEX text) to the logger's boot loader over the
-' serial port, one record (one line of the file, ending with CR) at a time. The boot loader
-' answers each record with "B2" and the sum of the record's bytes mod 256; a record without the
-' "B2" reply stops the transfer.
+' serial port, one record at a time: the text of one line of the file followed by the sum of its
+' bytes mod 256. The boot loader answers each record with "B2" and that sum byte; a record without
+' the "B2" reply stops the transfer.
 Public Class bootload
 
     Private Sub bootload_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -41,7 +41,7 @@ Public Class bootload
                     For i = 1 To records(rec).Length
                         recbytes(i) = Asc(Mid(records(rec), i, 1))
                     Next
-                    recbytes(records(rec).Length + 1) = 13
+                    recbytes(records(rec).Length + 1) = csumbyte(recbytes, records(rec).Length)
                     commboot(CommPortNumber, recbytes, records(rec).Length + 1, com1)
                     If Incount < 2 OrElse Inbytes(0) <> 66 OrElse Inbytes(1) <> 50 Then
                         Label2.Text = "No reply at record " & (rec + 1) & " of " & records.Count
