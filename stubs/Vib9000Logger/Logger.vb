@@ -29,6 +29,21 @@
 '                             new offset, 0, 0, sum (11: first 8 as above, 0, 0, sum). 0 in bat/mbat
 '                             calibrates that battery, 128 leaves it. Factory commands (254 ..)
 '                             are answered only when sn is this logger's serial.
+'   Engineering tools (logcalibrate, LogIdent, LogType, logSerial, LogBSN, PSDLModemUtil, bootload):
+'   254 d 8 sn(lo,hi) month year-2000  -> 8: calibration due set (status 16-17)
+'   254 n 22 sn(lo,hi) 16 chars        -> 22: identity set (status 32-47)
+'   254 t 7 sn(lo,hi) type             -> 7: logger type set (status 14)
+'   254 s 8 sn(lo,hi) new sn(lo,hi)    -> 8: serial number set (status 0-1)
+'   254 b 8 sn(lo,hi) bsn(lo,hi)       -> 8: board serial number set (status 20-21)
+'   254 u len sn(lo,hi) block(lo,hi) data(len-8) -> len: modem update block; block 0 starts a new
+'                             update, each later block must be the next one
+'     each answered: the request's first five bytes, then the value now held in the payload's
+'     place (u: the block number and the bytes stored for it), sum
+'   :LLAAAATT...CC sum       -> 3: "B2" + the request's sum byte. Boot loader record: one line of
+'                             an Intel HEX file (11 + 2*LL chars) and the sum of its bytes; answered
+'                             only when the line's own HEX checksum is right. The boot loader keeps
+'                             the records; the end record (type 01) writes them to firmware.hex in
+'                             the working folder.
 '
 ' Status C2 (StatData index = reply byte - 2):
 '   0-1 serial  2-3 last event number (0 = none)  4-5 va (memory format count)
@@ -216,6 +231,11 @@ Module Logger
             Case 254
                 If b.Count < 3 Then Return 0
                 Return If(b(2) >= 3, b(2), -1)     ' 254 + letter, length, serial, payload, sum
+            Case AscW(":"c)                         ' boot loader record (bootload)
+                If b.Count < 3 Then Return 0
+                Dim ll As Integer
+                If Not Integer.TryParse(ChrW(b(1)) & ChrW(b(2)), Globalization.NumberStyles.HexNumber, Nothing, ll) Then Return -1
+                Return 12 + 2 * ll
         End Select
         Return -1
     End Function
@@ -250,6 +270,8 @@ Module Logger
         If q(0) = 254 Then
             key = "FE" & ChrW(q(1))
             If q.Length < 6 OrElse q(3) + 256 * q(4) <> Serial Then Return Nothing
+        ElseIf q(0) = AscW(":"c) Then
+            key = ":"
         ElseIf q.Length = 1 Then
             key = ChrW(q(0))
         Else
@@ -308,6 +330,12 @@ Module Logger
                 Return BatteryCalibration(q(5), q(6))
 
                 ' ---- Commands of the other forms: one block each below, marked with the form names ----
+
+                ' ---- logcalibrate, LogIdent, LogType, logSerial, LogBSN, PSDLModemUtil, bootload ----
+            Case "FEd", "FEn", "FEt", "FEs", "FEb", "FEu"
+                Return FactorySet(q)
+            Case ":"
+                Return BootRecord(q)
 
         End Select
         Return Nothing
@@ -443,6 +471,75 @@ Module Logger
         End If
         r.Add(0) : r.Add(0)
         Return Reply(r)
+    End Function
+#End Region
+
+#Region "Engineering tools (logcalibrate, LogIdent, LogType, logSerial, LogBSN, PSDLModemUtil, bootload)"
+    ReadOnly ModemUpdate As New List(Of Byte)   ' modem update bytes received
+    Dim ModemBlocks As Integer = 0              ' blocks received in this update
+    ReadOnly BootRecords As New List(Of String) ' boot loader records received
+
+    ' A factory command whose serial is this logger's: applies it and echoes the value now held.
+    Function FactorySet(ByVal q() As Byte) As Byte()
+        Dim held As New List(Of Byte)
+        Select Case ChrW(q(1))
+            Case "d"c
+                If q.Length <> 8 Then Return Nothing
+                CalDueMonth = q(5) : CalDueYear = q(6)
+                held.Add(CByte(CalDueMonth)) : held.Add(CByte(CalDueYear))
+            Case "n"c
+                If q.Length <> 22 Then Return Nothing
+                Identity = ""
+                For i As Integer = 5 To 20
+                    Identity &= ChrW(q(i))
+                Next
+                held.AddRange(Head(Identity))
+            Case "t"c
+                If q.Length <> 7 Then Return Nothing
+                LoggerType = q(5)
+                held.Add(CByte(LoggerType))
+            Case "s"c
+                If q.Length <> 8 Then Return Nothing
+                Serial = q(5) + 256 * q(6)
+                AddWord(held, Serial)
+            Case "b"c
+                If q.Length <> 8 Then Return Nothing
+                BoardSerial = q(5) + 256 * q(6)
+                AddWord(held, BoardSerial)
+            Case "u"c
+                If q.Length < 9 Then Return Nothing
+                Dim block As Integer = q(5) + 256 * q(6)
+                If block = 0 Then ModemUpdate.Clear() : ModemBlocks = 0
+                If block <> ModemBlocks Then Return Nothing
+                ModemUpdate.AddRange(q.Skip(7).Take(q.Length - 8))
+                ModemBlocks += 1
+                AddWord(held, block)
+                held.AddRange(ModemUpdate.Skip(ModemUpdate.Count - (q.Length - 8)))
+        End Select
+        Dim r As New List(Of Byte)(q.Take(5))
+        r.AddRange(held)
+        Return Reply(r)
+    End Function
+
+    ' A boot loader record: kept when its Intel HEX checksum is right, answered "B2" + its sum byte.
+    Function BootRecord(ByVal q() As Byte) As Byte()
+        Dim line As String = ""
+        Dim check As Integer = 0
+        For i As Integer = 0 To q.Length - 2
+            line &= ChrW(q(i))
+        Next
+        For i As Integer = 1 To line.Length - 2 Step 2
+            Dim v As Integer
+            If Not Integer.TryParse(line.Substring(i, 2), Globalization.NumberStyles.HexNumber, Nothing, v) Then Return Nothing
+            check += v
+        Next
+        If check Mod 256 <> 0 Then Return Nothing
+        BootRecords.Add(line)
+        If line.Substring(7, 2) = "01" Then
+            File.WriteAllLines("firmware.hex", BootRecords)
+            BootRecords.Clear()
+        End If
+        Return New Byte() {66, 50, q(q.Length - 1)}
     End Function
 #End Region
 

@@ -44,32 +44,56 @@ Public Class FactoryToolTests
         End Get
     End Property
 
+    ''' <summary>About's three clicks (shown = True) or one more click (hidden).</summary>
+    Public Shared Sub EngineeringMenus(ByVal shown As Boolean)
+        TestSupport.Main.AboutToolStripMenuItem1.PerformClick()
+        AboutTests.ClickVersion(If(shown, 3, 1))
+        F.AboutBox1.Close()
+    End Sub
+
     <OneTimeSetUp>
     Public Sub ShowMenusAndConnect()
-        TestSupport.Main.AboutToolStripMenuItem1.PerformClick()
-        AboutTests.ClickVersion(3)
-        F.AboutBox1.Close()
+        EngineeringMenus(True)
         StandIn.Start()
         StandIn.ConnectTcp()
     End Sub
 
     <OneTimeTearDown>
     Public Sub HideMenusAndStop()
-        TestSupport.Main.AboutToolStripMenuItem1.PerformClick()
-        AboutTests.ClickVersion(1)
-        F.AboutBox1.Close()
+        EngineeringMenus(False)
         StandIn.Stop()
     End Sub
 
-    Private Shared Function LastMessage() As String
+    Public Shared Function LastMessage() As String
         TestSupport.Pump(300)
         Return TestSupport.Messages.Last()
     End Function
 
-    Private Shared Sub ReadStatus()
+    Public Shared Sub ReadStatus()
         logstatus(0)
         Assert.That(StatData.Length, [Is].GreaterThan(47))
     End Sub
+
+    ''' <summary>LogBatCalib (first commit), logger battery only: a logger with a modem answers
+    ''' 15 bytes (logger and modem sections; the 11-byte layout is in ProgrammeTests).</summary>
+    <Test>
+    Public Sub BatteryCalibrateLoggerAndModemReply()
+        Assert.That(BatteryCalibrate(), Does.StartWith("Logger Battery Reading: 187 2" & vbCr & "Logger Battery Calibration Set" & vbCr & "Offset: previous 128 new 170"))
+        Assert.That(LastMessage(), Does.Contain("Modem Battery Reading: 193 2").And.Not.Contain("Modem Battery Calibration Set"))
+    End Sub
+
+    ''' <summary>Battery Calibrate's logger-battery button with the logger's serial number: the
+    ''' message shown; the status then holds the new offset.</summary>
+    Public Shared Function BatteryCalibrate() As String
+        TestSupport.Main.BatteryCalibrate.PerformClick()
+        Dim form = Vib9000.My.MyProject.Forms.LogBatCalib
+        ReadStatus()
+        form.NumericUpDown3.Value = StatData(0) + 256 * StatData(1)
+        form.Button3.PerformClick()
+        BatteryCalibrate = LastMessage()
+        ReadStatus()
+        Assert.That(StatData(22), [Is].EqualTo(170))
+    End Function
 
     <Test>
     Public Sub CalibrationDateIsSet()
@@ -80,7 +104,7 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Calibration date set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Calibration due: 7/2031"))
-        form.Close()
+        TestSupport.Pump(1)
         ReadStatus()
         Assert.That({StatData(16), StatData(17)}, [Is].EqualTo({7, 31}))
     End Sub
@@ -92,7 +116,7 @@ Public Class FactoryToolTests
         form.TextBox1.Text = "North quarry"
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Identity set"))
-        form.Close()
+        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(System.Text.Encoding.ASCII.GetString(StatData, 32, 16), [Is].EqualTo("North quarry    "))
     End Sub
@@ -101,32 +125,24 @@ Public Class FactoryToolTests
     Public Sub LoggerTypeIsSet()
         TestSupport.Main.LoggerTypeToolStripMenuItem1.PerformClick()
         Dim form = F.LogType
-        form.CheckBox1.Checked = True
-        form.CheckBox5.Checked = False
+        form.NumericUpDown1.Value = 5
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Logger type set"))
-        Assert.That(form.Label1.Text, Does.StartWith("Logger type: CH A+B"))
-        form.Close()
+        Assert.That(form.Label1.Text, [Is].EqualTo("Logger type: 5"))
+        TestSupport.Pump(1)
         ReadStatus()
-        Assert.That(StatData(6) And (b1 Or b6), [Is].EqualTo(b1))
+        Assert.That(StatData(14), [Is].EqualTo(5))
     End Sub
 
-    ''' <summary>Sets a new serial number; a command carrying a serial number other than the
-    ''' logger's is refused and changes nothing.</summary>
     <Test>
-    Public Sub SerialNumberIsSetAndWrongSerialRefused()
+    Public Sub SerialNumberIsSet()
         TestSupport.Main.SerialNumberToolStripMenuItem1.PerformClick()
         Dim form = F.logSerial
-        Dim old As Integer = form.NumericUpDown3.Value
-        form.NumericUpDown3.Value = old + 1
-        form.NumericUpDown1.Value = 4321
-        form.Button1.PerformClick()
-        Assert.That(LastMessage(), Does.StartWith("Serial number does not match the logger"))
-        Assert.That(form.Label1.Text, [Is].EqualTo("Serial number: " & old))
         form.NumericUpDown1.Value = 4321
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Serial number set"))
-        form.Close()
+        Assert.That(form.Label1.Text, [Is].EqualTo("Serial number: 4321"))
+        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(StatData(0) + 256 * StatData(1), [Is].EqualTo(4321))
     End Sub
@@ -139,7 +155,9 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Board serial number set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Board serial number: 777"))
-        form.Close()
+        TestSupport.Pump(1)
+        ReadStatus()
+        Assert.That(StatData(20) + 256 * StatData(21), [Is].EqualTo(777))
     End Sub
 
     <Test>
@@ -149,5 +167,95 @@ Public Class FactoryToolTests
         TestSupport.FileAnswer = file
         TestSupport.Main.ModemUpdateMenuItem.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Modem update sent: 3 blocks (300 bytes)"))
+    End Sub
+End Class
+
+''' <summary>Over the serial bridge of ../shared/serial to a logger without a modem: job 21, a factory
+''' command with a wrong serial number, and Battery Calibrate's 11-byte reply (over TCP the program
+''' waits for 15 bytes, so that layout is a serial one).</summary>
+Public Class ProgrammeTests
+    Private Const Device As String = "/dev/ttyUSB4"
+    Private Shared Socat As Process
+    Private Shared ReadOnly Good As String() = {":10000000000102030405060708090A0B0C0D0E0F78", ":0400100010111213A6", ":00000001FF"}
+
+    <OneTimeSetUp>
+    Public Sub StartSerialBridge()
+        If Not (Environment.GetEnvironmentVariable("LD_PRELOAD") & "").Contains("ttyshim") Then
+            Assert.Ignore("Mono opens a pty as a serial port only with LD_PRELOAD = the libttyshim.so that ../shared/serial/pty-logger prints")
+        End If
+        StandIn.Start("nomodem")
+        Dim d As String = IO.Path.GetDirectoryName(GetType(ProgrammeTests).Assembly.Location)
+        Do Until IO.File.Exists(IO.Path.Combine(d, "shared", "serial", "pty-logger"))
+            d = IO.Path.GetDirectoryName(d)
+        Loop
+        Dim psi As New ProcessStartInfo("bash", IO.Path.Combine(d, "shared", "serial", "pty-logger") & " " & StandIn.Port & " " & Device)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Dim p As Process = Process.Start(psi)
+        Socat = Process.GetProcessById(CInt(p.StandardOutput.ReadToEnd().Split(" "c)(0)))
+        CommPortNumber = Device
+        FactoryToolTests.EngineeringMenus(True)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopSerialBridge()
+        If Socat Is Nothing Then Exit Sub
+        FactoryToolTests.EngineeringMenus(False)
+        Socat.Kill()
+        Socat.WaitForExit(5000)
+        StandIn.Stop()
+        CommPortNumber = ""
+    End Sub
+
+    Private Shared Function Programme(ByVal records As String()) As Vib9000.bootload
+        Dim file As String = IO.Path.Combine(TestSupport.WorkDir, "v9000.hex")
+        IO.File.WriteAllLines(file, records)
+        IO.File.Delete(IO.Path.Combine(TestSupport.WorkDir, "firmware.hex"))
+        TestSupport.Main.ProgrammeV9000ToolStripMenuItem.PerformClick()
+        TestSupport.FileAnswer = file
+        Vib9000.My.MyProject.Forms.bootload.Button1.PerformClick()
+        Return Vib9000.My.MyProject.Forms.bootload
+    End Function
+
+    <Test>
+    Public Sub ProgrammeSendsFileToTheEnd()
+        Dim form = Programme(Good)
+        Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("Programming complete: 3 records sent"))
+        Assert.That(form.ProgressBar1.Value, [Is].EqualTo(3))
+        TestSupport.Pump(1)
+        ' The boot loader keeps every record since the last end record (an earlier stopped transfer too).
+        Dim kept As String() = IO.File.ReadAllLines(IO.Path.Combine(TestSupport.WorkDir, "firmware.hex"))
+        Assert.That(kept.Skip(kept.Length - 3), [Is].EqualTo(Good))
+    End Sub
+
+    ''' <summary>A record the boot loader does not answer with "B2" (its HEX checksum is wrong)
+    ''' stops the transfer there.</summary>
+    <Test>
+    Public Sub MissingB2ReplyStopsTransfer()
+        Dim form = Programme({Good(0), ":0400100010111213A2", Good(2)})
+        Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("No reply from the boot loader at record 2 of 3: programming stopped"))
+        Assert.That(form.ProgressBar1.Value, [Is].EqualTo(1))
+        TestSupport.Pump(1)
+        Assert.That(IO.File.Exists(IO.Path.Combine(TestSupport.WorkDir, "firmware.hex")), [Is].False)
+    End Sub
+
+    ''' <summary>A factory command with another serial number gets no reply and changes nothing.</summary>
+    <Test>
+    Public Sub WrongSerialNumberRefused()
+        TestSupport.Main.SerialNumberToolStripMenuItem1.PerformClick()
+        Dim form = Vib9000.My.MyProject.Forms.logSerial
+        Dim serial As Integer = form.NumericUpDown3.Value
+        Assert.That(serial, [Is].GreaterThan(0))
+        form.NumericUpDown3.Value = serial + 1
+        form.NumericUpDown1.Value = 999
+        form.Button1.PerformClick()
+        Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("Serial number not confirmed: check the serial number"))
+        Assert.That(form.Label1.Text, [Is].EqualTo("Serial number: " & serial))
+        TestSupport.Pump(1)
+    End Sub
+
+    <Test>
+    Public Sub BatteryCalibrateLoggerOnlyReply()
+        Assert.That(FactoryToolTests.BatteryCalibrate(), [Is].EqualTo("Battery Calibration Set" & vbCr & vbCr & "Reading: 187 2" & vbCr & "Offset: previous 128 new 170"))
     End Sub
 End Class
