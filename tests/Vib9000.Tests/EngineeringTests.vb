@@ -58,11 +58,14 @@ Public Class FactoryToolTests
         StandIn.ConnectTcp()
     End Sub
 
+    ' The tools stay open (MDI children): under Mono a child closed here gets a paint after its
+    ' disposal, whose exception stops later message boxes from being seen.
     <OneTimeTearDown>
     Public Sub HideMenusAndStop()
         EngineeringMenus(False)
         StandIn.Stop()
     End Sub
+
 
     Public Shared Function LastMessage() As String
         TestSupport.Pump(300)
@@ -104,7 +107,6 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Calibration date set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Calibration due: 7/2031"))
-        TestSupport.Pump(1)
         ReadStatus()
         Assert.That({StatData(16), StatData(17)}, [Is].EqualTo({7, 31}))
     End Sub
@@ -116,7 +118,6 @@ Public Class FactoryToolTests
         form.TextBox1.Text = "North quarry"
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Identity set"))
-        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(System.Text.Encoding.ASCII.GetString(StatData, 32, 16), [Is].EqualTo("North quarry    "))
     End Sub
@@ -129,7 +130,6 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Logger type set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Logger type: 5"))
-        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(StatData(14), [Is].EqualTo(5))
     End Sub
@@ -142,7 +142,6 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Serial number set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Serial number: 4321"))
-        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(StatData(0) + 256 * StatData(1), [Is].EqualTo(4321))
     End Sub
@@ -155,7 +154,6 @@ Public Class FactoryToolTests
         form.Button1.PerformClick()
         Assert.That(LastMessage(), [Is].EqualTo("Board serial number set"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Board serial number: 777"))
-        TestSupport.Pump(1)
         ReadStatus()
         Assert.That(StatData(20) + 256 * StatData(21), [Is].EqualTo(777))
     End Sub
@@ -222,7 +220,6 @@ Public Class ProgrammeTests
         Dim form = Programme(Good)
         Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("Programming complete: 3 records sent"))
         Assert.That(form.ProgressBar1.Value, [Is].EqualTo(3))
-        TestSupport.Pump(1)
         ' The boot loader keeps every record since the last end record (an earlier stopped transfer too).
         Dim kept As String() = IO.File.ReadAllLines(IO.Path.Combine(TestSupport.WorkDir, "firmware.hex"))
         Assert.That(kept.Skip(kept.Length - 3), [Is].EqualTo(Good))
@@ -235,7 +232,6 @@ Public Class ProgrammeTests
         Dim form = Programme({Good(0), ":0400100010111213A2", Good(2)})
         Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("No reply from the boot loader at record 2 of 3: programming stopped"))
         Assert.That(form.ProgressBar1.Value, [Is].EqualTo(1))
-        TestSupport.Pump(1)
         Assert.That(IO.File.Exists(IO.Path.Combine(TestSupport.WorkDir, "firmware.hex")), [Is].False)
     End Sub
 
@@ -244,14 +240,13 @@ Public Class ProgrammeTests
     Public Sub WrongSerialNumberRefused()
         TestSupport.Main.SerialNumberToolStripMenuItem1.PerformClick()
         Dim form = Vib9000.My.MyProject.Forms.logSerial
-        Dim serial As Integer = form.NumericUpDown3.Value
-        Assert.That(serial, [Is].GreaterThan(0))
+        FactoryToolTests.ReadStatus()
+        Dim serial As Integer = StatData(0) + 256 * StatData(1)
         form.NumericUpDown3.Value = serial + 1
         form.NumericUpDown1.Value = 999
         form.Button1.PerformClick()
         Assert.That(FactoryToolTests.LastMessage(), [Is].EqualTo("Serial number not confirmed: check the serial number"))
         Assert.That(form.Label1.Text, [Is].EqualTo("Serial number: " & serial))
-        TestSupport.Pump(1)
     End Sub
 
     <Test>
