@@ -10,9 +10,8 @@ Public Class TCPTest
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim myip As String = "203.0.113.10"
         Dim myport As Integer = 19560
-        ' These replace the values set above, so only these are used.
-        myip = "192.168.1.54"
-        myport = 4660
+        myip = My.Settings.TCPipaddress
+        myport = My.Settings.TCPPort
         TCPConnect(myip, myport, "i")
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click

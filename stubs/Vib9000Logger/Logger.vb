@@ -119,6 +119,7 @@ Module Logger
     Dim NextFree As Integer = EventBase
     Dim SysLogCount As Integer = 0        ' records in the log
     Dim SysLogSeq As Integer = 0          ' records ever written
+    Dim SysLogNext As Integer = 0         ' where the next record goes
     Dim SysLogEnable As Integer = &HF0
 
     Public Sub Main(ByVal args() As String)
@@ -463,8 +464,8 @@ Module Logger
     End Function
 
     Sub WriteSysLog(ByVal r() As Byte)
-        Dim at As Integer = SysLogBase + 16 * (SysLogSeq Mod SysLogMax)
-        Array.Copy(r, 0, Flash, at, 16)
+        Array.Copy(r, 0, Flash, SysLogBase + 16 * SysLogNext, 16)
+        SysLogNext = (SysLogNext + 1) Mod SysLogMax
         SysLogSeq += 1
         SysLogCount = Math.Min(SysLogCount + 1, SysLogMax)
     End Sub
@@ -503,7 +504,7 @@ Module Logger
             Flash(i) = 255
         Next
         SysLogCount = 0
-        SysLogSeq = 0
+        SysLogNext = 0
         AddSysLog(18, 0)
     End Sub
 #End Region
