@@ -115,6 +115,9 @@ Public Class ConnectionTests
         Dim port = StandIn.Start()
         Vib9000.My.MySettings.Default.TCPipaddress = "127.0.0.1"
         Vib9000.My.MySettings.Default.TCPPort = port
+        ' Mono leaves a stray window when a shown form becomes an MDI child in Load: the test makes
+        ' the form a child before the menu shows it.
+        Vib9000.My.MyProject.Forms.TCPTest.MdiParent = M
         M.TCPToolStripMenuItem1.PerformClick()
         TestSupport.Pump(200)
         Dim f = Vib9000.My.MyProject.Forms.TCPTest
