@@ -58,4 +58,64 @@ Partial Public Class eventheader
 
     End Sub
 
+    ' Location: the editor starts with the event's current name (bytes 64-79, none when byte 64
+    ' is 255); eventheader_Activated copies the edited name back while the editor is visible.
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+        Dim a1 As String = ""
+        If Eventdata(64) <> 255 Then
+            For q = 64 To 79
+                a1 &= Chr(Eventdata(q))
+            Next
+        End If
+        EditLocationNew.EventWindow = Me
+        EditLocationNew.TextBox1.Text = RTrim(a1)
+        EditLocationNew.Show()
+        EditLocationNew.BringToFront()
+    End Sub
+
+    ' Button4 ("Peak Max." / "Frequency" / "Hour Data") opens the charts Multi prints besides the
+    ' waveform: channel A by the type's bits 16, 32 and 64, channel B when bit 2 is set.
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        If (Eventdata(6) And 16) = 16 Then
+            If (Eventdata(6) And 240) <> 48 Then ShowFreqChart("A")
+        ElseIf (Eventdata(6) And 112) = 32 Then
+            ShowPeakChart("A")
+        ElseIf (Eventdata(6) And 64) = 64 Then
+            Dim hc As New HourChart
+            hc.MdiParent = vib9000Parent
+            hc.evload(Eventdata, TotInCount, "A", 0)
+            hc.Text = ehtext & " Hour Data"
+            hc.Show()
+        End If
+        If (Eventdata(6) And 2) <> 0 Then
+            If (Eventdata(6) And 240) = 144 Then
+                ShowFreqChart("B")
+            ElseIf (Eventdata(6) And 176) = 160 Or (Eventdata(6) And 176) = 48 Then
+                ShowPeakChart("B")
+            End If
+        End If
+    End Sub
+
+    ' Button6, shown for &HA0 events with &H40, opens their peak chart.
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
+        ShowPeakChart("A")
+    End Sub
+
+    Private Sub ShowFreqChart(ByVal ch As String)
+        Dim fc As New FreqChart
+        fc.MdiParent = vib9000Parent
+        fc.kbut(0)
+        fc.evload(Eventdata, TotInCount, ch, 0)
+        fc.Text = ehtext & " Frequency Channel " & ch
+        fc.Show()
+    End Sub
+
+    Private Sub ShowPeakChart(ByVal ch As String)
+        Dim pc As New PeakChart
+        pc.MdiParent = vib9000Parent
+        pc.evload(Eventdata, TotInCount, ch, 0)
+        pc.Text = ehtext & " Peak Max. Channel " & ch
+        pc.Show()
+    End Sub
+
 End Class
