@@ -59,7 +59,7 @@ Partial Class eventheader
         '
         'Label4
         '
-        Me.Label4.Location = New System.Drawing.Point(430, 230)
+        Me.Label4.Location = New System.Drawing.Point(430, 240)
         Me.Label4.Size = New System.Drawing.Size(120, 20)
         Me.Label4.Text = ""
         Me.Label4.Name = "Label4"
@@ -122,7 +122,7 @@ Partial Class eventheader
         'Button7
         '
         Me.Button7.Location = New System.Drawing.Point(430, 210)
-        Me.Button7.Size = New System.Drawing.Size(110, 20)
+        Me.Button7.Size = New System.Drawing.Size(110, 26)
         Me.Button7.Text = "Location"
         Me.Button7.Visible = False
         Me.Button7.Name = "Button7"

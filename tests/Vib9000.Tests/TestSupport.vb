@@ -10,6 +10,7 @@ Public Class TestSupport
     ''' <summary>Texts of the message boxes closed by the catcher, newest last.</summary>
     Public Shared Messages As New List(Of String)
     Private Shared WithEvents Catcher As Timer
+    Private Shared FileAnswer As String
 
     <OneTimeSetUp>
     Public Sub StartProgram()
@@ -54,7 +55,36 @@ Public Class TestSupport
                 Dim fld As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
                 f.Close()
+            ElseIf f.GetType().Name = "DialogForm" AndAlso FileAnswer IsNot Nothing Then
+                ' Mono's file dialogs: type the name into the file name box and press Open/Save.
+                Dim dlg As FileDialog = Nothing
+                For Each fi In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                    If TypeOf fi.GetValue(f) Is FileDialog Then dlg = fi.GetValue(f)
+                Next
+                If dlg Is Nothing Then Continue For
+                Dim fl As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+                CType(GetType(FileDialog).GetField("fileNameComboBox", fl).GetValue(dlg), ComboBox).Text = FileAnswer
+                FileAnswer = Nothing
+                CType(GetType(FileDialog).GetField("openSaveButton", fl).GetValue(dlg), Button).PerformClick()
             End If
         Next
+    End Sub
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11.so.6" (ByVal d As IntPtr, ByVal w As IntPtr, ByVal revert As Integer, ByVal time As IntPtr) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal d As IntPtr) As Integer
+
+    ''' <summary>Gives the main window the input focus, as a user's click would (Xvfb has no
+    ''' window manager), so Form.ActiveForm is the main window.</summary>
+    Public Shared Sub FocusMain()
+        Dim d As IntPtr = XOpenDisplay(IntPtr.Zero)
+        XSetInputFocus(d, Main.Handle, 2, IntPtr.Zero)
+        XCloseDisplay(d)
+        Pump(100)
+    End Sub
+
+    ''' <summary>Answers the next Open/Save file dialog the program shows with this full path.</summary>
+    Public Shared Sub AnswerFileDialog(ByVal fullPath As String)
+        FileAnswer = fullPath
     End Sub
 End Class
