@@ -15,11 +15,4 @@ Public Class EditLocation
         Hide()
     End Sub
 
-    ' The event window shows this same instance again, so a user's close only hides it.
-    Private Sub EditLocation_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If e.CloseReason = CloseReason.UserClosing Then
-            e.Cancel = True
-            Hide()
-        End If
-    End Sub
 End Class

@@ -67,8 +67,10 @@ Partial Public Class eventheader
                 a1 &= Chr(Eventdata(q))
             Next
         End If
+        If EditLocationNew.IsDisposed Then EditLocationNew = New EditLocation
         EditLocationNew.EventWindow = Me
         EditLocationNew.TextBox1.Text = RTrim(a1)
+        EditLocationNew.MdiParent = vib9000Parent
         EditLocationNew.Show()
         EditLocationNew.BringToFront()
     End Sub

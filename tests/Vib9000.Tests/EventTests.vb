@@ -1,0 +1,277 @@
+' Jobs 1, 2, 4, 5, 8, 12, 41, 42 against the stand-in logger: Logger > Index, an event downloaded
+' by double-click, its window's Save / Export / raw data / location, File > Open, dropped files and
+' File > Download Events; then the rules they rest on.
+Imports System.IO
+Imports System.Reflection
+Imports Vib9000
+
+Public Class EventTests
+    Private Shared Dir As String
+    Private Shared ReadOnly Property M As vib9000Parent
+        Get
+            Return TestSupport.Main
+        End Get
+    End Property
+
+    ' Under Mono a closed window that set MdiParent only in its Load still gets a paint, which
+    ' throws and ends the message loop.
+    <OneTimeSetUp>
+    Public Sub StartLogger()
+        Dir = Path.Combine(TestSupport.WorkDir, "events")
+        Directory.CreateDirectory(Dir)
+        StandIn.Start()
+        ' The progress window TCPConnect shows gets its MdiParent only in its Load (see above).
+        Vib9000.My.MyProject.Forms.LogTCPConnect.MdiParent = M
+        StandIn.ConnectTcp()
+        M.IndexToolStripMenuItem1.PerformClick()
+        TestSupport.Pump(200)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopLogger()
+        StandIn.Stop()
+        Util1.CommPortNumber = ""
+    End Sub
+
+    <SetUp>
+    Public Sub Clean()
+        For Each f In M.MdiChildren.Where(Function(c) TypeOf c Is eventheader)
+            f.Close()
+        Next
+        TestSupport.Pump(100)
+        TestSupport.Messages.Clear()
+    End Sub
+
+    ' The index window Logger > Index opened.
+    Private Shared Function OpenIndex() As index
+        Return Vib9000.My.MyProject.Forms.index
+    End Function
+
+    Private Shared Sub CellEvent(ByVal g As DataGridView, ByVal name As String, ByVal row As Integer)
+        g.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New DataGridViewCellEventArgs(0, row)})
+        TestSupport.Pump(100)
+    End Sub
+
+    ' Double-click on the index row of event n: the event window it downloads into.
+    Private Shared Function Download(ByVal n As Integer) As eventheader
+        Dim ix = OpenIndex()
+        Dim row = ix.DataGridView1.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells(0).Value) = n).Index
+        CellEvent(ix.DataGridView1, "OnCellDoubleClick", row)
+        Return LastEventWindow()
+    End Function
+
+    Private Shared Function LastEventWindow() As eventheader
+        Return M.MdiChildren.OfType(Of eventheader).Last()
+    End Function
+
+    ' The window's summary: title and every cell of its grids.
+    Private Shared Function Summary(ByVal ev As eventheader) As String
+        Dim s As String = ev.Text
+        For Each g In {ev.DataGridView1, ev.DataGridView2, ev.DataGridView3, ev.DataGridView4, ev.DataGridView5}
+            For Each r As DataGridViewRow In g.Rows
+                For Each c As DataGridViewCell In r.Cells
+                    s &= "|" & CStr(c.Value)
+                Next
+            Next
+        Next
+        Return s
+    End Function
+
+    Private Shared Function Answer(ByVal name As String) As String
+        Dim f = Path.Combine(Dir, name)
+        File.Delete(f)
+        TestSupport.AnswerFileDialog(f)
+        Return f
+    End Function
+
+    ' Job 12: the index lists every stand-in event; a click selects and a second click deselects;
+    ' a double-click downloads the event into its window.
+    <Test>
+    Public Sub IndexListsEventsAndDoubleClickOpensOne()
+        Dim ix = OpenIndex()
+        Dim g = ix.DataGridView1
+        Assert.That(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells(0).Value)).ToArray(), [Is].EqualTo({1, 2, 3, 4, 5, 6}))
+        Assert.That(g.Rows(1).Cells(3).Value, [Is].EqualTo("Trig. A, Trig. B"))
+        CellEvent(g, "OnCellClick", 1)
+        Assert.That(g.Rows(1).Cells(13).Value, [Is].EqualTo("Selected"))
+        CellEvent(g, "OnCellClick", 1)
+        Assert.That(g.Rows(1).Cells(13).Value, [Is].EqualTo(""))
+        CellEvent(g, "OnCellDoubleClick", 1)
+        Dim ev = LastEventWindow()
+        Assert.That(ev.Text, Does.StartWith("Event 2 Summary North Gate"))
+        Assert.That(ev.DataGridView1.Rows(5).Cells(1).Value, [Is].EqualTo(g.Rows(1).Cells(1).Value))
+        Assert.That(ev.DataGridView5.Visible, "GPS grid")
+        Assert.That(ev.Button2.Enabled And ev.Button3.Enabled And ev.Button4.Enabled)
+        Assert.That(TestSupport.Messages, [Is].Empty)
+    End Sub
+
+    ' Jobs 4 and 1: Save writes the event as .vib; File > Open of that file shows the same summary.
+    <Test>
+    Public Sub SaveThenOpenShowsSameSummary()
+        Dim ev = Download(2)
+        Dim f = Answer("saved2.vib")
+        ev.Button2.PerformClick()
+        Assert.That(File.ReadAllBytes(f), [Is].EqualTo(ev.Eventdata))
+        TestSupport.AnswerFileDialog(f)
+        M.OpenToolStripMenuItem.PerformClick()
+        Dim opened = LastEventWindow()
+        Assert.That(opened, [Is].Not.SameAs(ev))
+        Assert.That(Summary(opened), [Is].EqualTo(Summary(ev)))
+        Assert.That(TestSupport.Messages, [Is].Empty)
+    End Sub
+
+    ' Job 2: each dropped .vib opens its own window; other files are skipped.
+    <Test>
+    Public Sub DroppedVibFilesOpenOneWindowEach()
+        Dim a = Path.Combine(Dir, "drop1.vib"), b = Path.Combine(Dir, "drop4.vib"), t = Path.Combine(Dir, "note.txt")
+        File.WriteAllBytes(a, Download(1).Eventdata)
+        File.WriteAllBytes(b, Download(4).Eventdata)
+        File.WriteAllText(t, "x")
+        M.MdiChildren.Where(Function(c) TypeOf c Is eventheader).ToList().ForEach(Sub(c) c.Close())
+        Dim data As New DataObject(DataFormats.FileDrop, New String() {a, t, b})
+        Dim args As New DragEventArgs(data, 0, 10, 10, DragDropEffects.Link, DragDropEffects.Link)
+        GetType(Form).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(M, {args})
+        Dim titles = M.MdiChildren.OfType(Of eventheader).Select(Function(e) e.Text.Substring(0, 7))
+        Assert.That(titles, [Is].EquivalentTo({"Event 1", "Event 4"}))
+    End Sub
+
+    ' Job 5: Export writes the CSV ExportEvent defines: header lines, then one line a record of
+    ' the waveform (channel A L,V,T and air overpressure).
+    <Test>
+    Public Sub ExportWritesWaveformCsv()
+        Dim ev = Download(1)
+        Dim d = ev.Eventdata
+        Dim f = Answer("ev1.csv")
+        ev.Button3.PerformClick()
+        Dim lines = File.ReadAllLines(f)
+        Assert.That(lines(0), [Is].EqualTo("V9000," & (d(4) + 256 * d(5))))
+        Assert.That(lines(1), [Is].EqualTo("Event No.,1"))
+        Assert.That(lines(2), [Is].EqualTo("Event Type,Trigger A "))
+        Dim head = Array.IndexOf(lines, "time,,Channel A,,Air OP")
+        Assert.That(lines(head + 1), [Is].EqualTo("seconds,L,V,T,Pa"))
+        Dim records = CInt((d(32) + 256 * d(33) - 1) * 256 / 8)
+        Assert.That(lines.Length, [Is].EqualTo(head + 2 + records + 1))
+        Dim w = Function(i As Integer) (32768 + d(i) * 256 + d(i + 1)) Mod 65536 - 32768
+        Dim rec = 100
+        Dim cells = lines(head + 2 + rec).Split(","c)
+        Assert.That(CDbl(cells(0)), [Is].EqualTo(0.1))
+        Assert.That(CDbl(cells(1)), [Is].EqualTo(w(256 + rec * 8) * 0.025).Within(0.0001))
+        Assert.That(CDbl(cells(4)), [Is].EqualTo(w(256 + rec * 8 + 6) * 0.1).Within(0.0001))
+        Assert.That(TestSupport.Messages, [Is].EqualTo({"File written: " & f}))
+    End Sub
+
+    ' Job 41: in test mode the raw data button writes every byte, 16 to a line.
+    <Test>
+    Public Sub RawDataWritesEveryByte()
+        Util1.testmode = 1
+        Try
+            Dim ev = Download(4)
+            Assert.That(ev.Button5.Visible)
+            Dim f = Answer("raw4.csv")
+            ev.Button5.PerformClick()
+            Dim lines = File.ReadAllLines(f)
+            Assert.That(lines(0), [Is].EqualTo("V9000Event Number,4"))
+            Dim data = lines.Skip(Array.IndexOf(lines, "", 7) + 1).Where(Function(l) l <> "").ToArray()
+            Assert.That(data.Length, [Is].EqualTo((ev.Eventdata.Length + 15) \ 16))
+            Assert.That(data(0).Split(","c).Skip(1).Take(16).Select(Function(x) CByte(x)), [Is].EqualTo(ev.Eventdata.Take(16)))
+        Finally
+            Util1.testmode = 0
+        End Try
+    End Sub
+
+    ' Job 42: Location opens the editor with the event's name; Done puts the new name into header
+    ' bytes 64-79, and Save keeps it.
+    <Test>
+    Public Sub LocationEditIsSaved()
+        Dim ev = Download(1)
+        ev.Button7.PerformClick()
+        Dim ed = M.MdiChildren.OfType(Of EditLocation).Single()
+        Assert.That(ed.TextBox1.Text, [Is].EqualTo(""))
+        ed.TextBox1.Text = "East Wall"
+        ed.Button1.PerformClick()
+        TestSupport.Pump(100)
+        Assert.That(ed.Visible, [Is].False)
+        Assert.That(ev.Label4.Text, [Is].EqualTo("East Wall"))
+        Dim f = Answer("loc1.vib")
+        ev.Button2.PerformClick()
+        Assert.That(Text.Encoding.ASCII.GetString(File.ReadAllBytes(f), 64, 16), [Is].EqualTo("East Wall       "))
+        ev.Button7.PerformClick()
+        Assert.That(ed.TextBox1.Text, [Is].EqualTo("East Wall"))
+    End Sub
+
+    ' Multi downloads inside its Load: its Exit button closes a finished one.
+    Private Shared Sub EndMulti()
+        Vib9000.My.MyProject.Forms.Multi.Button2.PerformClick()
+        TestSupport.Pump(100)
+    End Sub
+
+    ' Job 8: Download Events, all events, save and export: one .vib and one .csv each.
+    <Test>
+    Public Sub DownloadAllSavesAndExportsEach()
+        OpenIndex()
+        Dim sub1 = Path.Combine(Dir, "all")
+        Directory.CreateDirectory(sub1)
+        Dim keep = Util1.VibFilePath
+        Util1.VibFilePath = sub1
+        Try
+            TestSupport.FocusMain()
+            M.DownloadEventsToolStripMenuItem.PerformClick()
+            TestSupport.Pump(200)
+            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            Assert.That(ds.Label4.Text, [Is].EqualTo(sub1 & "\"))
+            ds.RadioButton2.Checked = True
+            ds.CheckBox2.Checked = True
+            ds.CheckBox3.Checked = True
+            ds.TextBox1.Text = "site"
+            ds.Button1.PerformClick()
+            TestSupport.Pump(100)
+            For n = 1 To 6
+                Dim v = sub1 & "\site ev" & n & ".vib"
+                Assert.That(File.Exists(v), v)
+                Assert.That(File.ReadAllBytes(v)(2), [Is].EqualTo(n))
+                Assert.That(File.Exists(sub1 & "\ev" & n & ".csv"), "csv " & n)
+            Next
+            Assert.That(Vib9000.My.MyProject.Forms.Multi.Label5.Text, [Is].EqualTo("Completed "))
+            Assert.That(TestSupport.Messages, [Is].Empty)
+        Finally
+            Util1.VibFilePath = keep
+            EndMulti()
+        End Try
+    End Sub
+
+    ' Job 8 with "selected": only the selected rows are downloaded, and each is deselected.
+    <Test>
+    Public Sub DownloadSelectedDeselectsItsRows()
+        Dim g = OpenIndex().DataGridView1
+        For Each r As DataGridViewRow In g.Rows
+            If CStr(r.Cells(13).Value) = "Selected" Then CellEvent(g, "OnCellClick", r.Index)
+        Next
+        CellEvent(g, "OnCellClick", 2)
+        CellEvent(g, "OnCellClick", 4)
+        Dim sub1 = Path.Combine(Dir, "sel")
+        Directory.CreateDirectory(sub1)
+        Dim keep = Util1.VibFilePath
+        Util1.VibFilePath = sub1
+        Try
+            TestSupport.FocusMain()
+            M.DownloadEventsToolStripMenuItem.PerformClick()
+            TestSupport.Pump(200)
+            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            ds.RadioButton1.Checked = True
+            ds.TextBox1.Text = ""
+            ds.CheckBox2.Checked = True
+            ds.CheckBox3.Checked = True
+            ds.Button1.PerformClick()
+            TestSupport.Pump(100)
+            For n = 1 To 6
+                Assert.That(File.Exists(sub1 & "\ev" & n & ".vib"), [Is].EqualTo(n = 3 Or n = 5), "vib " & n)
+                Assert.That(File.Exists(sub1 & "\ev" & n & ".csv"), [Is].EqualTo(n = 3 Or n = 5), "csv " & n)
+            Next
+            Assert.That(g.Rows.Cast(Of DataGridViewRow).Count(Function(r) CStr(r.Cells(13).Value) = "Selected"), [Is].EqualTo(0))
+            Assert.That(Vib9000.My.MyProject.Forms.index.IndexSelect(2), [Is].EqualTo(0))
+        Finally
+            Util1.VibFilePath = keep
+            EndMulti()
+        End Try
+    End Sub
+End Class
