@@ -80,7 +80,7 @@ Public Class EventTests
     Private Shared Function Answer(ByVal name As String) As String
         Dim f = Path.Combine(Dir, name)
         File.Delete(f)
-        TestSupport.AnswerFileDialog(f)
+        TestSupport.FileAnswer = f
         Return f
     End Function
 
@@ -112,7 +112,7 @@ Public Class EventTests
         Dim f = Answer("saved2.vib")
         ev.Button2.PerformClick()
         Assert.That(File.ReadAllBytes(f), [Is].EqualTo(ev.Eventdata))
-        TestSupport.AnswerFileDialog(f)
+        TestSupport.FileAnswer = f
         M.OpenToolStripMenuItem.PerformClick()
         Dim opened = LastEventWindow()
         Assert.That(opened, [Is].Not.SameAs(ev))

@@ -10,7 +10,8 @@ Public Class TestSupport
     ''' <summary>Texts of the message boxes closed by the catcher, newest last.</summary>
     Public Shared Messages As New List(Of String)
     Private Shared WithEvents Catcher As Timer
-    Private Shared FileAnswer As String
+    ''' <summary>Set to a path: the catcher answers the next file dialog with it (Open / Save).</summary>
+    Public Shared FileAnswer As String
 
     <OneTimeSetUp>
     Public Sub StartProgram()
@@ -55,17 +56,10 @@ Public Class TestSupport
                 Dim fld As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Messages.Add(If(fld Is Nothing, f.Text, CStr(fld.GetValue(f))))
                 f.Close()
-            ElseIf f.GetType().Name = "DialogForm" AndAlso FileAnswer IsNot Nothing Then
-                ' Mono's file dialogs: type the name into the file name box and press Open/Save.
-                Dim dlg As FileDialog = Nothing
-                For Each fi In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
-                    If TypeOf fi.GetValue(f) Is FileDialog Then dlg = fi.GetValue(f)
-                Next
-                If dlg Is Nothing Then Continue For
-                Dim fl As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-                CType(GetType(FileDialog).GetField("fileNameComboBox", fl).GetValue(dlg), ComboBox).Text = FileAnswer
+            ElseIf FileAnswer IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
+                f.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = FileAnswer
                 FileAnswer = Nothing
-                CType(GetType(FileDialog).GetField("openSaveButton", fl).GetValue(dlg), Button).PerformClick()
+                f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
             End If
         Next
     End Sub
@@ -81,10 +75,5 @@ Public Class TestSupport
         XSetInputFocus(d, Main.Handle, 2, IntPtr.Zero)
         XCloseDisplay(d)
         Pump(100)
-    End Sub
-
-    ''' <summary>Answers the next Open/Save file dialog the program shows with this full path.</summary>
-    Public Shared Sub AnswerFileDialog(ByVal fullPath As String)
-        FileAnswer = fullPath
     End Sub
 End Class
