@@ -63,4 +63,17 @@ Public Class TestSupport
             End If
         Next
     End Sub
+
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XSetInputFocus Lib "libX11.so.6" (ByVal d As IntPtr, ByVal w As IntPtr, ByVal revert As Integer, ByVal time As IntPtr) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal d As IntPtr) As Integer
+
+    ''' <summary>Gives the main window the input focus, as a user's click would (Xvfb has no
+    ''' window manager), so Form.ActiveForm is the main window.</summary>
+    Public Shared Sub FocusMain()
+        Dim d As IntPtr = XOpenDisplay(IntPtr.Zero)
+        XSetInputFocus(d, Main.Handle, 2, IntPtr.Zero)
+        XCloseDisplay(d)
+        Pump(100)
+    End Sub
 End Class
