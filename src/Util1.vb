@@ -743,7 +743,6 @@ Module Util1 'general purpose routines
         Cursor.Current = Windows.Forms.Cursors.WaitCursor
         Try
             index.Close()
-            index.MdiParent = Vib9000Parent
             logstatus(0)
             index.DataGridView1.Rows.Clear()
             index.DataGridView1.ColumnCount = 10
@@ -969,7 +968,6 @@ Module Util1 'general purpose routines
         Dim osblock As Integer 'blocks in this request
         EvHeadData = New Byte(256) {}
         Dim eventhead As New eventheader
-        eventhead.MdiParent = Vib9000Parent
         eventhead.Show()
         Application.DoEvents()
         Cursor.Current = Windows.Forms.Cursors.WaitCursor
