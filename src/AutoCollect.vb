@@ -3,12 +3,14 @@ Module AutoCollect
     Dim DataBytes() As Byte ' for event data or index data
     Dim FileBytes() As Byte ' for although bytes read from file and written to file
     ''' <summary>
-    ''' The thread object is created once for the module. A .NET Thread can only be started once, so
-    ''' a second call to Collect throws.
+    ''' A .NET Thread can only be started once, so Collect makes a new one for each run.
     ''' </summary>
     Public CollectThread As New System.Threading.Thread(AddressOf CollectDataThread)
     Sub Collect()
-        logconnect.Show()
+        ' The connect form looks for a serial logger afresh, so it is shown only when no link is open
+        ' (as the Logger menus do); an open TCP link is kept.
+        If CommPortNumber = "" Then logconnect.Show()
+        CollectThread = New System.Threading.Thread(AddressOf CollectDataThread)
         CollectThread.IsBackground = True
         CollectThread.Start()
     End Sub
@@ -155,7 +157,7 @@ Module AutoCollect
                 StatData(2) = 0
                 StatData(3) = 0
                 My.Computer.FileSystem.WriteAllBytes(qfolder & "status.ind", Util1.StatData, False)
-                ReDim DataBytes(0 To 64)
+                ReDim DataBytes(0 To 63)
                 For i = 0 To 63
                     DataBytes(i) = 0
                 Next

@@ -138,19 +138,19 @@ Public Class DataVault
 
         Istart = 0
         B = 0
-        k = 1
+        k = 0
         Dim rnum As Integer = 0
         Dim valid As Integer = 1
         Imax = Math.Min(Imax, Iarray.GetUpperBound(0))
-        ' Record B spans bytes 64*B+1 to 64*B+64, so the last record must end inside the file. For
-        ' a 1000-byte file, (1000-65)\64 = 14, and record 14 ends at byte 960.
-        Imax = Math.Min(Imax, (Ifile2.Length - 65) \ 64)
+        ' Record B spans bytes 64*B to 64*B+63, so the last record must end inside the file. For
+        ' a 1000-byte file, (1000-64)\64 = 14, and record 14 ends at byte 959.
+        Imax = Math.Min(Imax, (Ifile2.Length - 64) \ 64)
         For B = 0 To Imax
 
             valid = 0
             If B = 0 Then
 
-                ' Record 0 is never parsed. It only moves k past bytes 1 to 64.
+                ' Record 0 is never parsed. It only moves k past bytes 0 to 63.
                 k = k + 64
 
             Else
