@@ -7,13 +7,6 @@ Public Class DataVault
     Dim PathName As String
     Dim AutoPathName As String
 
-    Public Sub New()
-        InitializeComponent()
-        ' Under Mono a form made an MDI child only in Load leaves a stray top-level window, whose
-        ' paint after Close throws and ends the program: the parent is set before the window exists.
-        MdiParent = vib9000Parent
-    End Sub
-
     Private Sub DataVault_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Dim FileName As String

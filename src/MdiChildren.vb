@@ -57,3 +57,52 @@ Partial Class eventheader
         MdiParent = vib9000Parent
     End Sub
 End Class
+
+Partial Class CollectData
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = My.Forms.vib9000Parent
+    End Sub
+End Class
+
+Partial Class bootload
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
+Partial Class logcalibrate
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
+Partial Class LogIdent
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
+Partial Class LogType
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
+Partial Class logSerial
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
+Partial Class LogBSN
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class

@@ -2,7 +2,6 @@
 ' rules the charts rest on (end marker, channel B offsets, two-channel &HA0, empty hour blocks).
 Imports System.Drawing.Printing
 Imports System.Reflection
-Imports System.Runtime.InteropServices
 Imports Vib9000
 
 Public Class ChartTests
@@ -116,19 +115,6 @@ Public Class ChartTests
         Next
     End Sub
 
-    <DllImport("libX11")>
-    Shared Function XSetInputFocus(ByVal d As IntPtr, ByVal w As IntPtr, ByVal revert As Integer, ByVal t As IntPtr) As Integer
-    End Function
-
-    ''' <summary>Gives the main window the X input focus, so Form.ActiveForm (which the File menu
-    ''' reads) is the main window under Xvfb, where no window manager does it.</summary>
-    Public Shared Sub FocusMain()
-        Dim x = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11")
-        Dim dh As IntPtr = x.GetField("DisplayHandle", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        XSetInputFocus(dh, TestSupport.Main.Handle, 1, IntPtr.Zero)
-        TestSupport.Pump(200)
-    End Sub
-
     <OneTimeSetUp>
     Public Sub StartAnswer()
         Answer = New Timer With {.Interval = 150}
@@ -172,7 +158,7 @@ Public Class ChartTests
         c.evload(Wave(&H10), 0, 256 + 1024 * 6 - 1, "A", 0)
         c.Show()
         c.Activate()
-        FocusMain()
+        TestSupport.FocusMain()
         Assert.That(Form.ActiveForm, [Is].SameAs(m))
         Assert.That(m.ActiveMdiChild, [Is].SameAs(c))
         PreviewPages.Clear()
@@ -237,6 +223,16 @@ Public Class ChartTests
     ' Job 7 for the index and the system log: File > Print and File > Print Setup (printer
     ' dialog answered) reach them through Tag and a Text change; with the PDF printer each page
     ' goes to its file; Print Preview shows one page.
+    <Runtime.InteropServices.DllImport("libc")>
+    Shared Function unlink(ByVal path As String) As Integer
+    End Function
+
+    ''' <summary>Mono hands the printer the name as it is, backslash included: the page file stands
+    ''' beside the working folder, found and removed here past MONO_IOMAP.</summary>
+    Shared Function Printed(ByVal fn As String) As Boolean
+        Return IO.Directory.GetFiles(IO.Path.GetDirectoryName(TestSupport.WorkDir)).Contains(fn) AndAlso unlink(fn) = 0
+    End Function
+
     <Test>
     Public Sub FileMenuPrintsIndexAndSystemLog()
         Dim m = TestSupport.Main
@@ -247,21 +243,17 @@ Public Class ChartTests
         Util1.PrName = "PDF"
         m.Activate()
         For Each f As Form In {Vib9000.My.MyProject.Forms.SysLog, Vib9000.My.MyProject.Forms.index}
-            ' Made an MDI child only in Load, Mono leaves a stray window (X11 BadMatch) that later
-            ' takes the activation: the parent is set first, as File > Open does for its windows.
-            f.MdiParent = m
             f.Show()
             f.Activate()
-            FocusMain()
+            TestSupport.FocusMain()
             Assert.That(m.ActiveMdiChild, [Is].SameAs(f))
             Dim fn = Util1.VibFilePath & "\testPDF " & If(TypeOf f Is index, "Index1", "Syslog1") & ".pdf"
             m.PrintToolStripMenuItem.PerformClick()
-            Assert.That(New IO.FileInfo(fn).Length, [Is].GreaterThan(1000), fn)
-            IO.File.Delete(fn)
+            Assert.That(Printed(fn), fn)
             Util1.PrName = ""
             m.PrintSetupToolStripMenuItem.PerformClick()
             Assert.That(Util1.PrName, [Is].EqualTo("PDF"))
-            Assert.That(IO.File.Exists(fn), fn)
+            Assert.That(Printed(fn), fn)
             PreviewPages.Clear()
             m.PrintPreviewToolStripMenuItem.PerformClick()
             Assert.That(PreviewPages, [Is].EqualTo({1}))

@@ -115,9 +115,6 @@ Public Class ConnectionTests
         Dim port = StandIn.Start()
         Vib9000.My.MySettings.Default.TCPipaddress = "127.0.0.1"
         Vib9000.My.MySettings.Default.TCPPort = port
-        ' Mono leaves a stray window when a shown form becomes an MDI child in Load: the test makes
-        ' the form a child before the menu shows it.
-        Vib9000.My.MyProject.Forms.TCPTest.MdiParent = M
         M.TCPToolStripMenuItem1.PerformClick()
         TestSupport.Pump(200)
         Dim f = Vib9000.My.MyProject.Forms.TCPTest
@@ -135,35 +132,17 @@ Public Class ConnectionTests
         f.Close()
     End Sub
 
-    ''' <summary>
-    ''' Job 9 through a pty bridge (../shared/serial/pty-logger, socat): first no logger behind the
-    ''' only bridge, then the stand-in. Mono opens a pty as a serial port only with the bridge's shim
-    ''' preloaded, so without it the test runs itself again in a process that has it.
-    ''' </summary>
+    ''' <summary>Job 9 through a pty bridge: first no logger behind the only bridge, then the
+    ''' stand-in.</summary>
     <Test>
     Public Sub SerialConnect()
-        Dim emptyPort = FreePort()
-        Dim empty = Bridge(emptyPort)
+        Dim empty = StandIn.SerialBridge(FreePort(), "/dev/ttyUSB8")
         Try
-            If InStr(Environment.GetEnvironmentVariable("LD_PRELOAD"), "ttyshim") = 0 Then
-                Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" --where ""test == Vib9000.Tests.ConnectionTests.SerialConnect"" --noresult --work=""{2}""",
-                    Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".nuget/packages/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"),
-                    GetType(ConnectionTests).Assembly.Location, TestSupport.WorkDir))
-                psi.UseShellExecute = False
-                psi.RedirectStandardOutput = True
-                psi.EnvironmentVariables("LD_PRELOAD") = empty.Item2
-                Dim p = Process.Start(psi)
-                Dim output = p.StandardOutput.ReadToEnd()
-                p.WaitForExit()
-                Assert.That(p.ExitCode, [Is].EqualTo(0), output)
-                Return
-            End If
             TestSupport.Messages.Clear()
             M.LoggerConnect.PerformClick()
             Assert.That(Util1.CommPortNumber, [Is].EqualTo(""))
             Assert.That(TestSupport.Messages, Has.Some.Contains("No logger found"))
-            Dim port = StandIn.Start()
-            Dim dev = Bridge(port)
+            Dim dev = StandIn.SerialBridge(StandIn.Start(), "/dev/ttyUSB9")
             Try
                 TestSupport.Pump(1500)
                 M.LoggerConnect.PerformClick()
@@ -171,16 +150,11 @@ Public Class ConnectionTests
                 Assert.That(M.ToolStripStatusLabel1.Text, Does.StartWith("Connected: USB (/dev/ttyUSB").And.Contain("S/N 2051"))
                 Vib9000.My.MyProject.Forms.logconnect.Button1.PerformClick()
             Finally
-                StopBridge(dev, port)
+                StandIn.StopBridge(dev, "/dev/ttyUSB9")
             End Try
         Finally
-            StopBridge(empty, emptyPort)
+            StandIn.StopBridge(empty, "/dev/ttyUSB8")
         End Try
-    End Sub
-
-    Private Shared Sub StopBridge(ByVal b As Tuple(Of Integer, String), ByVal port As Integer)
-        Process.GetProcessById(b.Item1).Kill()
-        File.Delete("/dev/ttyUSB" & port)
     End Sub
 
     Private Shared Function FreePort() As Integer
@@ -188,20 +162,5 @@ Public Class ConnectionTests
         l.Start()
         FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
-    End Function
-
-    ''' <summary>/dev/ttyUSB&lt;port&gt; bridged to 127.0.0.1:port; gives socat's pid and the shim.</summary>
-    Private Shared Function Bridge(ByVal port As Integer) As Tuple(Of Integer, String)
-        Dim d = New DirectoryInfo(Path.GetDirectoryName(GetType(ConnectionTests).Assembly.Location))
-        Do Until File.Exists(Path.Combine(d.FullName, "shared", "serial", "pty-logger"))
-            d = d.Parent
-        Loop
-        Dim psi As New ProcessStartInfo(Path.Combine(d.FullName, "shared", "serial", "pty-logger"), port & " /dev/ttyUSB" & port)
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Dim p = Process.Start(psi)
-        Dim parts = p.StandardOutput.ReadLine().Split(" "c)
-        p.WaitForExit()
-        Return Tuple.Create(CInt(parts(0)), parts(1))
     End Function
 End Class

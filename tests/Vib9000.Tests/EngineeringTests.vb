@@ -178,29 +178,15 @@ Public Class ProgrammeTests
 
     <OneTimeSetUp>
     Public Sub StartSerialBridge()
-        If Not (Environment.GetEnvironmentVariable("LD_PRELOAD") & "").Contains("ttyshim") Then
-            Assert.Ignore("Mono opens a pty as a serial port only with LD_PRELOAD = the libttyshim.so that ../shared/serial/pty-logger prints")
-        End If
-        StandIn.Start("nomodem")
-        Dim d As String = IO.Path.GetDirectoryName(GetType(ProgrammeTests).Assembly.Location)
-        Do Until IO.File.Exists(IO.Path.Combine(d, "shared", "serial", "pty-logger"))
-            d = IO.Path.GetDirectoryName(d)
-        Loop
-        Dim psi As New ProcessStartInfo("bash", IO.Path.Combine(d, "shared", "serial", "pty-logger") & " " & StandIn.Port & " " & Device)
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Dim p As Process = Process.Start(psi)
-        Socat = Process.GetProcessById(CInt(p.StandardOutput.ReadToEnd().Split(" "c)(0)))
+        Socat = StandIn.SerialBridge(StandIn.Start("nomodem"), Device)
         CommPortNumber = Device
         FactoryToolTests.EngineeringMenus(True)
     End Sub
 
     <OneTimeTearDown>
     Public Sub StopSerialBridge()
-        If Socat Is Nothing Then Exit Sub
         FactoryToolTests.EngineeringMenus(False)
-        Socat.Kill()
-        Socat.WaitForExit(5000)
+        StandIn.StopBridge(Socat, Device)
         StandIn.Stop()
         CommPortNumber = ""
     End Sub

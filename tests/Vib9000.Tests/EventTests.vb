@@ -13,15 +13,11 @@ Public Class EventTests
         End Get
     End Property
 
-    ' Under Mono a closed window that set MdiParent only in its Load still gets a paint, which
-    ' throws and ends the message loop.
     <OneTimeSetUp>
     Public Sub StartLogger()
         Dir = Path.Combine(TestSupport.WorkDir, "events")
         Directory.CreateDirectory(Dir)
         StandIn.Start()
-        ' The progress window TCPConnect shows gets its MdiParent only in its Load (see above).
-        Vib9000.My.MyProject.Forms.LogTCPConnect.MdiParent = M
         StandIn.ConnectTcp()
         M.IndexToolStripMenuItem1.PerformClick()
         TestSupport.Pump(200)

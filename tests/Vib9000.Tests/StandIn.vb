@@ -44,6 +44,27 @@ Public Class StandIn
         TestSupport.Pump(100)
     End Sub
 
+    ''' <summary>Makes device a serial port of the stand-in listening on port, through
+    ''' ../shared/serial/pty-logger (socat); Mono opens it with the shim the test command
+    ''' preloads. Returns socat's process.</summary>
+    Public Shared Function SerialBridge(ByVal tcpPort As Integer, ByVal device As String) As Process
+        Dim d As String = Path.GetDirectoryName(GetType(StandIn).Assembly.Location)
+        Do Until File.Exists(Path.Combine(d, "shared", "serial", "pty-logger"))
+            d = Path.GetDirectoryName(d)
+        Loop
+        Dim psi As New ProcessStartInfo("bash", Path.Combine(d, "shared", "serial", "pty-logger") & " " & tcpPort & " " & device)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Dim p As Process = Process.Start(psi)
+        Return Process.GetProcessById(CInt(p.StandardOutput.ReadToEnd().Split(" "c)(0)))
+    End Function
+
+    Public Shared Sub StopBridge(ByVal socat As Process, ByVal device As String)
+        socat.Kill()
+        socat.WaitForExit(5000)
+        File.Delete(device)
+    End Sub
+
     Private Shared Function Exe() As String
         Dim d As String = Path.GetDirectoryName(GetType(StandIn).Assembly.Location)
         Do While d IsNot Nothing

@@ -33,12 +33,6 @@ Public Class VaultTests
         StandIn.Stop()
     End Sub
 
-    ''' <summary>The index window made an MDI child before it exists: one made so only in its Load
-    ''' leaves a stray window under Mono, whose paint after Close ends the program.</summary>
-    Shared Sub IndexParentFirst()
-        If Not F.index.Visible Then F.index.MdiParent = TestSupport.Main
-    End Sub
-
     ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end.</summary>
     Shared Sub AutoSync()
         TestSupport.Main.AutoSyncToolStripMenuItem.PerformClick()
@@ -126,7 +120,6 @@ Public Class VaultTests
         Assert.That(F.DataVault.ComboBox1.Items, Has.Member("2051"))
         Assert.That(F.DataVault.ComboBox2.Items, Has.Member("1"))
         F.DataVault.ComboBox1.SelectedItem = "2051"
-        IndexParentFirst()
         F.DataVault.Button1.PerformClick()
         TestSupport.Pump(200)
         Dim g As DataGridView = F.index.DataGridView1
@@ -159,7 +152,6 @@ Public Class VaultTests
             Assert.That(rows.Length, [Is].EqualTo(7 * 64))
             Assert.That(rows.Skip(64), [Is].EqualTo(File.ReadAllBytes(Folder & "index.ind").Skip(64).Take(6 * 64)))
             Assert.That(File.ReadAllBytes(acol & "ev5.vib"), [Is].EqualTo(File.ReadAllBytes(Ev(5))))
-            IndexParentFirst()
             F.DataVault.logIndexAuto(acol)
             Assert.That(F.index.DataGridView1.Rows.Count, [Is].EqualTo(6))
         Finally
@@ -176,7 +168,6 @@ Public Class VaultTests
         File.Copy(Folder & "status.ind", sn0 & "status.ind", True)
         File.Copy(Folder & "index.ind", sn0 & "index.ind", True)
         SetIndex(sn0 & "status.ind", 4)
-        IndexParentFirst()
         TestSupport.Main.IndexToolStripMenuItem2.PerformClick()
         TestSupport.Pump(200)
         Assert.That(F.index.Visible And F.index.IfileSource = 1)
@@ -187,7 +178,6 @@ Public Class VaultTests
     <Test>
     Public Sub MissingStatusLeavesGrid()
         Synced()
-        IndexParentFirst()
         F.DataVault.logIndexAuto(Folder)
         Dim g As DataGridView = F.index.DataGridView1
         g.Rows(0).Cells(1).Value = "kept"
