@@ -25,6 +25,7 @@ Partial Class logRunData
         Me.RadioButton1 = New System.Windows.Forms.RadioButton()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.LabelEvtype = New System.Windows.Forms.Label()
+        Me.Label3 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label37 = New System.Windows.Forms.Label()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
@@ -69,13 +70,22 @@ Partial Class logRunData
         Me.LabelEvtype.TabIndex = 2
         Me.LabelEvtype.Text = ""
         '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Location = New System.Drawing.Point(230, 14)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(0, 13)
+        Me.Label3.TabIndex = 3
+        Me.Label3.Text = ""
+        '
         'Label2
         '
         Me.Label2.AutoSize = True
         Me.Label2.Location = New System.Drawing.Point(330, 14)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(0, 13)
-        Me.Label2.TabIndex = 3
+        Me.Label2.TabIndex = 4
         Me.Label2.Text = "Battery:"
         '
         'Label37
@@ -84,7 +94,7 @@ Partial Class logRunData
         Me.Label37.Location = New System.Drawing.Point(385, 14)
         Me.Label37.Name = "Label37"
         Me.Label37.Size = New System.Drawing.Size(0, 13)
-        Me.Label37.TabIndex = 4
+        Me.Label37.TabIndex = 5
         Me.Label37.Text = ""
         '
         'ProgressBar1
@@ -95,7 +105,7 @@ Partial Class logRunData
         Me.ProgressBar1.Location = New System.Drawing.Point(470, 10)
         Me.ProgressBar1.Name = "ProgressBar1"
         Me.ProgressBar1.Size = New System.Drawing.Size(132, 18)
-        Me.ProgressBar1.TabIndex = 5
+        Me.ProgressBar1.TabIndex = 6
         '
         'Label35
         '
@@ -103,7 +113,7 @@ Partial Class logRunData
         Me.Label35.Location = New System.Drawing.Point(12, 42)
         Me.Label35.Name = "Label35"
         Me.Label35.Size = New System.Drawing.Size(0, 13)
-        Me.Label35.TabIndex = 6
+        Me.Label35.TabIndex = 7
         Me.Label35.Text = ""
         '
         'DataGridView1
@@ -118,7 +128,7 @@ Partial Class logRunData
         Me.DataGridView1.Location = New System.Drawing.Point(12, 60)
         Me.DataGridView1.Name = "DataGridView1"
         Me.DataGridView1.Size = New System.Drawing.Size(290, 92)
-        Me.DataGridView1.TabIndex = 7
+        Me.DataGridView1.TabIndex = 8
         '
         'PictureBox1
         '
@@ -127,7 +137,7 @@ Partial Class logRunData
         Me.PictureBox1.Location = New System.Drawing.Point(312, 60)
         Me.PictureBox1.Name = "PictureBox1"
         Me.PictureBox1.Size = New System.Drawing.Size(290, 92)
-        Me.PictureBox1.TabIndex = 8
+        Me.PictureBox1.TabIndex = 9
         '
         'Label36
         '
@@ -135,7 +145,7 @@ Partial Class logRunData
         Me.Label36.Location = New System.Drawing.Point(12, 158)
         Me.Label36.Name = "Label36"
         Me.Label36.Size = New System.Drawing.Size(0, 13)
-        Me.Label36.TabIndex = 9
+        Me.Label36.TabIndex = 10
         Me.Label36.Text = ""
         '
         'Label39
@@ -144,7 +154,7 @@ Partial Class logRunData
         Me.Label39.Location = New System.Drawing.Point(12, 188)
         Me.Label39.Name = "Label39"
         Me.Label39.Size = New System.Drawing.Size(0, 13)
-        Me.Label39.TabIndex = 10
+        Me.Label39.TabIndex = 11
         Me.Label39.Text = ""
         '
         'DataGridView2
@@ -159,7 +169,7 @@ Partial Class logRunData
         Me.DataGridView2.Location = New System.Drawing.Point(12, 206)
         Me.DataGridView2.Name = "DataGridView2"
         Me.DataGridView2.Size = New System.Drawing.Size(290, 92)
-        Me.DataGridView2.TabIndex = 11
+        Me.DataGridView2.TabIndex = 12
         '
         'PictureBox2
         '
@@ -168,7 +178,7 @@ Partial Class logRunData
         Me.PictureBox2.Location = New System.Drawing.Point(312, 206)
         Me.PictureBox2.Name = "PictureBox2"
         Me.PictureBox2.Size = New System.Drawing.Size(290, 92)
-        Me.PictureBox2.TabIndex = 12
+        Me.PictureBox2.TabIndex = 13
         '
         'Label40
         '
@@ -176,7 +186,7 @@ Partial Class logRunData
         Me.Label40.Location = New System.Drawing.Point(12, 304)
         Me.Label40.Name = "Label40"
         Me.Label40.Size = New System.Drawing.Size(0, 13)
-        Me.Label40.TabIndex = 13
+        Me.Label40.TabIndex = 14
         Me.Label40.Text = ""
         '
         'logRunData
@@ -195,6 +205,7 @@ Partial Class logRunData
         Me.Controls.Add(Me.ProgressBar1)
         Me.Controls.Add(Me.Label37)
         Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.LabelEvtype)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.RadioButton1)
@@ -211,6 +222,7 @@ Partial Class logRunData
     Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents LabelEvtype As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label37 As System.Windows.Forms.Label
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar

@@ -1,8 +1,9 @@
 ' Live display of the running record (C3) that logrunning reads each second. Record bytes:
 ' 5 state (&H40 running), 6 event type, 8-9 battery, 10-11 / 12-13 trigger levels A / B,
-' 14 interval, 19 units (A low nibble, B high nibble), 20-25 / 26-31 present level of each axis A / B,
+' 14 interval, 15-17 logger time (h, m, s), 19 units (A low nibble, B high nibble), 20-25 / 26-31 present level of each axis A / B,
 ' 32-37 / 38-43 maxima A / B, 64-75 / 96-107 peak and frequency word of each axis A / B,
-' 112-175 / 176-239 the last 32 interval peaks A / B (oldest first). Words are low byte first.
+' 112-171 / 176-235 the last 10 interval peaks A / B (oldest first), each L,V,T.
+' Words are low byte first.
 Public Class logRunData
     Dim axisname() As String = {"Longitudinal", "Vertical", "Transverse"}
 
@@ -53,6 +54,7 @@ Public Class logRunData
     End Sub
 
     Public Sub DataGridDisplayA(ByVal rdata, ByVal roff)
+        Label3.Text = Etime(rdata(15), rdata(16), rdata(17))
         GridShow(DataGridView1, rdata, roff, rdata(19) And b0123)
     End Sub
 
@@ -85,7 +87,7 @@ Public Class logRunData
         pb.Image = bm
     End Sub
 
-    ''' <summary>The last 32 interval peaks as bars, scaled to the largest.</summary>
+    ''' <summary>The last 10 interval peaks of each axis as bars, scaled to the largest.</summary>
     Public Sub ContBarsDisplayAB(ByVal rdata, ByVal roff, ByVal runits)
         Dim pb As PictureBox = PictureBox1
         If roff <> 112 Then pb = PictureBox2
@@ -93,14 +95,17 @@ Public Class logRunData
         Dim g As Graphics = Graphics.FromImage(bm)
         Dim top As Integer = 1
         Dim bh As Integer
+        Dim axisbrush() As Brush = {Brushes.SteelBlue, Brushes.SeaGreen, Brushes.IndianRed}
         Dim f As New Font(graphFontType, 8)
         g.Clear(Color.White)
-        For i = 0 To 31
+        For i = 0 To 29
             top = Math.Max(top, rword(rdata, roff + 2 * i))
         Next
-        For i = 0 To 31
-            bh = rword(rdata, roff + 2 * i) / top * (pb.Height - 16)
-            g.FillRectangle(Brushes.SteelBlue, 2 + i * 9, pb.Height - 2 - bh, 7, bh)
+        For k = 0 To 9
+            For i = 0 To 2
+                bh = rword(rdata, roff + 6 * k + 2 * i) / top * (pb.Height - 16)
+                g.FillRectangle(axisbrush(i), 4 + k * 28 + i * 8, pb.Height - 2 - bh, 7, bh)
+            Next
         Next
         g.DrawString(EUnits(Eformat(evalue(Int(top / 256), top Mod 256, runits)), runits), f, Brushes.Black, 2, 1)
         g.Dispose()
