@@ -1,6 +1,12 @@
 ' Reads raw flash with the F4 command (commblock) and shows it in hex, 16 bytes a line.
 Public Class FlashRead
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub FlashRead_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
     End Sub

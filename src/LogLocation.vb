@@ -2,6 +2,12 @@
 ' "CL" 21 flag name(16) cs (flag 0 = read, 1 = set). Reply "CL" name(16) cs.
 Public Class LogLocation
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub LogLocation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
         LocationCommand(0)

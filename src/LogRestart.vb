@@ -1,6 +1,12 @@
 ' Restart the logger: "CR" 4 0 cs. Reply "CR" result cs (result 0 = restarting).
 Public Class LogRestart
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub LogRestart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
     End Sub

@@ -2,6 +2,12 @@
 ' "CM" 53 flag ph1(16) ph2(16) ph3(16) cs (flag 0 = read, 1 = set). Reply "CM" ph1 ph2 ph3 cs.
 Public Class ModemSet
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub ModemSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
         ModemCommand(0)

@@ -3,6 +3,12 @@
 ' 10-11 events, 12-13 battery.
 Public Class StatusBrief
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub StatusBrief_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
         Dim volt As String

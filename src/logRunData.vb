@@ -5,6 +5,12 @@
 ' 112-171 / 176-235 the last 10 interval peaks A / B (oldest first), each L,V,T.
 ' Words are low byte first.
 Public Class logRunData
+
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
     Dim axisname() As String = {"Longitudinal", "Vertical", "Transverse"}
 
     Private Sub logRunData_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

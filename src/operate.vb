@@ -2,6 +2,12 @@
 ' Reply "CO" state cs (state 1 = logging, 0 = standby).
 Public Class operate
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub operate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
         OperateCommand(0)

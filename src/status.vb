@@ -3,6 +3,12 @@
 ' (lo, mo, ho, chip), 16-17 calibration due (month, year), 18-19 first event, 32-47 identity.
 Public Class status
 
+    Public Sub New()
+        InitializeComponent()
+        ' Made a child of the main window as it is created (Mono closes such windows cleanly).
+        MdiParent = vib9000Parent
+    End Sub
+
     Private Sub status_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
         Dim ident As String = ""

@@ -338,6 +338,55 @@ Module Logger
             Case ":"
                 Return BootRecord(q)
 
+                ' ---- operate, LogLocation, ModemSet, LogRestart (logger windows, issue 4) ----
+                ' CO 5 action sum         -> 4: "CO" state (1 logging, 0 standby) sum. action 1 starts
+                '                            logging (log code 21), 2 stops it: the session's event is
+                '                            recorded (with the location set now) and log code 22,
+                '                            reason 2 "Remote off" written; 0 only reads.
+                ' CL 21 flag name(16) sum -> 19: "CL" name(16) sum; flag 1 sets the location that new
+                '                            events get in header bytes 64-79 (index row 49-64).
+                ' CM 53 flag ph1 ph2 ph3 sum (16 chars each) -> 51: "CM" ph1 ph2 ph3 sum; flag 1 sets
+                '                            the alarm numbers. No modem ("nomodem"): 4: "CM" 255 sum.
+                ' CR 4 sum                -> 4: "CR" 0 sum; the logger restarts: log records &H80
+                '                            (identity) and 19 (switch on), then 21 if it was logging.
+            Case "CO"
+                If q(3) = 1 AndAlso Not Logging Then
+                    Logging = True
+                    LoggingSince = DateTime.Now
+                    AddSysLog(21, 0)
+                ElseIf q(3) = 2 AndAlso Logging Then
+                    Logging = False
+                    RecordWaveform(&H15, ClockNow(), Location, (Options And &H40) <> 0, 1024)
+                    AddSysLog(22, 2)
+                End If
+                Dim r As List(Of Byte) = Head("CO")
+                r.Add(If(Logging, 1, 0))
+                Return Reply(r)
+            Case "CL"
+                If q.Length <> 21 Then Return Nothing
+                If q(3) = 1 Then Location = New String(q.Skip(4).Take(16).Select(Function(b) ChrW(b)).ToArray())
+                Dim r As List(Of Byte) = Head("CL")
+                r.AddRange(Head(Location))
+                Return Reply(r)
+            Case "CM"
+                If q.Length <> 53 Then Return Nothing
+                If Not ModemFitted Then Return Reply(New List(Of Byte) From {67, 77, 255})
+                Dim r As List(Of Byte) = Head("CM")
+                For p As Integer = 0 To 2
+                    If q(3) = 1 Then ModemPhones(p) = New String(q.Skip(4 + 16 * p).Take(16).Select(Function(b) ChrW(b)).ToArray())
+                    r.AddRange(Head(Left(ModemPhones(p) & Space(16), 16)))
+                Next
+                Return Reply(r)
+            Case "CR"
+                AddSysLog(&H80, 0)
+                AddSysLog(19, 0)
+                If Logging Then
+                    LoggingSince = DateTime.Now
+                    AddSysLog(21, 0)
+                End If
+                Return Reply(New List(Of Byte) From {67, 82, 0})
+                ' ---- end of the logger windows' block ----
+
         End Select
         Return Nothing
     End Function

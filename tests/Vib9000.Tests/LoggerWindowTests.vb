@@ -184,9 +184,9 @@ Public Class LoggerWindowTests
         Assert.That(msgs.Last(), [Is].EqualTo(" Switch on"))
         Dim vsl = Path.Combine(TestSupport.WorkDir, "log.vsl")
         Dim csv = Path.Combine(TestSupport.WorkDir, "log.csv")
-        TestSupport.AnswerFileDialog(vsl)
+        TestSupport.FileAnswer = vsl
         F.SysLog.Button1.PerformClick()
-        TestSupport.AnswerFileDialog(csv)
+        TestSupport.FileAnswer = csv
         F.SysLog.Button2.PerformClick()
         Assert.That(New FileInfo(vsl).Length, [Is].EqualTo(16 * msgs.Count + 1))
         Assert.That(File.ReadAllText(csv), Does.Contain(",Logging end - Remote off"))
@@ -204,10 +204,10 @@ Public Class LoggerWindowTests
         F.systemlog.Button1.PerformClick()
         Dim before = Enumerable.Range(1, 5).Select(Function(c) Column(F.SysLog.DataGridView1, c)).ToList()
         Dim vsl = Path.Combine(TestSupport.WorkDir, "view.vsl")
-        TestSupport.AnswerFileDialog(vsl)
+        TestSupport.FileAnswer = vsl
         F.SysLog.Button1.PerformClick()
         Shut(F.SysLog)
-        TestSupport.AnswerFileDialog(vsl)
+        TestSupport.FileAnswer = vsl
         Open(m.ToolStripMenuItem4)
         Dim after = Enumerable.Range(1, 5).Select(Function(c) Column(F.SysLog.DataGridView1, c)).ToList()
         Assert.That(after, [Is].EqualTo(before))
