@@ -167,6 +167,16 @@ Public Class LoggerWindowTests
     End Sub
 
     <Test>
+    Public Sub SetModemWithoutModemReportsTheShortReply()
+        ' A logger without a modem answers CM with 4 bytes instead of 51 (TCPComms waits out its tries).
+        StandIn.Start("nomodem")
+        StandIn.ConnectTcp()
+        Open(m.ToolStripMenuItem1)
+        Assert.That(TestSupport.Messages, Has.Member("Unable to read modem settings"))
+        Assert.That(F.ModemSet.TextBox1.Text, [Is].Empty)
+    End Sub
+
+    <Test>
     Public Sub SystemLogListsStartStopRestartSavesExportsAndClears()
         Operate(2)
         Operate(1)
@@ -189,7 +199,7 @@ Public Class LoggerWindowTests
         TestSupport.FileAnswer = csv
         F.SysLog.Button2.PerformClick()
         Assert.That(New FileInfo(vsl).Length, [Is].EqualTo(16 * msgs.Count + 1))
-        Assert.That(File.ReadAllText(csv), Does.Contain(",Logging end - Remote off"))
+        Assert.That(File.ReadAllText(csv), Does.Contain(", Logging end - Remote off"))
         ' Clear leaves only the logger's own "System log cleared" record.
         Shut(F.SysLog)
         F.systemlog.Button3.PerformClick()
