@@ -37,6 +37,13 @@ Partial Class TCPTest
     End Sub
 End Class
 
+Partial Class DataVault
+    Public Sub New()
+        InitializeComponent()
+        MdiParent = vib9000Parent
+    End Sub
+End Class
+
 Partial Class index
     Public Sub New()
         InitializeComponent()

@@ -208,7 +208,7 @@ Public Class LoggerWindowTests
         Assert.That(Column(F.SysLog.DataGridView1, 5), [Is].EqualTo({" System log cleared"}))
     End Sub
 
-    <Test, Explicit("Passes in its class; in the full suite its Open dialog went unanswered and the run hung (to investigate)")>
+    <Test>
     Public Sub ViewSystemLogFileShowsTheSavedGrid()
         Open(m.SystemLogToolStripMenuItem)
         F.systemlog.Button1.PerformClick()
