@@ -3,10 +3,12 @@
 ' (flash image, clock, settings) and computes every reply from it. The program reaches it over TCP
 ' (Logger > Remote Connect) or as a serial port through a pty bridge (socat, see README).
 '
-'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem]
+'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows]
 '     PORT      TCP port on 127.0.0.1 (default 4660); several connections at once
 '     noevents  start with an empty memory (no events, index pointers 0)
 '     nomodem   no modem battery: FE v answers 11 bytes instead of 15
+'     badrows   index rows 7-10 after the six events, copies of event 6's row: 7 with a wrong sum
+'               (byte 6), 8 erased (bytes 9-10 = 255), 9 of zero size (byte 7 = 0), 10 intact
 '
 ' Framing: requests are Outbyte(1..n) of the program, the last byte = sum of the others mod 256
 ' (none for "i"). A request with a wrong sum, or unknown, gets no reply. Replies end with the same
@@ -155,6 +157,7 @@ Module Logger
             AddSysLog(&H80, 0)
             AddSysLog(19, 0)
             If makeEvents Then RecordStartEvents()
+            If makeEvents And args.Contains("badrows") Then AddBadRows()
             AddSysLog(21, 0)
         End SyncLock
         Dim listener As New TcpListener(IPAddress.Loopback, port)
@@ -853,6 +856,17 @@ Module Logger
         RecordHourly(&H21, d.AddDays(3).AddHours(10 + 1 / 3.0), d.AddDays(3).AddHours(12 + 1 / 6.0), "Quarry Face", False)  ' 4: contour A
         RecordHourly(&HA3, d.AddDays(4).AddHours(10 + 1 / 3.0), d.AddDays(4).AddHours(12 + 1 / 6.0), "Bridge Pier", True)   ' 5: contour A and B, GPS
         RecordHourly(&H41, d.AddDays(5).AddHours(10 + 1 / 3.0), d.AddDays(5).AddHours(12 + 1 / 6.0), "Rail Cutting", False) ' 6: VDV
+    End Sub
+
+    ' "badrows" (index row rules of logindex): rows 7-10 as the header comment lists them.
+    Sub AddBadRows()
+        For n As Integer = 7 To 10
+            Array.Copy(Flash, 6 * 64, Flash, n * 64, 64)
+        Next
+        Flash(7 * 64 + 5) = CByte((Flash(7 * 64 + 5) + 1) Mod 256)
+        Flash(8 * 64 + 8) = 255 : Flash(8 * 64 + 9) = 255
+        Flash(9 * 64 + 6) = 0
+        LastEvent = 10
     End Sub
 #End Region
 End Module

@@ -270,4 +270,160 @@ Public Class EventTests
             EndMulti()
         End Try
     End Sub
+
+    Private Shared Function Charts() As List(Of Form)
+        Return M.MdiChildren.Where(Function(f) TypeOf f Is FreqChart OrElse TypeOf f Is PeakChart OrElse TypeOf f Is HourChart).ToList()
+    End Function
+
+    ' Job 6: Button4 opens the charts Multi prints for the event's type (Frequency: waveforms, one a
+    ' channel; Peak Max.: contour A, A and B, continuous B; Hour Data: VDV), Button6 the peak chart
+    ' of a VDV event with contour (&HE0); each holds the event's signal.
+    <Test>
+    Public Sub Button4OpensTheChartsOfTheType()
+        Dim cases = {(1, "Frequency", "Frequency Channel A"), (2, "Frequency", "Frequency Channel A|Frequency Channel B"),
+            (3, "Peak Max.", "Peak Max. Channel B"), (4, "Peak Max.", "Peak Max. Channel A"),
+            (5, "Peak Max.", "Peak Max. Channel A|Peak Max. Channel B"), (6, "Hour Data", "Hour Data"), (0, "Hour Data", "Peak Max. Channel A")}
+        For Each c In cases
+            Charts().ForEach(Sub(f) f.Close())
+            Dim ev = If(c.Item1 > 0, Download(c.Item1), ChartTests.OpenEvent(ChartTests.Hours(&HE0, 6, 120)))
+            Assert.That(ev.Button4.Text, [Is].EqualTo(c.Item2))
+            Assert.That(ev.Button6.Visible, [Is].EqualTo(c.Item1 = 0))
+            If c.Item1 > 0 Then ev.Button4.PerformClick() Else ev.Button6.PerformClick()
+            TestSupport.Pump(100)
+            Dim shown = Charts()
+            Assert.That(String.Join("|", shown.Select(Function(f) f.Text.Substring(f.Text.LastIndexOf(Left(c.Item3, 4)))).OrderBy(Function(t) t)), [Is].EqualTo(c.Item3), "event " & c.Item1)
+            For Each f In shown
+                Dim pg = CType(f.GetType().GetField("Page", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ChartPage)
+                Assert.That(pg.Strips.Count, [Is].EqualTo(3))
+                Assert.That(pg.Strips.All(Function(st) st(0).Y.Count > 0 AndAlso st(0).Y.Max() > 0), f.Text)
+            Next
+        Next
+        Charts().ForEach(Sub(f) f.Close())
+    End Sub
+
+    ' Newest job number of the CUPS printer PDF.
+    Private Shared Function LastJob() As Integer
+        Dim p = Process.Start(New ProcessStartInfo("lpstat", "-W all -o PDF") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim ms = Text.RegularExpressions.Regex.Matches(p.StandardOutput.ReadToEnd(), "^PDF-(\d+)", Text.RegularExpressions.RegexOptions.Multiline)
+        p.WaitForExit()
+        Return ms.Cast(Of Text.RegularExpressions.Match).Select(Function(x) CInt(x.Groups(1).Value)).DefaultIfEmpty(0).Max()
+    End Function
+
+    ' Job 8, print parts: print and print to PDF of the selected events 3 (continuous B) and 5
+    ' (contour A and B): each chart Multi picks goes to the printer PrName and to a PDF named
+    ' from the PDF prefix.
+    <Test>
+    Public Sub DownloadSelectedPrintsAndWritesPdfs()
+        Dim g = OpenIndex().DataGridView1
+        For Each r As DataGridViewRow In g.Rows
+            If CStr(r.Cells(13).Value) = "Selected" Then CellEvent(g, "OnCellClick", r.Index)
+        Next
+        CellEvent(g, "OnCellClick", 2)
+        CellEvent(g, "OnCellClick", 4)
+        Dim sub1 = Path.Combine(Dir, "print")
+        Directory.CreateDirectory(sub1)
+        Dim keep = Util1.VibFilePath
+        Util1.VibFilePath = sub1
+        Util1.PrName = "PDF"
+        Dim jobs = LastJob()
+        Try
+            TestSupport.FocusMain()
+            M.DownloadEventsToolStripMenuItem.PerformClick()
+            TestSupport.Pump(200)
+            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            ds.RadioButton1.Checked = True
+            ds.CheckBox1.Checked = True
+            ds.CheckBox2.Checked = False
+            ds.CheckBox3.Checked = False
+            ds.CheckBox4.Checked = True
+            ds.TextBox3.Text = "site"
+            ds.Button1.PerformClick()
+            TestSupport.Pump(100)
+            Dim pdfs = {"ev3 Waveform B", "ev3 Peak B", "ev5 Waveform A", "ev5 Peak A", "ev5 Waveform B", "ev5 Peak B"}
+            Assert.That(Directory.GetFiles(sub1).Select(Function(f) Path.GetFileName(f)), [Is].EquivalentTo(pdfs.Select(Function(f) "site " & f & ".pdf")))
+            Assert.That(Directory.GetFiles(sub1).All(Function(f) New FileInfo(f).Length > 1000))
+            ' A job a chart printed, and one a PDF (Mono hands CUPS the file it writes too).
+            Assert.That(LastJob() - jobs, [Is].GreaterThanOrEqualTo(12), "print jobs")
+            Assert.That(TestSupport.Messages, [Is].Empty)
+        Finally
+            Util1.VibFilePath = keep
+            Util1.PrintPDFPrefix = ""
+            EndMulti()
+        End Try
+    End Sub
+
+    ' logindex skips index rows with a wrong sum, erased rows (bytes 9 and 10 = 255) and rows of
+    ' zero size (byte 7 = 0), and lists the rows after them.
+    <Test>
+    Public Sub IndexSkipsBadErasedAndEmptyRows()
+        Try
+            StandIn.Start("badrows")
+            StandIn.ConnectTcp()
+            M.IndexToolStripMenuItem1.PerformClick()
+            TestSupport.Pump(200)
+            Assert.That(OpenIndex().DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells(0).Value)), [Is].EqualTo({1, 2, 3, 4, 5, 6, 10}))
+        Finally
+            StartLogger()
+        End Try
+    End Sub
+
+    ' A .vib shorter than its 256-byte header: File > Open and a drop throw inside their handler
+    ' (the user gets the unhandled-exception dialog) and show no event window; the drop stops there.
+    <Test>
+    Public Sub ShortFileOpensNoWindow()
+        Dim f = Path.Combine(Dir, "short.vib"), good = Path.Combine(Dir, "good.vib")
+        File.WriteAllBytes(good, Download(1).Eventdata)
+        File.WriteAllBytes(f, New Byte(199) {})
+        Clean()
+        TestSupport.FileAnswer = f
+        Assert.Throws(Of IndexOutOfRangeException)(Sub() M.OpenToolStripMenuItem.PerformClick())
+        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {f, good}), 0, 10, 10, DragDropEffects.Link, DragDropEffects.Link)
+        Dim ex = Assert.Throws(Of TargetInvocationException)(Sub() GetType(Form).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(M, {args}))
+        Assert.That(ex.InnerException, [Is].TypeOf(Of IndexOutOfRangeException))
+        TestSupport.Pump(100)
+        Assert.That(M.MdiChildren.OfType(Of eventheader).Where(Function(e) e.Visible), [Is].Empty)
+    End Sub
+
+    ' ExportEvent's hourly layouts on events 3-6. &H30: hour maxima from block bytes 16-17; &H20:
+    ' from 8-9; &HA0: A (8-9) then B (16-17), and B's words after A's in each record; one record a
+    ' minute from 10:20 to 12:10. &H40: period and event VDV, each hour's VDV (8-13) with the
+    ' cumulative VDV (ending at the event VDV), then 30 s records (the last hour one short) in 0.001.
+    <Test>
+    Public Sub ExportHourlyLayouts()
+        Dim u = Util1.EUnits("", 1)
+        For n = 3 To 6
+            Dim ev = Download(n)
+            Dim d = ev.Eventdata
+            Dim f = Answer("hour" & n & ".csv")
+            ev.Button3.PerformClick()
+            Dim c = File.ReadAllLines(f)
+            Dim b = ChartData.HourBlocks(d)
+            Dim rec = If(n = 5, 12, 6)
+            Dim cells = Function(i As Integer) c(i).Split(","c).Select(Function(x) If(x = "" Or x.Contains(":") Or x.Contains("/"), 0, CDbl(x))).ToArray()
+            If n < 6 Then
+                Dim h = Array.IndexOf(c, If(n = 5, "Date,Max Event Time,Cont. A" & u & "Date,Max Event Time,Cont. B" & u, "Date,Max Event Time,Cont." & u))
+                For k = 0 To 2
+                    Dim at = b(k) + If(n = 3, 16, 8)
+                    Assert.That(cells(h + 1 + k)(3), [Is].EqualTo(Util1.evalue(d(at), d(at + 1), 1)).Within(0.0001), "event " & n)
+                    If n = 5 Then Assert.That(cells(h + 1 + k)(6), [Is].EqualTo(Util1.evalue(d(at + 8), d(at + 9), 1)).Within(0.0001))
+                Next
+                Assert.That(c(h + 5), [Is].EqualTo(If(n = 5, ",,Cont. A" & u & ",,,Cont. B" & u, ",,Cont." & u)))
+                Assert.That(c.Length - h - 7, [Is].EqualTo(110))
+                Assert.That(c(h + 7 + 61), Does.StartWith("11:21:00,"))
+                Dim r = b(0) + 32 + 21 * rec
+                Assert.That(cells(h + 7 + 61).Skip(1), [Is].EqualTo(Enumerable.Range(0, rec \ 2).Select(Function(a) ChartData.EWord(d, r + 2 * a) * 0.025)).Within(0.0001))
+            Else
+                Dim h = Array.IndexOf(c, ",,,16 Hour VDV" & u & ",,,Event VDV" & u)
+                Assert.That(cells(h + 2)(5), [Is].EqualTo(Util1.evalue(d(51), d(50), 8)).Within(0.0006))
+                Dim hr = Array.IndexOf(c, "Date,Time,X,Y,Z,X,Y,Z")
+                Assert.That(c(hr + 1).Split(","c)(1), [Is].EqualTo(Util1.Etime(d(b(0) + 14), d(b(0) + 15), 0)))
+                Assert.That(cells(hr + 1)(2), [Is].EqualTo(Util1.evalue(d(b(0) + 9), d(b(0) + 8), 1)).Within(0.0001))
+                Assert.That(cells(hr + b.Count)(5), [Is].EqualTo(cells(h + 2)(5)).Within(0.0006))
+                Dim v = Array.IndexOf(c, ",X,Y,Z")
+                Assert.That(c.Length - v - 1, [Is].EqualTo(80 + 120 + 19))
+                Assert.That(c(v + 1 + 81), Does.StartWith("11:00:30,"))
+                Assert.That(cells(v + 1 + 81).Skip(1), [Is].EqualTo(Enumerable.Range(0, 3).Select(Function(a) ChartData.EWord(d, b(0) + 38 + 2 * a) * 0.001)).Within(0.0001))
+            End If
+        Next
+    End Sub
 End Class
