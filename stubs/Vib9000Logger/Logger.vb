@@ -5,7 +5,7 @@
 '
 '   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows]
 '     PORT      TCP port on 127.0.0.1 (default 4660); several connections at once
-'     noevents  start with an empty memory (no events, index pointers 0)
+'     noevents  start with an empty memory (no events, index pointers 0, empty system log)
 '     nomodem   no modem battery: FE v answers 11 bytes instead of 15
 '     badrows   index rows 7-10 after the six events, copies of event 6's row: 7 with a wrong sum
 '               (byte 6), 8 erased (bytes 9-10 = 255), 9 of zero size (byte 7 = 0), 10 intact
@@ -154,11 +154,13 @@ Module Logger
             ClockBase = DateTime.Now
             ClockSetAt = DateTime.Now
             LoggingSince = DateTime.Now
-            AddSysLog(&H80, 0)
-            AddSysLog(19, 0)
-            If makeEvents Then RecordStartEvents()
-            If makeEvents And args.Contains("badrows") Then AddBadRows()
-            AddSysLog(21, 0)
+            If makeEvents Then
+                AddSysLog(&H80, 0)
+                AddSysLog(19, 0)
+                RecordStartEvents()
+                If args.Contains("badrows") Then AddBadRows()
+                AddSysLog(21, 0)
+            End If
         End SyncLock
         Dim listener As New TcpListener(IPAddress.Loopback, port)
         listener.Start()

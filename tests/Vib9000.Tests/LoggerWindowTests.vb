@@ -177,6 +177,19 @@ Public Class LoggerWindowTests
     End Sub
 
     <Test>
+    Public Sub EmptyLoggerHasNoEventsAndNoSystemLog()
+        StandIn.Start("noevents")
+        StandIn.ConnectTcp()
+        Open(m.SystemLogToolStripMenuItem)
+        F.systemlog.Button1.PerformClick()
+        Assert.That(F.systemlog.Label1.Text, [Is].EqualTo("No system Log events"))
+        Assert.That(F.SysLog.Visible, [Is].False)
+        Open(m.IndexToolStripMenuItem1)
+        TestSupport.Pump(300)
+        Assert.That(TestSupport.Messages, Has.Member("No Events in Logger"))
+    End Sub
+
+    <Test>
     Public Sub SystemLogListsStartStopRestartSavesExportsAndClears()
         Operate(2)
         Operate(1)
