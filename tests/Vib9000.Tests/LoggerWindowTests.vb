@@ -1,7 +1,6 @@
 ' Jobs 11, 13-17, 19, 22, 33-36: the logger windows, opened from their menus, against the stand-in
 ' logger over TCP.
 Imports System.IO
-Imports System.Reflection
 
 Public Class LoggerWindowTests
     Private m As Vib9000.vib9000Parent
@@ -43,16 +42,6 @@ Public Class LoggerWindowTests
     Private Function Column(ByVal grid As DataGridView, ByVal c As Integer) As List(Of String)
         Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(c).Value)).ToList()
     End Function
-
-    ''' <summary>The engineering menus, shown by three clicks on the About box's version label.</summary>
-    Private Sub VersionClicks(ByVal n As Integer)
-        Open(m.AboutToolStripMenuItem1)
-        Dim onclick = GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-        For i = 1 To n
-            onclick.Invoke(F.AboutBox1.LabelVersion, {EventArgs.Empty})
-        Next
-        Shut(F.AboutBox1)
-    End Sub
 
     Private Sub Operate(ByVal action As Integer)
         Open(m.ToolStripMenuItem2)
@@ -109,13 +98,13 @@ Public Class LoggerWindowTests
     <Test>
     Public Sub RunningNeedsRunMode()
         Operate(2)
-        VersionClicks(3)
+        FactoryToolTests.EngineeringMenus(True)
         Try
             Open(m.RunningToolStripMenuItem1)
             TestSupport.Pump(300)
             Assert.That(TestSupport.Messages, Has.Member("Logger not in run mode"))
         Finally
-            VersionClicks(1)
+            FactoryToolTests.EngineeringMenus(False)
         End Try
     End Sub
 
@@ -132,7 +121,7 @@ Public Class LoggerWindowTests
         Dim sd = Vib9000.Util1.StatData
         Dim addr = sd(10) + 256 * sd(11) + 65536 * sd(12)
         Operate(2)
-        VersionClicks(3)
+        FactoryToolTests.EngineeringMenus(True)
         Try
             Open(m.FlashReadToolStripMenuItem)
             F.FlashRead.TextBox1.Text = Hex(addr)
@@ -140,7 +129,7 @@ Public Class LoggerWindowTests
             Dim name = String.Join(" ", "North Gate 7    ".Select(Function(c) AscW(c).ToString("X2")))
             Assert.That(F.FlashRead.TextBox2.Lines(4), [Is].EqualTo(Hex(addr + 64).PadLeft(8, "0"c) & ": " & name & " "))
         Finally
-            VersionClicks(1)
+            FactoryToolTests.EngineeringMenus(False)
         End Try
     End Sub
 
@@ -194,10 +183,10 @@ Public Class LoggerWindowTests
         Operate(2)
         Operate(1)
         Operate(2)
-        VersionClicks(3)
+        FactoryToolTests.EngineeringMenus(True)
         Open(m.RestartLoggerToolStripMenuItem)
         F.LogRestart.Button1.PerformClick()
-        VersionClicks(1)
+        FactoryToolTests.EngineeringMenus(False)
         Assert.That(F.LogRestart.Label2.Text, [Is].EqualTo("Logger restarted"))
         Open(m.SystemLogToolStripMenuItem)
         F.systemlog.Button1.PerformClick()
@@ -239,13 +228,13 @@ Public Class LoggerWindowTests
 
     <Test>
     Public Sub BriefStatusShowsState()
-        VersionClicks(3)
+        FactoryToolTests.EngineeringMenus(True)
         Try
             Open(m.SyslogToolStripMenuItem)
             Assert.That(Row(F.StatusBrief.DataGridView1, "State"), [Is].EqualTo("Logging"))
             Assert.That(Row(F.StatusBrief.DataGridView1, "Memory"), Does.EndWith(" %"))
         Finally
-            VersionClicks(1)
+            FactoryToolTests.EngineeringMenus(False)
         End Try
     End Sub
 
@@ -254,7 +243,7 @@ Public Class LoggerWindowTests
         Open(m.SystemLogToolStripMenuItem)
         F.systemlog.Button1.PerformClick()
         Dim first = String.Join(" ", Enumerable.Range(1, 16).Select(Function(j) CInt(F.SysLog.SLarray(0, j)).ToString("X2")))
-        VersionClicks(3)
+        FactoryToolTests.EngineeringMenus(True)
         Try
             Open(m.FlashReadToolStripMenuItem)
             F.FlashRead.TextBox1.Text = "20000"
@@ -265,7 +254,7 @@ Public Class LoggerWindowTests
             Assert.That(lines(0), [Is].EqualTo("00020000: " & first & " "))
             Assert.That(lines(127), Does.StartWith("000207F0: "))
         Finally
-            VersionClicks(1)
+            FactoryToolTests.EngineeringMenus(False)
         End Try
     End Sub
 End Class

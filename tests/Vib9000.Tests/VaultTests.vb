@@ -15,12 +15,7 @@ Public Class VaultTests
 
     <OneTimeSetUp>
     Public Sub ShowVaultAndConnect()
-        TestSupport.Main.AboutToolStripMenuItem1.PerformClick()
-        Dim onClick As MethodInfo = GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Do Until TestSupport.Main.VaultToolStripMenuItem.Available
-            onClick.Invoke(F.AboutBox1.LabelVersion, {EventArgs.Empty})
-        Loop
-        F.AboutBox1.Close()
+        FactoryToolTests.EngineeringMenus(True)
         StandIn.Start()
         StandIn.ConnectTcp()
         DataVaultPath = Path.Combine(TestSupport.WorkDir, "data") & "/"
