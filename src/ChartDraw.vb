@@ -147,6 +147,27 @@ Module ChartDraw
         pd.Print()
     End Sub
 
+    ''' <summary>
+    ''' The parent's File menu asks a chart through its Tag and a Text change, as for index: Print,
+    ''' Setup, Preview or PDF. The Tag is reset first, so a later text change does not repeat the job.
+    ''' </summary>
+    Public Sub AnswerTag(ByVal f As Form, ByVal print As Action, ByVal setup As Action, ByVal preview As Action, ByVal pdf As Action)
+        Select Case f.Tag
+            Case "Print"
+                f.Tag = "I"
+                print()
+            Case "Setup"
+                f.Tag = "S"
+                setup()
+            Case "Preview"
+                f.Tag = "I"
+                preview()
+            Case "PDF"
+                f.Tag = "I"
+                pdf()
+        End Select
+    End Sub
+
     ''' <summary>Print Setup: picks the printer kept in PrName.</summary>
     Public Sub PrintSet(ByVal dlg As PrintDialog)
         dlg.PrinterSettings.PrinterName = PrName

@@ -75,22 +75,7 @@ Public Class HourChart
     End Sub
 
     Private Sub HourChart_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.TextChanged
-        If Me.Tag = "Print" Then
-            Me.Tag = "I"
-            printout()
-        End If
-        If Me.Tag = "Setup" Then
-            Me.Tag = "S"
-            PrintSet(PrintDialog1)
-        End If
-        If Me.Tag = "Preview" Then
-            Me.Tag = "I"
-            printpreview()
-        End If
-        If Me.Tag = "PDF" Then
-            Me.Tag = "I"
-            printpdf()
-        End If
+        AnswerTag(Me, AddressOf printout, Sub() PrintSet(PrintDialog1), AddressOf printpreview, AddressOf printpdf)
     End Sub
 
     Friend Function Document() As PrintDocument
