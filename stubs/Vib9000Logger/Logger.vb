@@ -64,10 +64,11 @@
 '   maximum (0.1 Pa, lo,hi); 33-48 0; 49-64 location (16 chars, 255 when none).
 ' Event header (256 bytes, as evheadload and ExportEvent read it): 2-3 number, 4-5 serial, 6 type,
 '   8-9 trigger level (counts), 10-11 calibration due month, year-2000, 12 units (low nibble A,
-'   high nibble B: 1 = mm/s), 13 record interval in s (hourly types), 14 VDV period (1 = 16 h),
-'   16-18 start d m y, 19-21 start h m s, 24-27 event address, 28-31 address of the first hour
-'   block (255 x4 = none), 32-33 size in 256-byte blocks, 36-38 end d m y, 39-41 end h m s,
-'   44-49 period VDV X,Y,Z and 50-55 event VDV (lo,hi, 0.001 m/s^1.75), 46-47 air overpressure
+'   high nibble B: 1 = mm/s, 8 = VDV in m/s^1.75, which a VDV event has on A), 13 record
+'   interval in s (hourly types), 14 VDV period (1 = 16 h), 16-18 start d m y, 19-21 start h m s,
+'   24-27 event address, 28-31 address of the first hour block (255 x4 = none), 32-33 size in
+'   256-byte blocks, 36-38 end d m y, 39-41 end h m s, 44-49 period VDV X,Y,Z and 50-55 event VDV
+'   (lo,hi, 0.001 m/s^1.75), 46-47 air overpressure
 '   maximum (0.1 Pa, lo,hi) in waveform events, 64-79 location (255 = none), 82-83 firmware
 '   version, 128-151 channel A and 152-175 channel B: per axis L, V, T the PPV, frequency word
 '   (500/Hz), acceleration (0.0025 g), displacement (0.00625 mm), each hi,lo; 192 GPS flag (8 =
@@ -78,8 +79,8 @@
 '   end of every hour a 32-byte hour block: 0-1 = &H80 &H01, 28-31 address of the next block
 '   (255 x4 = last); contour (&H20/&HA0): 8-9 A maximum (hi,lo) 10-12 its time s m h 13-15 date
 '   d m y, 16-17 B (or &H30's channel) maximum (hi,lo) 18-20 time s m h 21-23 date d m y;
-'   VDV: 8-13 hour VDV X,Y,Z (lo,hi) 14-15 hour, minute the block closed, 21-23 date. The next hour's records
-'   follow the block.
+'   VDV: 8-13 hour VDV X,Y,Z (lo,hi, 0.001 m/s^1.75) 14-15 hour, minute the block closed, 21-23
+'   date. The next hour's records follow the block.
 ' Running record C3 (odata index = reply byte - 2): 0-1 serial 2-3 events 4 memory % 5 flags
 '   (&H40 = logging) 6 mode (&H10 trigger, &H20 continuous, &H40 VDV, &H80 channel B; low nibble as
 '   status byte 6) 7 seconds counter 8-9 battery raw 10-11 trigger level A 12-13 trigger level B
@@ -809,6 +810,7 @@ Module Logger
         Dim twoCh As Boolean = (type And &HF0) = &HA0
         Dim stepS As Integer = If(vdv, 30, Interval)
         Dim h() As Byte = NewHeader(number, type, startT, endT, place, gps)
+        If vdv Then h(12) = CByte((Units And &HF0) Or 8)  ' channel A's unit: VDV in m/s^1.75
         Dim ev As New List(Of Byte)(h)
         Dim pA(2), pB(2) As Integer
         Dim vdv4(2), hour4(2) As Double

@@ -175,6 +175,24 @@ Public Class EventTests
         End Try
     End Sub
 
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal d As IntPtr) As Integer
+    Private Declare Function XQueryTree Lib "libX11.so.6" (ByVal d As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
+
+    ''' <summary>Where a child window's frame stands among its siblings on the X server (0 = bottom),
+    ''' that is, what the user sees in front.</summary>
+    Private Shared Function XPlace(ByVal f As Form) As Integer
+        Dim d = XOpenDisplay(IntPtr.Zero)
+        Dim root, frame, up, kids As IntPtr, n As Integer
+        XQueryTree(d, f.Handle, root, frame, kids, n)
+        XQueryTree(d, frame, root, up, kids, n)
+        XQueryTree(d, up, root, up, kids, n)
+        Dim ids(n - 1) As IntPtr
+        Runtime.InteropServices.Marshal.Copy(kids, ids, 0, n)
+        XCloseDisplay(d)
+        Return Array.IndexOf(ids, frame)
+    End Function
+
     ' Job 42: Location opens the editor with the event's name; Done puts the new name into header
     ' bytes 64-79, and Save keeps it.
     <Test>
@@ -191,8 +209,17 @@ Public Class EventTests
         Dim f = Answer("loc1.vib")
         ev.Button2.PerformClick()
         Assert.That(Text.Encoding.ASCII.GetString(File.ReadAllBytes(f), 64, 16), [Is].EqualTo("East Wall       "))
+        ' A second edit in the same window: the editor's window comes up in front of the event's.
         ev.Button7.PerformClick()
+        TestSupport.Pump(100)
         Assert.That(ed.TextBox1.Text, [Is].EqualTo("East Wall"))
+        Assert.That(XPlace(ed), [Is].GreaterThan(XPlace(ev)))
+        ed.TextBox1.Text = "West Wall"
+        ed.Button1.PerformClick()
+        TestSupport.Pump(100)
+        f = Answer("loc2.vib")
+        ev.Button2.PerformClick()
+        Assert.That(Text.Encoding.ASCII.GetString(File.ReadAllBytes(f), 64, 16), [Is].EqualTo("West Wall       "))
     End Sub
 
     ' Multi downloads inside its Load: its Exit button closes a finished one.
@@ -296,6 +323,8 @@ Public Class EventTests
                 Dim pg = CType(f.GetType().GetField("Page", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), ChartPage)
                 Assert.That(pg.Strips.Count, [Is].EqualTo(3))
                 Assert.That(pg.Strips.All(Function(st) st(0).Y.Count > 0 AndAlso st(0).Y.Max() > 0), f.Text)
+                ' Hour Data: no hour's VDV exceeds the cumulative VDV drawn on the same scale.
+                If TypeOf f Is HourChart Then Assert.That(pg.Strips.All(Function(st) st(0).Y.Max() <= st(1).Y.Max()), f.Text)
             Next
         Next
         Charts().ForEach(Sub(f) f.Close())
@@ -413,11 +442,13 @@ Public Class EventTests
                 Dim r = b(0) + 32 + 21 * rec
                 Assert.That(cells(h + 7 + 61).Skip(1), [Is].EqualTo(Enumerable.Range(0, rec \ 2).Select(Function(a) ChartData.EWord(d, r + 2 * a) * 0.025)).Within(0.0001))
             Else
-                Dim h = Array.IndexOf(c, ",,,16 Hour VDV" & u & ",,,Event VDV" & u)
+                Dim uv = Util1.EUnits("", 8)
+                Dim h = Array.IndexOf(c, ",,,16 Hour VDV" & uv & ",,,Event VDV" & uv)
                 Assert.That(cells(h + 2)(5), [Is].EqualTo(Util1.evalue(d(51), d(50), 8)).Within(0.0006))
                 Dim hr = Array.IndexOf(c, "Date,Time,X,Y,Z,X,Y,Z")
+                Assert.That(c(hr - 1), [Is].EqualTo(",,,1 Hour VDV" & uv & ",,,Cumulative VDV" & uv))
                 Assert.That(c(hr + 1).Split(","c)(1), [Is].EqualTo(Util1.Etime(d(b(0) + 14), d(b(0) + 15), 0)))
-                Assert.That(cells(hr + 1)(2), [Is].EqualTo(Util1.evalue(d(b(0) + 9), d(b(0) + 8), 1)).Within(0.0001))
+                Assert.That(cells(hr + 1)(2), [Is].EqualTo((d(b(0) + 9) * 256 + d(b(0) + 8)) * 0.001).Within(0.0001))
                 Assert.That(cells(hr + b.Count)(5), [Is].EqualTo(cells(h + 2)(5)).Within(0.0006))
                 Dim v = Array.IndexOf(c, ",X,Y,Z")
                 Assert.That(c.Length - v - 1, [Is].EqualTo(80 + 120 + 19))
