@@ -10,6 +10,7 @@ Module AutoCollect
         ' The connect form looks for a serial logger afresh, so it is shown only when no link is open
         ' (as the Logger menus do); an open TCP link is kept.
         If CommPortNumber = "" Then logconnect.Show()
+        If CommPortNumber = "" Then Exit Sub
         CollectThread = New System.Threading.Thread(AddressOf CollectDataThread)
         CollectThread.IsBackground = True
         CollectThread.Start()

@@ -47,7 +47,7 @@ Module TCPUtil
     ''' is closed whether or not a link was open.
     ''' </summary>
     Sub TCPClose()
-        If client.Connected Then
+        If client Is Nothing = False AndAlso client.Connected Then
             LogTCPConnect.Label1.Text = "Closing TCP Connection"
             LogTCPConnect.Label1.Update()
             Stream.Close()

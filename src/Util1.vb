@@ -1360,7 +1360,7 @@ Module Util1 'general purpose routines
                 .DataGridView1.ColumnCount = 6
                 Dim lc As Integer = 0
                 Dim rc As Integer = 0
-                Dim lrc As Integer = 1
+                Dim lrc As Integer = 0
                 Dim lseq As Integer = 0
                 Dim lcsc As Byte
                 Dim sdchar, sdval As String

@@ -72,6 +72,9 @@ Partial Public Class eventheader
         EditLocationNew.TextBox1.Text = RTrim(a1)
         EditLocationNew.MdiParent = vib9000Parent
         EditLocationNew.Show()
+        ' Under Mono, Show puts the kept editor first among the children while its window is still
+        ' hidden, which leaves the window behind; only a change of place raises it again.
+        EditLocationNew.SendToBack()
         EditLocationNew.BringToFront()
     End Sub
 

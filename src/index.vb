@@ -32,7 +32,7 @@ Public Class index
         MdiParent = vib9000Parent
         ' Characters 1 to 16 form the name. The serial runs from character 17 for Len - 17
         ' characters, so the last character of LoggerID is left out.
-        Label1.Text = Mid(LoggerID, 1, 16) & " S/N " & Mid(LoggerID, 17, Len(LoggerID) - 17)
+        Label1.Text = Mid(LoggerID, 1, 16) & " S/N " & Mid(LoggerID, 17, Math.Max(Len(LoggerID) - 17, 0))
         Label1.Update()
 
         If ((StatData(6) And 2) <> 0) Then

@@ -115,9 +115,12 @@ Public Class ConnectionTests
         Dim port = StandIn.Start()
         Vib9000.My.MySettings.Default.TCPipaddress = "127.0.0.1"
         Vib9000.My.MySettings.Default.TCPPort = port
+        ' As at the program's start: no link was ever opened, and Close does nothing.
+        TCPUtil.client = Nothing
         M.TCPToolStripMenuItem1.PerformClick()
         TestSupport.Pump(200)
         Dim f = Vib9000.My.MyProject.Forms.TCPTest
+        f.Button3.PerformClick()
         f.Button1.PerformClick()
         TestSupport.Pump(200)
         Assert.That(Util1.CommPortNumber, [Is].EqualTo("TCP"))

@@ -224,6 +224,12 @@ Public Class LoggerWindowTests
         Dim after = Enumerable.Range(1, 5).Select(Function(c) Column(F.SysLog.DataGridView1, c)).ToList()
         Assert.That(after, [Is].EqualTo(before))
         Assert.That(before(4), Has.Member(" Logging start"))
+        Assert.That(F.SysLog.Label2.Text, [Is].EqualTo(before(0).Count & " system log events"))
+        ' Saved again from the file's grid: the same file.
+        Dim again = Path.Combine(TestSupport.WorkDir, "again.vsl")
+        TestSupport.FileAnswer = again
+        F.SysLog.Button1.PerformClick()
+        Assert.That(File.ReadAllBytes(again), [Is].EqualTo(File.ReadAllBytes(vsl)))
     End Sub
 
     <Test>

@@ -74,6 +74,14 @@ Public Class VaultTests
     ' synced when the logger held 3 events, saves only those after them.
     <Test>
     Public Sub AutoSyncSavesNewEvents()
+        ' No link and no serial logger: the connect form's message, and no collect thread.
+        Vib9000.TCPUtil.TCPClose()
+        TestSupport.Messages.Clear()
+        Dim idle = Vib9000.AutoCollect.CollectThread
+        AutoSync()
+        Assert.That(TestSupport.Messages, Has.Some.Contains("No logger found"))
+        Assert.That(Vib9000.AutoCollect.CollectThread, [Is].SameAs(idle))
+        StandIn.ConnectTcp()
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         AutoSync()
         Assert.That(File.ReadAllBytes(Folder & "status.ind")(2), [Is].EqualTo(6))
@@ -163,6 +171,7 @@ Public Class VaultTests
         File.Copy(Folder & "status.ind", sn0 & "status.ind", True)
         File.Copy(Folder & "index.ind", sn0 & "index.ind", True)
         SetIndex(sn0 & "status.ind", 4)
+        LoggerID = "" ' no logger connected yet
         TestSupport.Main.IndexToolStripMenuItem2.PerformClick()
         TestSupport.Pump(200)
         Assert.That(F.index.Visible And F.index.IfileSource = 1)
