@@ -101,14 +101,14 @@ Partial Public Class eventheader
         ' The header bytes 32 and 33 hold a little-endian block count. The first 256-byte block is
         ' the header, so it is excluded. Example: count 11 with ChCount 4 gives 10*256/8 = 320
         ' records.
-        TotEvSize = CInt(((buf(32) + (256 * buf(33)) - 1) * 256) / (ChCount * 2))
+        TotEvSize = ((buf(32) + (256 * buf(33)) - 1) * 256) \ (ChCount * 2)
         i = 256
         ResAmax = 0
         ResBmax = 0
         For k = 0 To TotEvSize - 1
             ' The byte pair 128,2 ends the data early. Later records are not read.
             If Eventdata(i) = 128 And Eventdata(i + 1) = 2 Then
-                MsgBox("Unexpected end marker at record " & k, vbQuestion + vbDefaultButton2 + vbCritical)
+                MsgBox("Unexpected end marker at record " & k, vbDefaultButton2 + vbCritical)
                 Exit For
             End If
             ' Converts a big-endian byte pair to a signed 16-bit value: bytes 255,254 give 65534,
@@ -230,7 +230,7 @@ Partial Public Class eventheader
 
         Ssep = ","                 'comma separator
         temp = "V9000"
-        My.Computer.FileSystem.WriteAllText(savefile, temp, False)
+        My.Computer.FileSystem.WriteAllText(savefile, temp & Environment.NewLine, False)
 
         Dim SFile As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(savefile, True)
         For df = 1 To 6
