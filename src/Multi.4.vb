@@ -173,9 +173,9 @@ Partial Public Class Multi
                 Dim numchans As Integer = EChanCount(EvHeadData(6))
                 ' The count is the value at bytes 32 and 33, less one, times 256 bytes,
                 ' divided by 2 bytes per value for each of the EChanCount values. For a value
-                ' of 5 and 3 values per record: (4 × 256) / 6 = 170.67, which CInt rounds to
-                ' 171.
-                Dim nrec = CInt(((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) / (numchans * 2))
+                ' of 5 and 3 values per record: (4 × 256) / 6 = 170.67, of which the whole
+                ' 170 records are read.
+                Dim nrec = ((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) \ (numchans * 2)
                 Dim hf As Integer = 256 'first data point skipping header
                 Dim value As Single
                 Dim factor As Single
@@ -193,7 +193,7 @@ Partial Public Class Multi
                     ' The end marker is checked only at the start of a record. Finding it
                     ' stops the readings early but keeps the rows already written.
                     If ((Eventdata(hf) = &H80) And (Eventdata(hf + 1) = &H2)) Then 'end marker found
-                        MsgBox("Unexpected end marker at record " + CStr(ic), 16 + 32 + 256)
+                        MsgBox("Unexpected end marker at record " + CStr(ic), 16 + 256)
                         Exit For
                     End If
                     For ik = 1 To 3
@@ -266,15 +266,16 @@ Partial Public Class Multi
                     data = ""
                     ' Links are stored as addresses. Subtracting the start address from header
                     ' offset 24 turns each link into an index into Eventdata. The walk stops
-                    ' if that index lies beyond the loaded data or does not point at an &H80
-                    ' block marker.
+                    ' if the 32-byte block at that index is not wholly in the loaded data or
+                    ' does not begin with an &H80 block marker.
                     end_point -= start_point
-                    If end_point > Eventdata.Count Then
+                    If end_point > Eventdata.Count - 32 Then
                         Exit While
                     End If
                     If Eventdata(end_point) <> &H80 Then Exit While
                     ' From aa(1) on, each block's index is kept for the hour loop below. aa
-                    ' has room for 25 blocks after the fixed first entry.
+                    ' grows past its 25 blocks after the fixed first entry.
+                    If curblock > UBound(aa) Then ReDim Preserve aa(curblock)
                     aa(curblock) = end_point
                     curblock += 1
                     data = Etime(Eventdata(end_point + 14), Eventdata(end_point + 15), 0)
@@ -410,7 +411,7 @@ Partial Public Class Multi
                     'adjustment factor to start data withing the first record following a 
                     'new strike - adjust recording interval for short recording interval
                     '(test mode)
-                    'set an array of permitted blocks - in this case 26 bocks of data
+                    'set an array of permitted blocks - 26 bocks of data, more when the walk above found more
                     curblock = 0
                     aa(curblock) = &HE0UI
                     Do
@@ -511,10 +512,11 @@ Partial Public Class Multi
                 While (end_point <> adj)
                     data = ""
                     end_point -= start_point
-                    If end_point > Eventdata.Count Then
+                    If end_point > Eventdata.Count - 32 Then
                         Exit While
                     End If
                     If Eventdata(end_point) <> &H80 Then Exit While
+                    If curblock > UBound(aa) Then ReDim Preserve aa(curblock)
                     aa(curblock) = end_point
                     curblock += 1
                     data = data + csv & Edate(Eventdata(end_point + 21), Eventdata(end_point + 22), Eventdata(end_point + 23))
@@ -528,15 +530,15 @@ Partial Public Class Multi
                 objWriter.WriteLine(",L,V,T")
                 '
                 nrecs = &H100 'first data point following the header
-                factor = evalue(0, 1, (EvHeadData(12) And &HFUI))
+                factor = evalue(0, 1, (EvHeadData(12) And &HF0UI))
                 drval = EvHeadData(13)
                 ctime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
                 hhf = Val(Hex(EvHeadData(19)))
-                ' When the event ends on a later date, the hour loop runs only to hour 24.
+                ' When the event ends on the next date, 24 is added to the end hour.
                 If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
                     rhh = Val(Hex(EvHeadData(39)))
                 Else
-                    rhh = 24
+                    rhh = Val(Hex(EvHeadData(39))) + 24
                 End If
 
                 curblock = 0
@@ -586,10 +588,9 @@ Partial Public Class Multi
                         Exit Do
                     End If
                     For ic = 1 To trec
-                        ' Assigning the DateTime straight to a String uses the default date
-                        ' and time format. These rows therefore carry the date as well, unlike
-                        ' the HH:mm:ss rows of the &H40 format.
-                        data = ctime
+                        ' The time of day (also after midnight) in the culture's long time
+                        ' format, unlike the HH:mm:ss rows of the &H40 format.
+                        data = ctime.ToString("T")
                         ntime = DateAdd(DateInterval.Second, drval, ctime)
                         ctime = ntime
                         If ((Eventdata(nrecs) = &H80) And (Eventdata(nrecs + 1) = &H1)) Then   'check for unexpected immediate data 
@@ -637,10 +638,11 @@ Partial Public Class Multi
                 While (end_point <> adj)
                     data = ""
                     end_point -= start_point
-                    If end_point > Eventdata.Count Then
+                    If end_point > Eventdata.Count - 32 Then
                         Exit While
                     End If
                     If Eventdata(end_point) <> &H80 Then Exit While
+                    If curblock > UBound(aa) Then ReDim Preserve aa(curblock)
                     aa(curblock) = end_point
                     curblock += 1
                     data = data + csv & Edate(Eventdata(end_point + 13), Eventdata(end_point + 14), Eventdata(end_point + 15))
@@ -672,7 +674,7 @@ Partial Public Class Multi
                 If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
                     rhh = Val(Hex(EvHeadData(39)))
                 Else
-                    rhh = 24
+                    rhh = Val(Hex(EvHeadData(39))) + 24
                 End If
 
                 curblock = 0
@@ -724,7 +726,7 @@ Partial Public Class Multi
                         Exit Do
                     End If
                     For ic = 1 To trec
-                        data = ctime
+                        data = ctime.ToString("T")
                         ntime = DateAdd(DateInterval.Second, drval, ctime)
                         ctime = ntime
                         If ((Eventdata(nrecs) = &H80) And (Eventdata(nrecs + 1) = &H1)) Then   'check for unexpected immediate data 

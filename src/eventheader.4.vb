@@ -148,9 +148,8 @@ Partial Public Class eventheader
                 num_chan = CInt(Util1.EChanCount(Util1.EvHeadData(6)))
                 ' Bytes 32–33 count 256-byte blocks. The first block is skipped, hence the
                 ' minus one and Record_Start = 256. Example: 11 blocks and 4 channels give 10
-                ' × 256 / 8 = 320 records. CInt rounds a fractional quotient to the nearest
-                ' integer, halves to even.
-                Records_per_Block = CInt((Util1.EvHeadData(32) + 256 * Util1.EvHeadData(33) - 1) * &H100 / (num_chan * 2))
+                ' × 256 / 8 = 320 records. A part record left at the end is not counted.
+                Records_per_Block = (Util1.EvHeadData(32) + 256 * Util1.EvHeadData(33) - 1) * &H100 \ (num_chan * 2)
                 Record_Start = 256
                 Dim V1, V2 As Single
                 ' evalue of the raw pair (0, 1) gives the value of one count in the configured
@@ -165,7 +164,7 @@ Partial Public Class eventheader
                     ' The pair &H80, &H02 marks the end of data. Export stops here with a
                     ' message instead of reading past it.
                     If Eventdata(Record_Start) = &H80 And Eventdata(Record_Start + 1) = 2 Then
-                        MsgBox("Unexpected end marker at record " & samp, MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2, Nothing)
+                        MsgBox("Unexpected end marker at record " & samp, MsgBoxStyle.Critical Or MsgBoxStyle.DefaultButton2, Nothing)
                         Exit For
                     End If
                     For tempy = 1 To 3
@@ -233,12 +232,14 @@ Partial Public Class eventheader
                 While (end_addr_1 <> end_addr)
                     s = ""
                     end_addr_1 = end_addr_1 - Event_block_start
-                    ' Stops on an offset beyond the data or on a block that does not begin
-                    ' with &H80, so a broken chain ends the summary.
-                    If end_addr_1 > Eventdata.Count Then Exit While
+                    ' Stops on a 32-byte block that does not lie wholly in the data or does not
+                    ' begin with &H80, so a broken chain ends the summary.
+                    If end_addr_1 > Eventdata.Count - 32 Then Exit While
                     If (Eventdata(end_addr_1) <> &H80) Then Exit While
-                    ' Event_block(1) to (25) keep the hour-block offsets for the record pass
-                    ' below. Index 0 is set there.
+                    ' Event_block(1) on keep the hour-block offsets for the record pass below,
+                    ' the array growing for a recording of more than 25 hours. Index 0 is set
+                    ' there.
+                    If Hour_block_start > UBound(Event_block) Then ReDim Preserve Event_block(Hour_block_start)
                     Event_block(Hour_block_start) = end_addr_1
                     Hour_block_start = Hour_block_start + 1
                     ' Date bytes are read in ascending order (21–23), time bytes in descending
@@ -262,7 +263,8 @@ Partial Public Class eventheader
                 Dim temp_V As Single
                 Record_Start = 256
                 Dim V As Single
-                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF)
+                ' The records are channel B's, as are the labels and hour maxima above.
+                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF0)
                 ' Seconds between records, taken from byte 13.
                 sample_time = Util1.EvHeadData(13)
                 Dim date_stm_temp As DateTime
@@ -270,11 +272,11 @@ Partial Public Class eventheader
                 ' Time and day bytes are BCD: Val(Hex(&H23)) gives 23, not 35.
                 Max_Hour_Event_Time = CInt(Val(Hex(Util1.EvHeadData(19))))
                 ' When bytes 16 and 36 match, the walk ends at the hour in byte 39. Otherwise
-                ' it runs to hour 24.
+                ' the event ends on the next day, so 24 is added: an end hour of 02 gives 26.
                 If (Val(Hex(Util1.EvHeadData(16))) = Val(Hex(Util1.EvHeadData(36)))) Then
                     Max_Hour_Event_Time2 = CInt(Val(Hex(Util1.EvHeadData(39))))       ' At the beginning of the event
                 Else
-                    Max_Hour_Event_Time2 = 24           ' First hour of a reoccuring event, rest of 24 hour blocks start at 00
+                    Max_Hour_Event_Time2 = CInt(Val(Hex(Util1.EvHeadData(39))) + 24)
                 End If
                 Hour_block_start = 0
                 ' With index 0 set to &HE0, the first hour's records begin at &HE0 + &H20 =
@@ -329,9 +331,9 @@ Partial Public Class eventheader
                     End If
 
                     For j = 1 To Records_per_Block
-                        ' Each row is stamped before the time is advanced, so the first row
-                        ' carries the start time.
-                        s = CStr(date_stm_temp)
+                        ' Each row is stamped with the time of day (also after midnight) before
+                        ' the time is advanced, so the first row carries the start time.
+                        s = date_stm_temp.ToString("T")
                         date_stm_temp = DateAdd(DateInterval.Second, sample_time, date_stm_temp)
                         ' A marker inside the expected count means fewer records were stored
                         ' than the hour's span implies. The whole export stops.
@@ -378,8 +380,9 @@ Partial Public Class eventheader
                 While (end_addr_1 <> end_addr)
                     s = ""
                     end_addr_1 = end_addr_1 - Event_block_start
-                    If end_addr_1 > Eventdata.Count Then Exit While
+                    If end_addr_1 > Eventdata.Count - 32 Then Exit While
                     If (Eventdata(end_addr_1) <> &H80) Then Exit While
+                    If Hour_block_start > UBound(Event_block) Then ReDim Preserve Event_block(Hour_block_start)
                     Event_block(Hour_block_start) = end_addr_1
                     Hour_block_start = Hour_block_start + 1
                     ' This branch reads channel A's summary from offsets 8–15 and channel B's
@@ -425,7 +428,7 @@ Partial Public Class eventheader
                 If (Val(Hex(Util1.EvHeadData(16))) = Val(Hex(Util1.EvHeadData(36)))) Then
                     Max_Hour_Event_Time2 = CInt(Val(Hex(Util1.EvHeadData(39))))       ' At the beginning of the event
                 Else
-                    Max_Hour_Event_Time2 = 24           ' First hour of a reoccuring event, rest of 24 hour blocks start at 00
+                    Max_Hour_Event_Time2 = CInt(Val(Hex(Util1.EvHeadData(39))) + 24)
                 End If
                 Hour_block_start = 0
                 Event_block(Hour_block_start) = &HE0
@@ -464,7 +467,7 @@ Partial Public Class eventheader
                     End If
 
                     For j = 1 To Records_per_Block
-                        s = CStr(date_stm_temp)
+                        s = date_stm_temp.ToString("T")
                         date_stm_temp = DateAdd(DateInterval.Second, sample_time, date_stm_temp)
                         If (Eventdata(Record_Start) = &H80 And Eventdata(Record_Start + 1) = 1) Then
                             Util1.DisplayError("Export: Data Processing Error - Unexpected Hour Block at record " & Records_per_Block, 2)
@@ -547,8 +550,9 @@ Partial Public Class eventheader
                 While (end_addr_1 <> end_addr)
                     s = ""
                     end_addr_1 = end_addr_1 - Event_block_start
-                    If end_addr_1 > Eventdata.Count Then Exit While
+                    If end_addr_1 > Eventdata.Count - 32 Then Exit While
                     If (Eventdata(end_addr_1) <> &H80) Then Exit While
+                    If Hour_block_start > UBound(Event_block) Then ReDim Preserve Event_block(Hour_block_start)
                     Event_block(Hour_block_start) = end_addr_1
                     Hour_block_start = Hour_block_start + 1
                     ' VDV hour blocks store hour and minute at offsets 14 and 15 with no
@@ -743,7 +747,7 @@ Partial Public Class eventheader
                     While (end_addr_1 <> end_addr)
                         s = ""
                         end_addr_1 = end_addr_1 - Event_block_start
-                        If end_addr_1 > Eventdata.Count Then Exit While
+                        If end_addr_1 > Eventdata.Count - 32 Then Exit While
                         If (Eventdata(end_addr_1) <> &H80) Then Exit While
                         Event_block(Hour_block_start) = end_addr_1
                         Hour_block_start = Hour_block_start + 1

@@ -160,9 +160,9 @@ Partial Public Class eventheader
                 jj = EChanCount(EvHeadData(6))   'enables the channels to be set in an array. based one.
                 ' Takes the block count from bytes 32-33 (low byte first), less the 256-byte
                 ' header block, converts it to bytes, and divides by 2 bytes per value per
-                ' channel. Bytes 9,0 with jj = 4 give (9 - 1) * 256 / 8 = 256 records. CInt
-                ' rounds to the nearest even integer rather than truncating.
-                dat_per_rec = CInt((((EvHeadData(32) + &H100 * EvHeadData(33)) - 1) * 256) / (jj * 2))     'get the number of 2 byte values per sample
+                ' channel. Bytes 9,0 with jj = 4 give (9 - 1) * 256 / 8 = 256 records. A part
+                ' record left at the end is not counted.
+                dat_per_rec = (((EvHeadData(32) + &H100 * EvHeadData(33)) - 1) * 256) \ (jj * 2)     'get the number of 2 byte values per sample
                 ' Samples start after the 256-byte header block.
                 offset0 = 256
                 ' 5/8/2011 set up the scaling factor for the record(s)
@@ -177,7 +177,7 @@ Partial Public Class eventheader
                     ' past the remaining branches to closing the file, so rows already written
                     ' are kept.
                     If Eventdata(offset0) = &H80 And Eventdata(offset0 + 1) = &H2 Then
-                        MsgBox("Unexpected end marker at record " & SS, MsgBoxStyle.Critical Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2)
+                        MsgBox("Unexpected end marker at record " & SS, MsgBoxStyle.Critical Or MsgBoxStyle.DefaultButton2)
                         GoTo botm
                     End If
 
@@ -253,7 +253,7 @@ botm:
                 ' read at offset 24, turns them into indexes into Eventdata: a block at &H1100
                 ' in an event starting at &H1000 is index &H100.
                 nextblock = nextblock - blockaddr
-                If nextblock > Eventdata.Count Then
+                If nextblock > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 ' Every chained block must begin with &H80. The first one that does not ends
@@ -262,7 +262,8 @@ botm:
                     Exit Do
                 End If
                 ' Index 0 is kept for the first hour, which is set to &HE0 later. Chained
-                ' blocks therefore fill from 1 upwards, at most 25 of them.
+                ' blocks therefore fill from 1 upwards, the array growing past 25 of them.
+                If zz > UBound(Blockaddrs) Then ReDim Preserve Blockaddrs(zz)
                 Blockaddrs(zz) = nextblock
                 zz = zz + 1
                 hrstime = Etime(Eventdata(nextblock + 14), Eventdata(nextblock + 15), 0)
@@ -518,12 +519,13 @@ botm:
                 Dim hrstime As String
                 hrstime = ""
                 nextblock = nextblock - blockaddr
-                If nextblock > Eventdata.Count Then
+                If nextblock > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 If Not (Eventdata(nextblock) = &H80) Then  ' need not to find waveform here'
                     Exit Do
                 End If
+                If zz > UBound(Blockaddrs) Then ReDim Preserve Blockaddrs(zz)
                 Blockaddrs(zz) = nextblock
                 zz = zz + 1
                 hrstime = hrstime & sep & Edate(Eventdata(nextblock + 21), Eventdata(nextblock + 22), Eventdata(nextblock + 23))   'date (y/m/d)
@@ -540,7 +542,7 @@ botm:
             Dim endhour, nowmins, hourscount As Integer
             Dim timethresh As Double, V_res, D_res As Single
             Dim currtime As Date
-            Multiplier_b = evalue(0, 1, EvHeadData(12) And 15)
+            Multiplier_b = evalue(0, 1, EvHeadData(12) And 240)
             'code for time_threshold 
             timethresh = EvHeadData(13)
             currtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
@@ -550,7 +552,7 @@ botm:
                 'dates are good (so far)
                 endhour = CInt(Val(Hex(EvHeadData(39)))) 'this is not set for immediate upload
             Else
-                endhour = 24
+                endhour = CInt(Val(Hex(EvHeadData(39))) + 24)
             End If
             zz = 0
             Blockaddrs(zz) = &HE0
@@ -598,10 +600,10 @@ botm:
                 End If
 
                 For jj = 1 To hourscount ' this is the number of waveforms each hour
-                    ' CStr formats the time using the current culture's settings, unlike the
-                    ' fixed HH:mm:ss in the one-channel branch, so this column can differ
-                    ' between machines.
-                    Prtline = CStr(currtime)
+                    ' The time of day (also after midnight) in the current culture's long time
+                    ' format, unlike the fixed HH:mm:ss in the one-channel branch, so this
+                    ' column can differ between machines.
+                    Prtline = currtime.ToString("T")
                     currtime = DateAdd(DateInterval.Second, timethresh, currtime)
 
                     If (Eventdata(offset0) = &H80) And (Eventdata(offset0 + 1) = 1) Then
@@ -647,12 +649,13 @@ botm:
                 Dim hrstime As String
                 hrstime = ""
                 nextblock = nextblock - blockaddr
-                If nextblock > Eventdata.Count Then
+                If nextblock > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 If Not (Eventdata(nextblock) = &H80) Then  ' need not to find waveform here'
                     Exit Do
                 End If
+                If zz > UBound(Blockaddrs) Then ReDim Preserve Blockaddrs(zz)
                 Blockaddrs(zz) = nextblock
                 zz = zz + 1
                 ' For these blocks, channel A's time mark is at offsets 8 to 15. Channel B's
@@ -693,7 +696,7 @@ botm:
                 'dates are good (so far)
                 endhour = CInt(Val(Hex(EvHeadData(39))))
             Else
-                endhour = 24
+                endhour = CInt(Val(Hex(EvHeadData(39))) + 24)
             End If
             zz = 0
             Blockaddrs(zz) = &HE0
@@ -738,7 +741,7 @@ botm:
                 End If
 
                 For jj = 1 To hourscount ' this is the number of waveforms each hour
-                    Prtline = CStr(currtime)
+                    Prtline = currtime.ToString("T")
                     currtime = DateAdd(DateInterval.Second, timethresh, currtime)
 
                     If (Eventdata(offset0) = &H80) And (Eventdata(offset0 + 1) = 1) Then

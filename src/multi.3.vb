@@ -188,9 +188,9 @@ Partial Public Class Multi
                 NumChans = EChanCount(EvHeadData(6))
                 ' Bytes 32-33 hold a count of 256-byte blocks, low byte first. One block is the
                 ' header, and each sample takes two bytes per channel. Example: 11 blocks and 8
-                ' channels give 10 * 256 / 16 = 160 samples. The division is floating point, and
-                ' assigning to Int32 rounds to nearest rather than truncating.
-                Nsamples = ((EvHeadData(32) + (EvHeadData(33) * 256) - 1) * 256) / (NumChans * 2)
+                ' channels give 10 * 256 / 16 = 160 samples. A part sample left at the end is not
+                ' counted.
+                Nsamples = ((EvHeadData(32) + (EvHeadData(33) * 256) - 1) * 256) \ (NumChans * 2)
                 'Data Conversion
                 ThePtr = 256
                 ' this value represent a single off value
@@ -204,7 +204,7 @@ Partial Public Class Multi
                     ' Rows already written stay in the file.
                     If Eventdata(ThePtr) = &H80 And Eventdata(ThePtr + 1) = &H2 Then
                         'ok this is a end marker
-                        MsgBox("Unexpected end marker at record " & I, MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2)
+                        MsgBox("Unexpected end marker at record " & I, MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2)
                         Exit For
                     End If
                     For J = 1 To 3
@@ -278,16 +278,18 @@ Partial Public Class Multi
                 Do Until VDVCumAddr2 = MxOLAddr
                     Outhead = ""
                     VDVCumAddr2 = VDVCumAddr2 - VDVCumAddr
-                    ' A link past the end of Eventdata, or a record that does not start with &H80,
-                    ' ends the summary list early. Nothing else reports it.
-                    If (VDVCumAddr2 > Eventdata.Count) Then
+                    ' A link to a 32-byte record not wholly in Eventdata, or a record that does not
+                    ' start with &H80, ends the summary list early. Nothing else reports it.
+                    If (VDVCumAddr2 > Eventdata.Count - 32) Then
                         Exit Do
                     End If
                     If (Eventdata(VDVCumAddr2) <> &H80) Then
                         Exit Do
                     End If
-                    ' Record start indices go in slots 1 to 25, so the hour loop can revisit them.
-                    ' Slot 0 is set to &HE0 afterwards.
+                    ' Record start indices go in slots 1 on, so the hour loop can revisit them; the
+                    ' array grows for a recording of more than 25 hours. Slot 0 is set to &HE0
+                    ' afterwards.
+                    If I > UBound(faraddr) Then ReDim Preserve faraddr(I)
                     faraddr(I) = VDVCumAddr2
                     I = I + 1
                     ' In this record, the date is at +21..+23, the time at +20, +19, +18 (the
@@ -304,7 +306,8 @@ Partial Public Class Multi
                 svfs.WriteLine(Outhead)
                 svfs.WriteLine(",L,V,T")
                 ThePtr = 256 ' data starts after file header 
-                Scale1 = evalue(0, 1, EvHeadData(12) And &HF)
+                ' The rows are channel B's, as are the labels and hour peaks above.
+                Scale1 = evalue(0, 1, EvHeadData(12) And &HF0)
                 'output Data
                 SecondCount = EvHeadData(13)
                 HourTime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
@@ -312,11 +315,11 @@ Partial Public Class Multi
                 ' as a decimal number, so &H23 gives 23, not 35.
                 HrOffset = Val(Hex(EvHeadData(19)))
                 ' Byte 16 of the start date is compared with byte 36. When they match, the loop
-                ' runs to end hour byte 39; otherwise it runs to hour 24.
+                ' runs to end hour byte 39; otherwise the end is on the next day, 24 hours on.
                 If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
                     HrOffsetTime = Val(Hex(EvHeadData(39)))
                 Else
-                    HrOffsetTime = 24
+                    HrOffsetTime = Val(Hex(EvHeadData(39))) + 24
                 End If
 
                 VDVCumAddr = 0
@@ -373,7 +376,7 @@ Partial Public Class Multi
                         Exit Do
                     End If
                     For J1 = 1 To HrCont
-                        Outhead = HourTime
+                        Outhead = HourTime.ToString("T")
                         NxtHourTime = DateAdd(DateInterval.Second, SecondCount, HourTime)
                         HourTime = NxtHourTime
                         ' Exit Do leaves both the row loop and the hour loop, so no rows are
@@ -422,12 +425,13 @@ Partial Public Class Multi
                     Do Until VDVCumAddr2 = MxOLAddr
                         Outhead = ""
                         VDVCumAddr2 -= VDVCumAddr
-                        If (VDVCumAddr2 > Eventdata.Count) Then
+                        If (VDVCumAddr2 > Eventdata.Count - 32) Then
                             Exit Do
                         End If
                         If (Eventdata(VDVCumAddr2) <> &H80) Then
                             Exit Do
                         End If
+                        If I > UBound(VDVCumAddrArr) Then ReDim Preserve VDVCumAddrArr(I)
                         VDVCumAddrArr(I) = VDVCumAddr2
                         I = I + 1
                         ' In this record, channel A's date is at +13..+15, its time at +12, +11,
@@ -463,7 +467,7 @@ Partial Public Class Multi
                     If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
                         HrOffsetTime = Val(Hex(EvHeadData(39)))
                     Else
-                        HrOffsetTime = 24
+                        HrOffsetTime = Val(Hex(EvHeadData(39))) + 24
                     End If
 
                     VDVCumAddr = 0
@@ -504,7 +508,7 @@ Partial Public Class Multi
                             Exit Do
                         End If
                         For J1 = 1 To HrCont
-                            Outhead = HourTime
+                            Outhead = HourTime.ToString("T")
                             NxtHourTime = DateAdd(DateInterval.Second, SecondCount, HourTime)
                             HourTime = NxtHourTime
                             If (Eventdata(Icount) = &H80) And (Eventdata(Icount + 1) = &H1) Then
@@ -577,12 +581,13 @@ Partial Public Class Multi
                         Do Until VDVCumAddr2 = MxOLAddr
                             Outhead = ""
                             VDVCumAddr2 = VDVCumAddr2 - VDVCumAddr
-                            If (VDVCumAddr2 > Eventdata.Count) Then
+                            If (VDVCumAddr2 > Eventdata.Count - 32) Then
                                 Exit Do
                             End If
                             If (Eventdata(VDVCumAddr2) <> &H80) Then
                                 Exit Do
                             End If
+                            If I > UBound(VDVCumAddrArr) Then ReDim Preserve VDVCumAddrArr(I)
                             VDVCumAddrArr(I) = VDVCumAddr2
                             I = I + 1
                             Outhead = Edate(Eventdata(VDVCumAddr2 + 21), Eventdata(VDVCumAddr2 + 22), Eventdata(VDVCumAddr2 + 23))
@@ -765,7 +770,7 @@ Partial Public Class Multi
                             Do Until VDVCumAddr2 = MxOLAddr
                                 Outhead = ""
                                 VDVCumAddr2 -= VDVCumAddr
-                                If (VDVCumAddr2 > Eventdata.Count) Then
+                                If (VDVCumAddr2 > Eventdata.Count - 32) Then
                                     Exit Do
                                 End If
                                 If (Eventdata(VDVCumAddr2) <> &H80) Then

@@ -140,7 +140,7 @@ Partial Public Class Multi
                 Dim numrecords As Integer
                 ' Bytes 32-33 give the page count, and the first 256-byte page is the header. So 5
                 ' pages with 4 channels give 4*256/(4*2) = 128 records.
-                numrecords = CInt(((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) / (numcahans * 2))  ' multiply by pages = 256 to get numrecords
+                numrecords = ((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) \ (numcahans * 2)  ' multiply by pages = 256 to get numrecords
                 Dim offset As Integer
                 offset = 256
                 Dim xconvert, yconvert As Single
@@ -154,7 +154,7 @@ Partial Public Class Multi
                     ' the table early.
                     If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H2) Then
                         ' Check for end of waveform marker respectively
-                        MsgBox("Unexpected end marker at record " & CStr(record), vbCritical + vbQuestion + vbDefaultButton2)
+                        MsgBox("Unexpected end marker at record " & CStr(record), vbCritical + vbDefaultButton2)
                         Exit For
                     End If
                     For chan = 1 To 3 'X Y Z
@@ -217,7 +217,7 @@ Partial Public Class Multi
             Do Until x = nextevent
                 side = ""
                 x -= eventstart
-                If x > Eventdata.Count Then
+                If x > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 ' Every linked record starts with &H80, and anything else ends the walk.
@@ -226,6 +226,7 @@ Partial Public Class Multi
                 End If
                 ' evptr keeps each record's offset for the hourly loops below. Slot 0 is set
                 ' separately for the first hour.
+                If eventcount > UBound(evptr) Then ReDim Preserve evptr(eventcount)
                 evptr(eventcount) = x
                 eventcount += 1
                 side = CStr(Etime(Eventdata(CInt(x + 14)), Eventdata(CInt(x + 15)), 0))
@@ -456,12 +457,13 @@ Partial Public Class Multi
             Do Until x = nextevent
                 side = ""
                 x -= eventstart
-                If x > Eventdata.Count Then
+                If x > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 If Not Eventdata(CInt(x)) = &H80 Then
                     Exit Do
                 End If
+                If eventcount > UBound(evptr) Then ReDim Preserve evptr(eventcount)
                 evptr(eventcount) = x
                 eventcount += 1
                 ' Each row starts with a separator, so the first column stays empty.
@@ -484,8 +486,9 @@ Partial Public Class Multi
             Dim eventstart1, eventend, framestart, frameend As Integer
             Dim counter, count3 As Integer
 
-            ' interval, from the low nibble of byte 12, scales all three trace columns.
-            interval = CSng(evalue(0, 1, EvHeadData(12) And &HF))
+            ' interval, from the high nibble of byte 12 (channel B, as the labels and
+            ' peaks above), scales all three trace columns.
+            interval = CSng(evalue(0, 1, EvHeadData(12) And &HF0))
             ' set tran sample interval value
 
             ravtime = CSng(EvHeadData(13))
@@ -497,9 +500,8 @@ Partial Public Class Multi
             If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
                 eventend = CInt(Val(Hex(EvHeadData(39))))
             Else
-                ' Unlike the immediate branch, a date change ends the loop at hour 24 without
-                ' adding the end hour.
-                eventend = 24
+                ' As in the immediate branch, a date change adds 24 to the end hour.
+                eventend = CInt(Val(Hex(EvHeadData(39))) + 24)
             End If
             eventcount = 0
             evptr(eventcount) = 224
@@ -540,9 +542,9 @@ Partial Public Class Multi
                     Exit Do
                 End If
                 For counter = 1 To numevents
-                    ' CStr writes the full date and time in the current culture's format, unlike
-                    ' the HH:mm:ss used for immediate events.
-                    side = CStr(eventtime)
+                    ' The time of day (also after midnight) in the current culture's long time
+                    ' format, unlike the HH:mm:ss used for immediate events.
+                    side = eventtime.ToString("T")
                     eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
                     eventtime = eventtim3
                     If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H1) Then
@@ -585,12 +587,13 @@ Partial Public Class Multi
 
                 side = ""
                 x -= eventstart
-                If x > Eventdata.Count Then
+                If x > Eventdata.Count - 32 Then
                     Exit Do
                 End If
                 If Not Eventdata(CInt(x)) = &H80 Then
                     Exit Do
                 End If
+                If eventcount > UBound(evptr) Then ReDim Preserve evptr(eventcount)
                 evptr(eventcount) = x
                 eventcount += 1
                 ' Continuous records keep the channel A date, time and peak at bytes 8-15, and
@@ -636,7 +639,7 @@ Partial Public Class Multi
             If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then ' correct pre average display
                 eventend = CInt(Val(Hex(EvHeadData(39))))
             Else
-                eventend = 24
+                eventend = CInt(Val(Hex(EvHeadData(39))) + 24)
             End If
 
             eventcount = 0 ' Tran header counter
@@ -681,7 +684,7 @@ Partial Public Class Multi
                 End If
 
                 For twave = 1 To numevents
-                    side = CStr(eventtime)
+                    side = eventtime.ToString("T")
                     eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
                     eventtime = eventtim3
 

@@ -40,21 +40,23 @@ Public Class ChartTests
     End Function
 
     ''' <summary>
-    ''' Two hours (10:00 to 12:00) of interval records from byte 256, each hour closed by a 32-byte
-    ''' hour block (&amp;H80 first, 1 hour values at 8-13, next address at 28); rec bytes a record,
-    ''' per records an hour, value of record k of hour h = 100 * h + k (B words: negated).
+    ''' n hours from 10:00 (n = 2: to 12:00; n >= 14: the end is on the next day) of interval
+    ''' records from byte 256, each hour closed by a 32-byte hour block (&amp;H80 first, 1 hour
+    ''' values at 8-13, next address at 28); rec bytes a record, per records an hour, value of
+    ''' record k of hour h = 100 * h + k (B words: negated).
     ''' VDV events (&amp;H40) add 60 contour records after their 120 VDV records.
     ''' </summary>
-    Shared Function Hours(ByVal type As Integer, ByVal rec As Integer, ByVal per As Integer) As Byte()
+    Shared Function Hours(ByVal type As Integer, ByVal rec As Integer, ByVal per As Integer, Optional ByVal n As Integer = 2) As Byte()
         Dim vdv As Boolean = (type And &H40) = &H40
         Dim hourlen As Integer = rec * per + If(vdv And (type And &H20) = &H20, 360, 0)
-        Dim d() As Byte = Header(type, &H88, 256 + 2 * (hourlen + 32))
-        d(13) = 60 : d(39) = &H12
+        Dim d() As Byte = Header(type, &H88, 256 + n * (hourlen + 32))
+        Dim e As Integer = (10 + n) Mod 24
+        d(13) = 60 : d(39) = CByte((e \ 10) * 16 + e Mod 10) : d(36) = If(n < 14, &H15, &H16)
         Const S As Integer = &H10000
         d(26) = 1                                  'start address &H10000
         Dim pos As Integer = 256
         Dim link As Integer = 28
-        For h = 1 To 2
+        For h = 1 To n
             For k = 0 To hourlen \ 2 - 1
                 Word(d, pos + 2 * k, 100 * h + k \ (rec \ 2))
             Next
@@ -68,7 +70,7 @@ Public Class ChartTests
             pos += hourlen
             d(link) = CByte((S + pos) And 255) : d(link + 1) = CByte(((S + pos) >> 8) And 255) : d(link + 2) = 1
             d(pos) = &H80
-            Word(d, pos + 8, 0) : d(pos + 8) = CByte(h * 10) : d(pos + 10) = 20 : d(pos + 12) = 30
+            Word(d, pos + 8, 0) : d(pos + 8) = CByte(h * 10 Mod 256) : d(pos + 10) = 20 : d(pos + 12) = 30
             link = pos + 28
             pos += 32
         Next

@@ -156,7 +156,8 @@ Public Class EventTests
         Assert.That(TestSupport.Messages, [Is].EqualTo({"File written: " & f}))
     End Sub
 
-    ' Job 41: in test mode the raw data button writes every byte, 16 to a line.
+    ' Job 41: in test mode the raw data button writes the tag on a line of its own, the header
+    ' lines, then every byte, 16 to a line.
     <Test>
     Public Sub RawDataWritesEveryByte()
         Util1.testmode = 1
@@ -166,8 +167,8 @@ Public Class EventTests
             Dim f = Answer("raw4.csv")
             ev.Button5.PerformClick()
             Dim lines = File.ReadAllLines(f)
-            Assert.That(lines(0), [Is].EqualTo("V9000Event Number,4"))
-            Dim data = lines.Skip(Array.IndexOf(lines, "", 7) + 1).Where(Function(l) l <> "").ToArray()
+            Assert.That(lines.Take(2), [Is].EqualTo({"V9000", "Event Number,4"}))
+            Dim data = lines.Skip(Array.IndexOf(lines, "", 8) + 1).Where(Function(l) l <> "").ToArray()
             Assert.That(data.Length, [Is].EqualTo((ev.Eventdata.Length + 15) \ 16))
             Assert.That(data(0).Split(","c).Skip(1).Take(16).Select(Function(x) CByte(x)), [Is].EqualTo(ev.Eventdata.Take(16)))
         Finally
@@ -417,6 +418,9 @@ Public Class EventTests
     ' from 8-9; &HA0: A (8-9) then B (16-17), and B's words after A's in each record; one record a
     ' minute from 10:20 to 12:10. &H40: period and event VDV, each hour's VDV (8-13) with the
     ' cumulative VDV (ending at the event VDV), then 30 s records (the last hour one short) in 0.001.
+    ' Then events opened from bytes, 26 hours from 10:00 to 12:00 the next day, A in mm/s, B in g:
+    ' every hour is written (&H30's records, channel B's, in g), and Download Events' export
+    ' (Multi) writes the same file.
     <Test>
     Public Sub ExportHourlyLayouts()
         Dim u = Util1.EUnits("", 1)
@@ -455,6 +459,24 @@ Public Class EventTests
                 Assert.That(c(v + 1 + 81), Does.StartWith("11:00:30,"))
                 Assert.That(cells(v + 1 + 81).Skip(1), [Is].EqualTo(Enumerable.Range(0, 3).Select(Function(a) ChartData.EWord(d, b(0) + 38 + 2 * a) * 0.001)).Within(0.0001))
             End If
+        Next
+        For Each t In {&H30, &HA0, &H40}
+            Dim per = If(t = &H40, 120, 60)
+            Dim d = ChartTests.Hours(t, If(t = &HA0, 12, 6), per, 26)
+            d(12) = &H21
+            Dim f = Answer("night" & Hex(t) & ".csv")
+            ChartTests.OpenEvent(d).Button3.PerformClick()
+            Dim c = File.ReadAllLines(f)
+            Dim v = Array.IndexOf(c, If(t = &H40, ",X,Y,Z", ",L,V,T"))
+            Assert.That(c.Length - v - 1, [Is].EqualTo(26 * per - If(t = &H40, 0, 1)), Hex(t))
+            ' Record 0 of hour 15 (00:00): 1500 counts.
+            Dim a = 1500 * If(t = &H30, 0.0025, If(t = &H40, 0.001, 0.025))
+            Dim row = c(v + 1 + 14 * per).Split(","c)
+            Assert.That(row(0), [Is].EqualTo("00:00:00"), Hex(t))
+            Assert.That(row.Skip(1).Select(Function(x) CDbl(x)), [Is].EqualTo({a, a, a, -3.75, -3.75, -3.75}.Take(If(t = &HA0, 6, 3))).Within(0.0001), Hex(t))
+            Dim g = Path.Combine(Dir, "nightm" & Hex(t) & ".csv")
+            GetType(Multi).GetMethod("ExportEvent", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New Multi With {.Eventdata = d}, {g})
+            Assert.That(File.ReadAllLines(g), [Is].EqualTo(c), Hex(t))
         Next
     End Sub
 End Class
