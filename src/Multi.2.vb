@@ -20,6 +20,8 @@ Partial Public Class Multi
 
         Do
             If BlocksDone >= blocks Then Exit Do
+            ' Cancel stops the download; MultiEvents then stops too.
+            If DlCancel = 1 Then Exit Do
             If (blocks - BlocksDone) >= maxblocksize Then
                 blocksizenow = maxblocksize
             Else
@@ -89,9 +91,9 @@ Partial Public Class Multi
         Channels = EChanCount(Evlocal(6))
 
         ' Header bytes 32 and 33 give a little-endian count of 256-byte blocks; the header block
-        ' is dropped, then split by 2 bytes per channel. Example: 5 blocks and 2 channels give
-        ' 1024 / 4 = 256 records.
-        Records = ((Evlocal(32) + Evlocal(33) * 256 - 1) * 256) / (2 * Channels)
+        ' is dropped, then split by 2 bytes per channel, whole records only. Example: 5 blocks and
+        ' 3 channels give 1024 \ 6 = 170 records.
+        Records = ((Evlocal(32) + Evlocal(33) * 256 - 1) * 256) \ (2 * Channels)
         addr = 256
         ResAmax = 0
         ResBmax = 0
@@ -99,7 +101,7 @@ Partial Public Class Multi
             ' An 80 02 pair where a record should start ends the scan early, leaving the maxima
             ' found so far.
             If Eventdata(addr) = &H80 And Eventdata(addr + 1) = &H2 Then
-                MsgBox("Unexpected end marker at record " & k, MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2)
+                MsgBox("Unexpected end marker at record " & k, MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2)
                 Exit Sub
             End If
             ' Each axis is a big-endian 16-bit two's-complement value; bytes FF FE give (65534 +

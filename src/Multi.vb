@@ -20,6 +20,7 @@ Partial Public Class Multi
     Dim DlSave As Integer = 0
     Dim DlExport As Integer = 0
     Dim DlPrintPDF As Integer = 0
+    Dim DlCancel As Integer = 0
     Dim DlSavePrefix As String = ""
     Dim DlExportPrefix As String = ""
     Dim DlPrintPDFPrefix As String = ""
@@ -251,7 +252,13 @@ Partial Public Class Multi
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Me.Close()
+        ' While the events load inside Form Load, Cancel stops the loop, which then closes the
+        ' form once Load has returned (an MDI child closed inside its own Load fails under Mono).
+        If Button2.Text = "Cancel" Then
+            DlCancel = 1
+        Else
+            Me.Close()
+        End If
     End Sub
 
     Private Sub MultiEvents()
@@ -299,6 +306,8 @@ Partial Public Class Multi
             Tracee = marray(mcou, 1)
             LogEventLoad(TotalAccels, TotalBccels, Traces, Tracee, inlen, Lpointer, Blocksize)
             Application.DoEvents()
+            ' After Cancel nothing more is printed, saved, exported or deselected.
+            If DlCancel = 1 Then Exit For
 
             ' EvHeadData gets EvData bytes 1 to 255, and indexes 0 and 256 stay 0. Header bytes
             ' 193 to 255 then become GPSData(1) to GPSData(63), with the array growing one slot
@@ -645,11 +654,12 @@ Partial Public Class Multi
             ' Lets the window repaint and handle clicks between events, since the whole loop runs
             ' inside Form Load.
             Application.DoEvents()
+            If DlCancel = 1 Then Exit For
 
         Next
+        If DlCancel = 1 Then BeginInvoke(New MethodInvoker(AddressOf Close))
         Label5.Text = "Completed "
-        ' The same Button2 handler closes the form; only the caption changes once all events are
-        ' done.
+        ' With the caption Exit, the Button2 handler closes the form.
         Button2.Text = "Exit"
 
     End Sub

@@ -13,8 +13,8 @@ Public Class index
 
 
     ''' <summary>
-    ''' Iarray is keyed by event number (0 to 10000) with record bytes at 1 to 64, while IndexSelect
-    ''' is keyed by grid row position, not by event number.
+    ''' Iarray is keyed by event number (0 to 10000) with record bytes at 1 to 64, and IndexSelect
+    ''' by event number too, so a selection stays with its event when the grid is sorted.
     ''' </summary>
     Public Iarray(10000, 64)
     Public IndexSelect(10000)
@@ -69,8 +69,8 @@ Public Class index
                 .Columns(8).SortMode = DataGridViewColumnSortMode.NotSortable
             End If
 
-            ' Date, Time and Size cannot be sorted. Sorting by any other column reorders rows, but
-            ' IndexSelect still follows row position.
+            ' Date, Time and Size cannot be sorted. Sorting by any other column reorders rows, and
+            ' IndexSelect follows the event number in column 0.
             .Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
             .Columns(2).SortMode = DataGridViewColumnSortMode.NotSortable
             .Update()
@@ -81,12 +81,12 @@ Public Class index
         ' Clicks on the header row give RowIndex -1 and are ignored.
         If e.RowIndex >= 0 And e.RowIndex < DataGridView1.Rows.Count Then
             DataGridView1.Rows(e.RowIndex).Cells(0).Selected = True
-            If (IndexSelect(e.RowIndex) = 0) Then
-                IndexSelect(e.RowIndex) = 1
+            If (IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 0) Then
+                IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 1
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Value = "Selected"
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Style.BackColor = Color.Cornsilk
             Else
-                IndexSelect(e.RowIndex) = 0
+                IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 0
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Value = ""
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Style.BackColor = SystemColors.Window
             End If
@@ -106,12 +106,12 @@ Public Class index
         If e.RowIndex >= 0 And e.RowIndex < DataGridView1.Rows.Count Then
             DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Selected = False
             DataGridView1.Rows(e.RowIndex).Cells(0).Selected = True
-            If (IndexSelect(e.RowIndex) = 0) Then
-                IndexSelect(e.RowIndex) = 1
+            If (IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 0) Then
+                IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 1
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Value = "Selected"
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Style.BackColor = Color.Cornsilk
             Else
-                IndexSelect(e.RowIndex) = 0
+                IndexSelect(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = 0
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Value = ""
                 DataGridView1.Rows(e.RowIndex).Cells(9 + chboff).Style.BackColor = SystemColors.Window
             End If
@@ -343,7 +343,7 @@ Public Class index
         For event_no = IndexCount To IndexCount + 49
             ' Stops at the last grid row when the final page holds fewer than 50 rows.
             If event_no = DataGridView1.Rows.Count Then
-                Exit Sub
+                Exit For
             End If
 
 
@@ -434,6 +434,10 @@ Public Class index
                 End If
             End If
         Next
+        font15.Dispose()
+        font12.Dispose()
+        font10.Dispose()
+        font9.Dispose()
 
     End Sub
 
@@ -444,7 +448,7 @@ Public Class index
     Public Sub IndexRowDeselect(rowno)
 
 
-        IndexSelect(rowno) = 0
+        IndexSelect(DataGridView1.Rows(rowno).Cells(0).Value) = 0
         DataGridView1.Rows(rowno).Cells(9 + chboff).Value = ""
         DataGridView1.Rows(rowno).Cells(9 + chboff).Style.BackColor = SystemColors.Window
 

@@ -18,6 +18,12 @@ Public Class vib9000Parent
                 Dim eitem As Integer
                 Oilstring = Vfil
                 bdata = My.Computer.FileSystem.ReadAllBytes(Oilstring)
+                ' A file shorter than its 256-byte header is no event: it is skipped with a message
+                ' before anything is cleared, and the other dropped files still open.
+                If bdata.Length < 256 Then
+                    MsgBox("Not an event file: " & Oilstring, MsgBoxStyle.Exclamation)
+                    Continue For
+                End If
                 ' Only indices 1 to 64 are cleared, so values from the previous file do not carry
                 ' over into this one; index 0 is left as it was.
                 For eitem = 1 To 64
@@ -27,8 +33,7 @@ Public Class vib9000Parent
                 ' ReDim without Preserve gives a fresh zeroed array of 257 elements (0 to 256);
                 ' only 0 to 255 are filled, so element 256 is always 0.
                 ReDim EvHeadData(256)
-                ' The first 256 bytes are the header. A file shorter than 256 bytes throws here,
-                ' after eisdata has already been cleared.
+                ' The first 256 bytes are the header.
                 For bitem = 0 To 255
                     EvHeadData(bitem) = bdata(bitem)
                 Next
@@ -125,6 +130,10 @@ Public Class vib9000Parent
             Oilstring = OpenFileDialog.FileName
 
             bdata = My.Computer.FileSystem.ReadAllBytes(Oilstring)
+            If bdata.Length < 256 Then
+                MsgBox("Not an event file: " & Oilstring, MsgBoxStyle.Exclamation)
+                Exit Sub
+            End If
             For eitem = 1 To 64
                 eisdata(eitem) = 0
             Next

@@ -260,17 +260,53 @@ Public Class EventTests
             Util1.VibFilePath = keep
             EndMulti()
         End Try
+        ' Cancel while event 2 loads (1 kB a request): event 1 stays saved, no later one is.
+        Dim sub2 = Path.Combine(Dir, "cancel")
+        Directory.CreateDirectory(sub2)
+        Dim keepBlocks = Util1.TCPMaxBlockSize
+        Util1.VibFilePath = sub2
+        Util1.TCPMaxBlockSize = 1
+        Dim mf = Vib9000.My.MyProject.Forms.Multi
+        Dim t As New Timer With {.Interval = 10}
+        AddHandler t.Tick, Sub()
+                               If mf.Label5.Text.StartsWith("Loading Event 2 ") Then t.Stop() : mf.Button2.PerformClick()
+                           End Sub
+        Try
+            TestSupport.FocusMain()
+            M.DownloadEventsToolStripMenuItem.PerformClick()
+            TestSupport.Pump(200)
+            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            ds.RadioButton2.Checked = True
+            ds.CheckBox2.Checked = True
+            ds.CheckBox3.Checked = False
+            t.Start()
+            ds.Button1.PerformClick()
+            TestSupport.Pump(100)
+            Assert.That(mf.IsDisposed)
+            Assert.That(Directory.GetFiles(sub2).Select(Function(f) Path.GetFileName(f)), [Is].EqualTo({"ev1.vib"}))
+        Finally
+            t.Stop()
+            Util1.VibFilePath = keep
+            Util1.TCPMaxBlockSize = keepBlocks
+        End Try
     End Sub
 
-    ' Job 8 with "selected": only the selected rows are downloaded, and each is deselected.
+    ' Job 8 with "selected": only the selected rows are downloaded, and each is deselected. Rows
+    ' are clicked on a grid sorted down by Event No., then up again: a click toggles the event
+    ' the row shows, so event 1, clicked once each way, ends unselected.
     <Test>
     Public Sub DownloadSelectedDeselectsItsRows()
         Dim g = OpenIndex().DataGridView1
         For Each r As DataGridViewRow In g.Rows
             If CStr(r.Cells(13).Value) = "Selected" Then CellEvent(g, "OnCellClick", r.Index)
         Next
-        CellEvent(g, "OnCellClick", 2)
-        CellEvent(g, "OnCellClick", 4)
+        g.Sort(g.Columns(0), ComponentModel.ListSortDirection.Descending)
+        CellEvent(g, "OnCellClick", 3)
+        CellEvent(g, "OnCellClick", 1)
+        CellEvent(g, "OnCellClick", 5)
+        g.Sort(g.Columns(0), ComponentModel.ListSortDirection.Ascending)
+        CellEvent(g, "OnCellClick", 0)
+        Assert.That(g.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(13).Value) = "Selected").Select(Function(r) CInt(r.Cells(0).Value)), [Is].EqualTo({3, 5}))
         Dim sub1 = Path.Combine(Dir, "sel")
         Directory.CreateDirectory(sub1)
         Dim keep = Util1.VibFilePath
@@ -291,7 +327,7 @@ Public Class EventTests
                 Assert.That(File.Exists(sub1 & "\ev" & n & ".csv"), [Is].EqualTo(n = 3 Or n = 5), "csv " & n)
             Next
             Assert.That(g.Rows.Cast(Of DataGridViewRow).Count(Function(r) CStr(r.Cells(13).Value) = "Selected"), [Is].EqualTo(0))
-            Assert.That(Vib9000.My.MyProject.Forms.index.IndexSelect(2), [Is].EqualTo(0))
+            Assert.That({OpenIndex().IndexSelect(3), OpenIndex().IndexSelect(5)}, [Is].EqualTo({0, 0}))
         Finally
             Util1.VibFilePath = keep
             EndMulti()
@@ -396,8 +432,8 @@ Public Class EventTests
         End Try
     End Sub
 
-    ' A .vib shorter than its 256-byte header: File > Open and a drop throw inside their handler
-    ' (the user gets the unhandled-exception dialog) and show no event window; the drop stops there.
+    ' A .vib shorter than its 256-byte header: File > Open and a drop show a message and no event
+    ' window for it; the drop goes on to the next file.
     <Test>
     Public Sub ShortFileOpensNoWindow()
         Dim f = Path.Combine(Dir, "short.vib"), good = Path.Combine(Dir, "good.vib")
@@ -405,12 +441,14 @@ Public Class EventTests
         File.WriteAllBytes(f, New Byte(199) {})
         Clean()
         TestSupport.FileAnswer = f
-        Assert.Throws(Of IndexOutOfRangeException)(Sub() M.OpenToolStripMenuItem.PerformClick())
-        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {f, good}), 0, 10, 10, DragDropEffects.Link, DragDropEffects.Link)
-        Dim ex = Assert.Throws(Of TargetInvocationException)(Sub() GetType(Form).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(M, {args}))
-        Assert.That(ex.InnerException, [Is].TypeOf(Of IndexOutOfRangeException))
+        M.OpenToolStripMenuItem.PerformClick()
         TestSupport.Pump(100)
         Assert.That(M.MdiChildren.OfType(Of eventheader).Where(Function(e) e.Visible), [Is].Empty)
+        Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {f, good}), 0, 10, 10, DragDropEffects.Link, DragDropEffects.Link)
+        GetType(Form).GetMethod("OnDragDrop", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(M, {args})
+        TestSupport.Pump(100)
+        Assert.That(M.MdiChildren.OfType(Of eventheader).Count(Function(e) e.Visible), [Is].EqualTo(1))
+        Assert.That(TestSupport.Messages, [Is].EqualTo({"Not an event file: " & f, "Not an event file: " & f}))
     End Sub
 
     ' ExportEvent's hourly layouts on events 3-6. &H30: hour maxima from block bytes 16-17; &H20:
