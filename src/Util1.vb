@@ -1724,7 +1724,7 @@ Module Util1 'general purpose routines
     End Sub
     Public Function NumbertoSuperScriptedUnicode(ByVal NumToConvert As Double, Optional ByVal Format As String = "") As String
         ' sample call "ms" & NumbertoSuperScriptedUnicode(-1.75) = ms-1.75
-        Dim Intermediate As String = NumToConvert.ToString(Format) 'just all characters -.0123456789
+        Dim Intermediate As String = NumToConvert.ToString(Format, Globalization.CultureInfo.InvariantCulture) 'just all characters -.0123456789
         Dim SuperscriptDict As New System.Collections.Generic.Dictionary(Of String, String)
         SuperscriptDict.Add("0", ChrW(8304))
         SuperscriptDict.Add("1", ChrW(185))
@@ -1767,7 +1767,7 @@ Module Util1 'general purpose routines
     Public Function Patodb(ByVal PatoConvert)
         Dim lp As Short = 100
         Select Case PatoConvert
-            Case 8000
+            Case Is >= 8000
                 lp = 152
             Case Is > 7130
                 lp = 151

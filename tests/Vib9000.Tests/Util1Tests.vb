@@ -15,6 +15,14 @@ Public Class Util1Tests
         Assert.That(Util1.EUnits("", &H20), [Is].EqualTo(" g"))
         Assert.That(Util1.EUnits("", &H40), [Is].EqualTo(" mm"))
         Assert.That(Util1.EUnits("x", 0), [Is].EqualTo("x"))
+        ' The VDV unit's exponent under a culture that writes -1,75.
+        Dim keep = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.That(Util1.EUnits("", 8), [Is].EqualTo(" ms" & ChrW(8315) & ChrW(185) & ChrW(183) & ChrW(8311) & ChrW(8309)))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = keep
+        End Try
     End Sub
 
     <Test>
