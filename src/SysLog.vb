@@ -247,6 +247,10 @@ Public Class SysLog
             ev.Graphics.DrawRectangle(Pens.Gray, xpos, ypos, width4, ht)
             xpos = xpos + width4
         Next
+        newFont15.Dispose()
+        newFont12.Dispose()
+        newFont10.Dispose()
+        newFont8.Dispose()
 
     End Sub
 
@@ -306,8 +310,7 @@ Public Class SysLog
 
         objWriter.WriteLine(result)
 
-        ' Grid row 0 is not exported; data lines start at row 1.
-        For i = 1 To DataGridView1.Rows.Count - 1
+        For i = 0 To DataGridView1.Rows.Count - 1
             result = (DataGridView1.Rows(i).Cells(0).Value)
             result = result + delimChar & (DataGridView1.Rows(i).Cells(1).Value)
             result = result + delimChar & (DataGridView1.Rows(i).Cells(2).Value)

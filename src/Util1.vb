@@ -496,7 +496,7 @@ Module Util1 'general purpose routines
                 End With
             Catch
                 MsgBox("Logger disconnected", vbInformation)
-                CommPortNumber = ""
+                Util1.CommPortNumber = "" ' the module's port (not the parameter), so callers see it
                 ReDim Preserve Inbytes(0 To Incount)
             End Try
         End If
@@ -566,7 +566,7 @@ Module Util1 'general purpose routines
             xxx = 0
             Incount = 0
             comm(CommPortNumber, Outbyte, outcount, blocksizek + 8)
-            If CommPortNumber = "" Then
+            If Util1.CommPortNumber = "" Then
                 Exit Do
             End If
             If Incount > 0 Then
@@ -676,7 +676,7 @@ Module Util1 'general purpose routines
             End If
         Catch ex As System.Exception
             If showstatus = 1 Then MsgBox(ex.Message & " Unable to read logger status", MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "Logger Connection")
-            ReDim StatData(1)
+            ReDim BriefData(1)
         End Try
     End Sub
 #End Region
@@ -1099,12 +1099,14 @@ Module Util1 'general purpose routines
                 occ = 0
                 orecords = 0
                 If slstno > 0 Then slno += 4096
-                oilimit = 1 + Int((slno - slstno) / upsize)
+                ' oilimit + 1 requests: from the one holding record slstno to the one holding the
+                ' last record, slno - 2 (slno is the count + 1).
+                oilimit = Int((slno - 2) / upsize) - Int(slstno / upsize)
                 'calculate starting blocks
                 ohcount = Int(slstno / upsize)
                 oim = ohcount * upsize
                 occ = 0
-                okm = Int(oim / 4) Mod 256
+                okm = Int(oim / 16) Mod 256 ' 16-byte records: 16 to each 256-byte step of okm
                 ook = 2
                 oki = 0
                 Vib9000Parent.ToolStripProgressBar1.Maximum = oilimit + 1
@@ -1326,7 +1328,7 @@ Module Util1 'general purpose routines
                         ohcount += 1
                         If ohcount = oievent Then
                             oki = 0
-                            ook = 0
+                            ook = 2 ' back to the system log's first page
                             okm = 0
                             occ = 0
                             ohcount = 0
@@ -1383,6 +1385,8 @@ Module Util1 'general purpose routines
                         sdchar = ""
                         If lcsc And b4 Then
                             sdchar = "W" 'write int or start/stop
+                        ElseIf (lcsc And b56) = b56 Then
+                            sdchar = "E" 'emails
                         ElseIf lcsc And b5 Then
                             sdchar = "A"  'alarms
                         ElseIf lcsc And b6 Then
@@ -1469,7 +1473,7 @@ Module Util1 'general purpose routines
                                 Case 38
                                     sdisplay = " Alarm CHB AL1 AL2"
                             End Select
-                        ElseIf sdchar = "S" Then
+                        ElseIf sdchar = "S" Or sdchar = "E" Then
                             .DataGridView1.Rows(rc).Cells(1).Value = Edate(cd(3), cd(4), cd(5))
                             .DataGridView1.Rows(rc).Cells(2).Value = Etime(cd(6), cd(7), cd(8))
 
@@ -1499,6 +1503,10 @@ Module Util1 'general purpose routines
                                     sdisplay = " SMS sending"
                                 Case &H42 ' 66
                                     sdisplay = " SMS sent"
+                                Case &H61 '97
+                                    sdisplay = " Email sending"
+                                Case &H62 ' 98
+                                    sdisplay = " Email sent"
                             End Select
                         ElseIf sdchar = "I" Then
                             Select Case lcsc
@@ -1525,6 +1533,7 @@ Module Util1 'general purpose routines
                 .DataGridView1.Focus()
 
             Catch ex As System.Exception
+                MsgBox(ex.Message & " Unable to read the system log file", MsgBoxStyle.Critical, "System Log")
             End Try
         End With
         ueiFormHold = Nothing

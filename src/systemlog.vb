@@ -69,6 +69,7 @@ Public Class systemlog
                 End If
             End If
         Else
+            slno = 0 ' no count read: nothing is opened
             MsgBox("Unable to read system log")
         End If
     End Sub

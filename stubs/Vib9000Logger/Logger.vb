@@ -3,12 +3,14 @@
 ' (flash image, clock, settings) and computes every reply from it. The program reaches it over TCP
 ' (Logger > Remote Connect) or as a serial port through a pty bridge (socat, see README).
 '
-'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows]
+'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows] [fullsyslog]
 '     PORT      TCP port on 127.0.0.1 (default 4660); several connections at once
 '     noevents  start with an empty memory (no events, index pointers 0, empty system log)
 '     nomodem   no modem battery: FE v answers 11 bytes instead of 15
 '     badrows   index rows 7-10 after the six events, copies of event 6's row: 7 with a wrong sum
 '               (byte 6), 8 erased (bytes 9-10 = 255), 9 of zero size (byte 7 = 0), 10 intact
+'     fullsyslog a full system log: 4096 "Switch on" records written before the usual ones, which
+'               overwrite the oldest
 '
 ' Framing: requests are Outbyte(1..n) of the program, the last byte = sum of the others mod 256
 ' (none for "i"). A request with a wrong sum, or unknown, gets no reply. Replies end with the same
@@ -155,6 +157,11 @@ Module Logger
             ClockBase = DateTime.Now
             ClockSetAt = DateTime.Now
             LoggingSince = DateTime.Now
+            If args.Contains("fullsyslog") Then
+                For i As Integer = 1 To SysLogMax
+                    AddSysLog(19, 0)
+                Next
+            End If
             If makeEvents Then
                 AddSysLog(&H80, 0)
                 AddSysLog(19, 0)

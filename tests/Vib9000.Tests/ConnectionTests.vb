@@ -152,6 +152,19 @@ Public Class ConnectionTests
                 Assert.That(Util1.CommPortNumber, Does.StartWith("/dev/ttyUSB"))
                 Assert.That(M.ToolStripStatusLabel1.Text, Does.StartWith("Connected: USB (/dev/ttyUSB").And.Contain("S/N 2051"))
                 Vib9000.My.MyProject.Forms.logconnect.Button1.PerformClick()
+                ' Unplugged (the device is gone): one message, and the next command searches again.
+                File.Delete("/dev/ttyUSB9")
+                TestSupport.Messages.Clear()
+                FactoryToolTests.EngineeringMenus(True)
+                Try
+                    M.FlashReadToolStripMenuItem.PerformClick()
+                    Vib9000.My.MyProject.Forms.FlashRead.Button1.PerformClick()
+                    TestSupport.Pump(300)
+                    Assert.That(TestSupport.Messages, Has.Exactly(1).EqualTo("Logger disconnected"))
+                    Assert.That(Util1.CommPortNumber, [Is].EqualTo(""))
+                Finally
+                    FactoryToolTests.EngineeringMenus(False)
+                End Try
             Finally
                 StandIn.StopBridge(dev, "/dev/ttyUSB9")
             End Try

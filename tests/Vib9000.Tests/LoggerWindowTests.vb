@@ -202,12 +202,24 @@ Public Class LoggerWindowTests
         F.SysLog.Button2.PerformClick()
         Assert.That(New FileInfo(vsl).Length, [Is].EqualTo(16 * msgs.Count + 1))
         Assert.That(File.ReadAllText(csv), Does.Contain(", Logging end - Remote off"))
+        ' Five lines of heading, then every grid row.
+        Assert.That(File.ReadAllLines(csv).Skip(5).Select(Function(l) l.Split(","c).Last()), [Is].EqualTo(msgs))
         ' Clear leaves only the logger's own "System log cleared" record.
         Shut(F.SysLog)
         F.systemlog.Button3.PerformClick()
         F.systemlog.Button1.PerformClick()
         Assert.That(F.systemlog.Label1.Text, [Is].EqualTo("1 System log Events"))
         Assert.That(Column(F.SysLog.DataGridView1, 5), [Is].EqualTo({" System log cleared"}))
+    End Sub
+
+    <Test>
+    Public Sub FullSystemLogListsEachRecordOnce()
+        StandIn.Start("fullsyslog")
+        StandIn.ConnectTcp()
+        Open(m.SystemLogToolStripMenuItem)
+        F.systemlog.Button1.PerformClick()
+        Assert.That(F.SysLog.DataGridView1.Rows.Count, [Is].EqualTo(4096))
+        Assert.That(F.SysLog.Label2.Text, [Is].EqualTo("4096 of 4096 system log events"))
     End Sub
 
     <Test>
@@ -230,6 +242,15 @@ Public Class LoggerWindowTests
         TestSupport.FileAnswer = again
         F.SysLog.Button1.PerformClick()
         Assert.That(File.ReadAllBytes(again), [Is].EqualTo(File.ReadAllBytes(vsl)))
+        ' Email records (codes &H61, &H62) carry bit 5 as alarms do.
+        Dim mail = Path.Combine(TestSupport.WorkDir, "mail.vsl")
+        File.WriteAllBytes(mail, {&H61, 0, &H16, &H12, &H26, &H10, &H20, &H30, 0, 1, 20, 0, 0, 0, 0, 0,
+                                  &H62, 0, &H16, &H12, &H26, &H10, &H21, 0, 0, 1, 22, 0, 0, 0, 0, 0, 0})
+        Shut(F.SysLog)
+        TestSupport.FileAnswer = mail
+        Open(m.ToolStripMenuItem4)
+        Assert.That(Column(F.SysLog.DataGridView1, 3), [Is].EqualTo({"E097", "E098"}))
+        Assert.That(Column(F.SysLog.DataGridView1, 5), [Is].EqualTo({" Email sending", " Email sent"}))
     End Sub
 
     <Test>
