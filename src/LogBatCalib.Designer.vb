@@ -35,7 +35,7 @@ Partial Class LogBatCalib
         'NumericUpDown3
         '
         Me.NumericUpDown3.Location = New System.Drawing.Point(91, 121)
-        Me.NumericUpDown3.Maximum = New Decimal(New Integer() {65536, 0, 0, 0})
+        Me.NumericUpDown3.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.NumericUpDown3.Name = "NumericUpDown3"
         Me.NumericUpDown3.Size = New System.Drawing.Size(102, 20)
         Me.NumericUpDown3.TabIndex = 9

@@ -28,8 +28,8 @@ Public Class LogTime
         outbytes(3) = DecimaltoBCD(MyDateTime.Second)
         outbytes(4) = DecimaltoBCD(MyDateTime.Minute)
         outbytes(5) = DecimaltoBCD(MyDateTime.Hour)
-        ' .NET numbers Sunday as 0 and Saturday as 6.
-        outbytes(6) = DecimaltoBCD(MyDateTime.DayOfWeek) ' Send 1=Monday....
+        ' .NET numbers Sunday as 0 and Saturday as 6, so Sunday becomes 7.
+        outbytes(6) = DecimaltoBCD((MyDateTime.DayOfWeek + 6) Mod 7 + 1) ' Send 1=Monday....
         outbytes(7) = DecimaltoBCD(MyDateTime.Day)
         outbytes(8) = DecimaltoBCD(MyDateTime.Month)
         ' Two-digit year, e.g. 2013 becomes 13, so only years 2000 to 2099 fit.

@@ -18,7 +18,8 @@ Module TCPUtil
     ''' <summary>
     ''' exitloop is the shared timeout flag. OnTimedEvent sets it to 1 on a thread-pool thread while
     ''' the poll loops read it. Every routine here resets and reuses it, including TCPStreamClear,
-    ''' so a nested call changes the caller's flag.
+    ''' so a nested call changes the caller's flag. TCPCommssave, TCPComms165 and TCPComms163 set it
+    ''' to 2 when they are done with a reply.
     ''' </summary>
     Dim exitloop As Integer
     Dim exit2 As Integer
@@ -434,6 +435,7 @@ Module TCPUtil
                                 Timer1.Stop()
                                 If insize > 0 Then
                                     If Incount >= insize Then
+                                        exitloop = 2 ' the whole reply: the outer loop ends too
                                         Exit Do
                                     End If
                                 End If
@@ -514,6 +516,7 @@ Module TCPUtil
             LogTCPConnect.Update()
             Threading.Thread.Sleep(500)
             Stream = client.GetStream
+            Stream.ReadTimeout = 2000
             ' Local buffer that shadows the shared Inbytes, so the reply buffer used by the comms
             ' routines is left untouched.
             Dim Inbytes As [Byte]() = New [Byte](client.ReceiveBufferSize) {}
@@ -543,7 +546,8 @@ Module TCPUtil
                     If Stream.CanRead Then
                         If Stream.DataAvailable = TriState.True Then
                             ' Once data starts, Read is called until 41 bytes are in. The timer
-                            ' only ends the wait for the first byte, not this loop.
+                            ' only ends the wait for the first byte; a Read that gets nothing for
+                            ' two seconds (ReadTimeout) throws, which ends the attempt.
                             While readans < 41
                                 read = client.GetStream.Read(Inbytes, readans, Inbytes.Length - readans)
                                 readans = readans + read
@@ -634,7 +638,7 @@ Module TCPUtil
                     Dim instream As Integer = 0
                     Dim instreamreadans As Integer = 0
                     instreamreadans = (client.GetStream.Read(instreamclr, 0, instreamclr.Length))
-                    LogTCPConnect.Label2.Text = instream & " cleared"
+                    LogTCPConnect.Label2.Text = instreamreadans & " cleared"
                     LogTCPConnect.Label2.Update()
                     Timer1.Stop()
                     Timer1.Interval = cltimems
@@ -677,7 +681,9 @@ Module TCPUtil
                         Stream.Close()
                         Exit Do
                     End If
-                    exitloop = 0
+                    ' 2 ends the exchange with what came in, once the reply is whole or the passes
+                    ' run out; the timer's 1 (timeout) and a lost link's 0 go round again.
+                    exitloop = 2
                     Incount = 0
                     Timer1.Stop()
                     ' Ten seconds for the first data, then 15 seconds between chunks.
@@ -920,6 +926,7 @@ Module TCPUtil
                                 Timer1.Stop()
                                 If insize > 0 Then
                                     If Incount >= insize Then
+                                        exitloop = 2 ' the whole reply: the outer loop ends too
                                         Exit Do
                                     End If
                                 End If
