@@ -22,6 +22,8 @@ Module AutoCollect
         CollectData.Show()
         Dim nextindex As Integer = 0 ' set to one if a new index is created
         logstatus(0)
+        ' A status that could not be read (the link lost) leaves StatData two bytes long.
+        If StatData.Length < 3 Then Exit Sub
         Dim statsn As Integer
         Dim statindex As Integer
         Dim statva As Integer
@@ -40,19 +42,18 @@ Module AutoCollect
             ' folder path.
             If Not (statindex = ((FileBytes(2)) + (256 * (FileBytes(3))))) Then
                 indexoffset = (FileBytes(2)) + (256 * (FileBytes(3)))
-                ' The logger's status is saved before any index or event is read.
-                My.Computer.FileSystem.WriteAllBytes(qfolder & "status.ind", Util1.StatData, False)
                 nextindex = 1
             End If
         Else
             My.Computer.FileSystem.CreateDirectory(qfolder)
-            My.Computer.FileSystem.WriteAllBytes(qfolder & "status.ind", Util1.StatData, False)
             nextindex = 1
         End If
         If nextindex = 1 Then
             CollectData.Label1.Text = "New Index"
             CollectData.Label1.Update()
-            logIndexThread()
+            ' A failed download saves nothing, and status.ind keeps the old index, so the next run
+            ' tries again.
+            If Not logIndexThread() Then Exit Sub
             ' Read index file and log up to max data block
             My.Computer.FileSystem.CreateDirectory(qfolder)
             DataSaveThread(qfolder & "index.ind")
@@ -115,12 +116,13 @@ Module AutoCollect
                     qaddrho = qrecord(3)
                     qaddrmo = qrecord(2)
                     qaddrlo = qrecord(1)
-                    LogEventThread(qaddrcs, qaddrho, qaddrmo, qaddrlo, qblocks, qmaxblocksize)
+                    If Not LogEventThread(qaddrcs, qaddrho, qaddrmo, qaddrlo, qblocks, qmaxblocksize) Then Exit Sub
 
                     DataSaveThread(qfolder & "ev" & qrec & ".vib")
                 End If
             Next
-
+            ' The logger's status is saved once its index and new events are.
+            My.Computer.FileSystem.WriteAllBytes(qfolder & "status.ind", Util1.StatData, False)
 
         End If
         ' Aborting its own thread raises ThreadAbortException, so nothing after this line runs.
@@ -177,13 +179,13 @@ Module AutoCollect
                     logIndexRecordThread(qrow) ' saves data in Inbytes
                     ' create record 
                     Dim qrecord(0 To 64) As Integer
-                    ' A reply of any other length leaves qrecord all zero. That row still passes
-                    ' the checksum (0 = 0), but it is rejected because byte 7 is 0, and 64 zero
-                    ' bytes are still appended to index.ind.
+                    ' A reply of any other length ends this run, so the row is read again next time.
                     If Inbytes.Length - 1 = 69 Then ' good reply
                         For i = 1 To 64
                             qrecord(i) = Inbytes(i + 3)
                         Next
+                    Else
+                        Exit Do
                     End If
                     ' print and date check current record
                     Dim bytes(0 To 64) As Object
@@ -224,7 +226,7 @@ Module AutoCollect
                         qaddrho = qrecord(3)
                         qaddrmo = qrecord(2)
                         qaddrlo = qrecord(1)
-                        LogEventThread(qaddrcs, qaddrho, qaddrmo, qaddrlo, qblocks, qmaxblocksize)
+                        If Not LogEventThread(qaddrcs, qaddrho, qaddrmo, qaddrlo, qblocks, qmaxblocksize) Then Exit Do
                         DataSaveThread(qfolder & "ev" & qrow & ".vib")
                     End If
                     CollectData.Label1.Text = "Updating Event Index " & qrow
@@ -251,18 +253,23 @@ Module AutoCollect
                     StatData(2) = qrow Mod 256
                     StatData(3) = Int(qrow / 256)
                     My.Computer.FileSystem.WriteAllBytes(qfolder & "status.ind", Util1.StatData, False)
-                    ' The loop exits only on equality, after the row has been handled and saved.
-                    If qrow = statindex Then Exit Do
+                    ' The loop exits once the logger's row is reached, or passed when its index has
+                    ' wrapped, after the row has been handled and saved.
+                    If qrow >= statindex Then Exit Do
                     If qrow = 5 Then Exit Do
                     qrow = qrow + 1
                 Loop
             End If
             CollectData.Close()
-        Catch
-            MsgBox("Stop")
+        Catch ex As Exception
+            CollectData.Close()
+            MsgBox("Stop: " & ex.Message)
         End Try
     End Sub
-    Sub LogEventThread(ByVal addrcs As Object, ByVal addrho As Object, ByVal addrmo As Object, ByVal addrlo As Object, ByVal blocks As Object, ByVal maxblocksize As Object)
+    ''' <summary>
+    ''' Downloads an event into DataBytes; False when it could not be read whole.
+    ''' </summary>
+    Function LogEventThread(ByVal addrcs As Object, ByVal addrho As Object, ByVal addrmo As Object, ByVal addrlo As Object, ByVal blocks As Object, ByVal maxblocksize As Object) As Boolean
 
         Dim outbuffer(0 To 8) As Byte
         Dim qstart As Integer = 0
@@ -296,7 +303,7 @@ Module AutoCollect
             If Not Incount = 8 + (n * 1024) Then
                 If Not Incount = 0 Then MsgBox("Data length incorrect: " & Util1.Incount)
                 ' trynext counts consecutive bad replies and is reset after a good one. After 4
-                ' the loop ends, and the caller still saves whatever DataBytes holds.
+                ' the loop ends and the download has failed.
                 trynext = trynext + 1
                 If trynext = 4 Then Exit Do
             Else
@@ -318,8 +325,13 @@ Module AutoCollect
 
             End If
         Loop
-    End Sub
-    Sub logIndexThread()
+        Return Not trynext = 4
+    End Function
+    ''' <summary>
+    ''' Downloads the index rows from the first event's block to the last event's into DataBytes,
+    ''' each row at row * 64; False when the download failed.
+    ''' </summary>
+    Function logIndexThread() As Boolean
         Dim outbuffer(0 To 8) As Byte
         Try
             Dim guideindexrow As Integer = 128 ' start at first row after boot records
@@ -344,14 +356,14 @@ Module AutoCollect
             Dim tlastindexrow As Integer
             lastindexrow = (StatData(2)) + (256 * (StatData(3)))
             tlastindexrow = (StatData(18)) + (256 * (StatData(19)))
-            ' The logger's index rows wrap. When the row last collected is above the current row,
-            ' 2047 is added so that the difference still counts forward.
+            ' The logger's index rows wrap. When the first event's row is above the last event's
+            ' row, 2047 is added so that the difference still counts forward.
             If tlastindexrow > lastindexrow Then lastindexrow = lastindexrow + 2047
             Dim nrowsremaining As Integer
             ' Each request covers nrows rows. Serial example: tlastindexrow 100, lastindexrow 300
-            ' and nrows 64 give 1 + Int(200 / 64) = 4 requests, starting at block Int(100 / 64) =
-            ' 1, which is row 64.
-            nrowsremaining = 1 + Int((lastindexrow - tlastindexrow) / nrows)
+            ' and nrows 64 give 1 + Int(300 / 64) - Int(100 / 64) = 4 requests, starting at block
+            ' Int(100 / 64) = 1, which is row 64.
+            nrowsremaining = 1 + Int(lastindexrow / nrows) - Int(tlastindexrow / nrows)
             blockcount = Int(tlastindexrow / nrows)
             qstart = blockcount * nrows
             qaddrlo = 0
@@ -361,7 +373,9 @@ Module AutoCollect
             qaddrho = Int(qstart / 1024) Mod 256
             qaddrcs = 0
 
-            Dim nextindexrow As Integer = 0
+            ' Rows before the first block read are left zero.
+            ReDim DataBytes(0 To qstart * 64 - 1)
+            Dim nextindexrow As Integer = qstart * 64
             Dim n As Integer
             Dim firstblock As Integer = 0
             Dim trynext As Integer = 0
@@ -415,12 +429,13 @@ Module AutoCollect
             CollectData.Label1.Text = "Index read " & nextindexrow
             CollectData.Label1.Update()
             If Not trynext = 4 Then
+                Return True
             End If
         Catch
             MsgBox("Logger not connected/index row overflow")
         End Try
 
-    End Sub
+    End Function
     Sub logIndexRecordThread(ByVal rec)
         Dim outbuffer(0 To 8) As Byte
         Try

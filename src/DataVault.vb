@@ -21,6 +21,8 @@ Public Class DataVault
 
         PathName = DataVaultPath & "vault"
 
+        ' Auto-Sync makes the vault folder and a folder for each logger; until then none is listed.
+        If Not Directory.Exists(PathName) Then Exit Sub
         D = Directory.GetDirectories(PathName)
 
         For Each DI In D
@@ -31,7 +33,8 @@ Public Class DataVault
         Next
 
         ' Setting the index raises SelectedIndexChanged, which sets LoggerName and refills the
-        ' vault list. With no subfolders this line throws.
+        ' vault list.
+        If ComboBox1.Items.Count = 0 Then Exit Sub
         ComboBox1.SelectedIndex = 0
 
         ComboBox2.Items.Clear()
@@ -46,7 +49,7 @@ Public Class DataVault
             ComboBox2.Items.Add(Mid(FileName, 3, Len(FileName) - 2))
         Next
 
-        ComboBox2.SelectedIndex = 0
+        If ComboBox2.Items.Count > 0 Then ComboBox2.SelectedIndex = 0
 
     End Sub
 
@@ -86,7 +89,7 @@ Public Class DataVault
             ComboBox2.Items.Add(Mid(FileName, 3, Len(FileName) - 2))
         Next
 
-        ComboBox2.SelectedIndex = 0
+        If ComboBox2.Items.Count > 0 Then ComboBox2.SelectedIndex = 0
 
     End Sub
 
@@ -116,6 +119,8 @@ Public Class DataVault
         ' The record count is a little-endian 16-bit value, so bytes 16 and 2 give 16 + 512 = 528.
         Imax = StatData(2) + 256 * StatData(3)
 
+        ' A grid that already has the four extra columns is already wide.
+        Dim wide As Boolean = index.DataGridView1.ColumnCount = 14
         index.DataGridView1.Rows.Clear()
         index.DataGridView1.ColumnCount = 10    ' index + event date, time, type, 4 peak values
 
@@ -125,7 +130,7 @@ Public Class DataVault
         If (StatData(6) And &H2) <> 0 Then
             toffset = 4
             index.DataGridView1.ColumnCount = 10 + toffset
-            index.DataGridView1.Width = index.DataGridView1.Width + 250
+            If Not wide Then index.DataGridView1.Width = index.DataGridView1.Width + 250
         End If
 
         Dim J As Integer

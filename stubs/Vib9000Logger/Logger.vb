@@ -3,12 +3,14 @@
 ' (flash image, clock, settings) and computes every reply from it. The program reaches it over TCP
 ' (Logger > Remote Connect) or as a serial port through a pty bridge (socat, see README).
 '
-'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows]
+'   mono Vib9000Logger.exe [PORT] [noevents] [nomodem] [badrows] [erased]
 '     PORT      TCP port on 127.0.0.1 (default 4660); several connections at once
 '     noevents  start with an empty memory (no events, index pointers 0, empty system log)
 '     nomodem   no modem battery: FE v answers 11 bytes instead of 15
 '     badrows   index rows 7-10 after the six events, copies of event 6's row: 7 with a wrong sum
 '               (byte 6), 8 erased (bytes 9-10 = 255), 9 of zero size (byte 7 = 0), 10 intact
+'     erased    short events 7-32 after the six, then rows 1-16 erased (255) and first event 17: a
+'               logger whose oldest events are gone
 '
 ' Framing: requests are Outbyte(1..n) of the program, the last byte = sum of the others mod 256
 ' (none for "i"). A request with a wrong sum, or unknown, gets no reply. Replies end with the same
@@ -160,6 +162,7 @@ Module Logger
                 AddSysLog(19, 0)
                 RecordStartEvents()
                 If args.Contains("badrows") Then AddBadRows()
+                If args.Contains("erased") Then AddErasedRows()
                 AddSysLog(21, 0)
             End If
         End SyncLock
@@ -920,6 +923,17 @@ Module Logger
         Flash(8 * 64 + 8) = 255 : Flash(8 * 64 + 9) = 255
         Flash(9 * 64 + 6) = 0
         LastEvent = 10
+    End Sub
+
+    ' "erased": events 7-32 of 16 records each, then the index rows of events 1-16 erased.
+    Sub AddErasedRows()
+        For n As Integer = 7 To 32
+            RecordWaveform(&H15, ClockNow().AddMinutes(n - 40), "", False, 16)
+        Next
+        For i As Integer = 64 To 17 * 64 - 1
+            Flash(i) = 255
+        Next
+        FirstEvent = 17
     End Sub
 #End Region
 End Module

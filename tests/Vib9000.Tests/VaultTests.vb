@@ -28,12 +28,14 @@ Public Class VaultTests
         StandIn.Stop()
     End Sub
 
-    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end.</summary>
-    Shared Sub AutoSync()
+    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end; closeLink: the link is
+    ''' closed (Close Connection) once the index is saved.</summary>
+    Shared Sub AutoSync(Optional ByVal closeLink As Boolean = False)
         TestSupport.Main.AutoSyncToolStripMenuItem.PerformClick()
         Dim until As DateTime = DateTime.Now.AddSeconds(60)
         Do
             TestSupport.Pump(100)
+            If closeLink AndAlso File.Exists(Folder & "index.ind") Then Vib9000.TCPUtil.TCPClose() : closeLink = False
         Loop While Vib9000.AutoCollect.CollectThread.IsAlive And DateTime.Now < until
     End Sub
 
@@ -71,7 +73,9 @@ Public Class VaultTests
     End Function
 
     ' Job 37: the first Auto-Sync saves status, index and every event; a later one, with the vault
-    ' synced when the logger held 3 events, saves only those after them.
+    ' synced when the logger held 3 events, saves only those after them; one whose link closes
+    ' saves no event it could not read and leaves the rest to the next; and a logger whose oldest
+    ' events are gone is read from its first event, 16 rows a request.
     <Test>
     Public Sub AutoSyncSavesNewEvents()
         ' No link and no serial logger: the connect form's message, and no collect thread.
@@ -90,6 +94,7 @@ Public Class VaultTests
             Dim e() As Byte = File.ReadAllBytes(Ev(n))
             Assert.That(e.Length > 1024 And e(2) = n And e(4) + 256 * e(5) = 2051, Ev(n))
         Next
+        Dim whole = Enumerable.Range(1, 6).Select(Function(n) File.ReadAllBytes(Ev(n))).ToArray()
         SetIndex(Folder & "status.ind", 3)
         For n = 1 To 6
             File.Delete(Ev(n))
@@ -98,6 +103,35 @@ Public Class VaultTests
         Assert.That({1, 2}.Select(Function(n) File.Exists(Ev(n))), [Is].All.False)
         Assert.That({4, 5, 6}.Select(Function(n) File.Exists(Ev(n))), [Is].All.True)
         Assert.That(File.ReadAllBytes(Folder & "status.ind")(2), [Is].EqualTo(6))
+
+        Directory.Delete(Folder, True)
+        AutoSync(True)
+        Assert.That(File.Exists(Folder & "status.ind"), [Is].False)
+        For n = 1 To 6
+            If File.Exists(Ev(n)) Then Assert.That(File.ReadAllBytes(Ev(n)), [Is].EqualTo(whole(n - 1)), Ev(n))
+        Next
+        StandIn.ConnectTcp()
+        AutoSync()
+        Assert.That(Enumerable.Range(1, 6).Select(Function(n) File.ReadAllBytes(Ev(n))), [Is].EqualTo(whole))
+
+        Dim blocks As Integer = TCPMaxBlockSize
+        Try
+            StandIn.Start("erased")
+            StandIn.ConnectTcp()
+            TCPMaxBlockSize = 1
+            AutoSync()
+            For n = 17 To 32
+                Dim e() As Byte = File.ReadAllBytes(Ev(n))
+                Assert.That(e(2) + 256 * e(3), [Is].EqualTo(n), Ev(n))
+            Next
+            F.DataVault.logIndexAuto(Folder)
+            Assert.That(F.index.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) CInt(r.Cells(0).Value)), [Is].EqualTo(Enumerable.Range(17, 16)))
+        Finally
+            TCPMaxBlockSize = blocks
+            Directory.Delete(Folder, True)
+            StandIn.Start()
+            StandIn.ConnectTcp()
+        End Try
     End Sub
 
     ' The rule Auto-Sync rests on: an index the vault already has downloads nothing.
@@ -112,10 +146,26 @@ Public Class VaultTests
         Assert.That(File.GetLastWriteTime(Folder & "index.ind"), [Is].EqualTo(saved))
     End Sub
 
-    ' Job 38: Vault > Data lists the logger and vault folders, Index fills the grid from the files,
-    ' and a double-click opens the saved event with the summary a direct download shows.
+    ' Job 38: Vault > Data lists the logger and vault folders (none before the first Auto-Sync,
+    ' none under a logger folder still empty), Index fills the grid from the files, and a
+    ' double-click opens the saved event with the summary a direct download shows.
     <Test>
     Public Sub DataOpensSavedEvent()
+        Dim keep As String = DataVaultPath
+        DataVaultPath = Path.Combine(TestSupport.WorkDir, "empty") & "/"
+        Try
+            For Each made In {"", "vault", "vault/sn7"}
+                Directory.CreateDirectory(DataVaultPath & made)
+                F.DataVault.Close()
+                TestSupport.Main.DataToolStripMenuItem.PerformClick()
+                TestSupport.Pump(200)
+                Dim listed = F.DataVault.ComboBox1.Items.Cast(Of String).Concat(F.DataVault.ComboBox2.Items.Cast(Of String))
+                Assert.That(F.DataVault.Visible, made)
+                Assert.That(listed, [Is].EqualTo(If(made.EndsWith("sn7"), {"7"}, New String() {})), made)
+            Next
+        Finally
+            DataVaultPath = keep
+        End Try
         Synced()
         F.DataVault.Close()
         TestSupport.Main.DataToolStripMenuItem.PerformClick()
@@ -157,6 +207,10 @@ Public Class VaultTests
             Assert.That(File.ReadAllBytes(acol & "ev5.vib"), [Is].EqualTo(File.ReadAllBytes(Ev(5))))
             F.DataVault.logIndexAuto(acol)
             Assert.That(F.index.DataGridView1.Rows.Count, [Is].EqualTo(6))
+            ' The logger's index below the stored row (wrapped): the run ends after one row.
+            SetIndex(acol & "status.ind", 8)
+            TestSupport.Main.Acol2ToolStripMenuItem.PerformClick()
+            Assert.That(File.ReadAllBytes(acol & "status.ind")(2), [Is].EqualTo(9))
         Finally
             DataVaultPath = keep
         End Try
