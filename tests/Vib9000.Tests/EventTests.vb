@@ -229,6 +229,14 @@ Public Class EventTests
         TestSupport.Pump(100)
     End Sub
 
+    ' File > Download Events with the main window focused, as a user's menu click has it.
+    Private Shared Function OpenDownloadSelect() As Vib9000.DownloadSelect
+        TestSupport.FocusMain()
+        M.DownloadEventsToolStripMenuItem.PerformClick()
+        TestSupport.Pump(200)
+        Return Vib9000.My.MyProject.Forms.DownloadSelect
+    End Function
+
     ' Job 8: Download Events, all events, save and export: one .vib and one .csv each.
     <Test>
     Public Sub DownloadAllSavesAndExportsEach()
@@ -238,10 +246,7 @@ Public Class EventTests
         Dim keep = Util1.VibFilePath
         Util1.VibFilePath = sub1
         Try
-            TestSupport.FocusMain()
-            M.DownloadEventsToolStripMenuItem.PerformClick()
-            TestSupport.Pump(200)
-            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            Dim ds = OpenDownloadSelect()
             Assert.That(ds.Label4.Text, [Is].EqualTo(sub1 & "\"))
             ds.RadioButton2.Checked = True
             ds.CheckBox2.Checked = True
@@ -273,10 +278,7 @@ Public Class EventTests
                                If mf.Label5.Text.StartsWith("Loading Event 2 ") Then t.Stop() : mf.Button2.PerformClick()
                            End Sub
         Try
-            TestSupport.FocusMain()
-            M.DownloadEventsToolStripMenuItem.PerformClick()
-            TestSupport.Pump(200)
-            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            Dim ds = OpenDownloadSelect()
             ds.RadioButton2.Checked = True
             ds.CheckBox2.Checked = True
             ds.CheckBox3.Checked = False
@@ -313,10 +315,7 @@ Public Class EventTests
         Dim keep = Util1.VibFilePath
         Util1.VibFilePath = sub1
         Try
-            TestSupport.FocusMain()
-            M.DownloadEventsToolStripMenuItem.PerformClick()
-            TestSupport.Pump(200)
-            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            Dim ds = OpenDownloadSelect()
             ds.RadioButton1.Checked = True
             ds.TextBox1.Text = ""
             ds.CheckBox2.Checked = True
@@ -393,10 +392,7 @@ Public Class EventTests
         Util1.PrName = "PDF"
         Dim jobs = LastJob()
         Try
-            TestSupport.FocusMain()
-            M.DownloadEventsToolStripMenuItem.PerformClick()
-            TestSupport.Pump(200)
-            Dim ds = Vib9000.My.MyProject.Forms.DownloadSelect
+            Dim ds = OpenDownloadSelect()
             ds.RadioButton1.Checked = True
             ds.CheckBox1.Checked = True
             ds.CheckBox2.Checked = False
