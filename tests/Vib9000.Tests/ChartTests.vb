@@ -1,4 +1,4 @@
-' Jobs 3 and 7 (waveform charts, File > Print / Preview / Setup / Print to PDF) and the decoding
+' Waveform charts, File > Print / Preview / Setup / Print to PDF, and the decoding
 ' rules the charts rest on (end marker, channel B offsets, two-channel &HA0, empty hour blocks).
 Imports System.Drawing.Printing
 Imports System.Reflection
@@ -129,7 +129,7 @@ Public Class ChartTests
         TestSupport.Main.CloseAllToolStripMenuItem.PerformClick()
     End Sub
 
-    ' Job 3: the waveform button opens a chart for channel A and one for channel B, each with
+    ' The waveform button opens a chart for channel A and one for channel B, each with
     ' every record and the air overpressure strip; B reads the words after A's.
     <Test>
     Public Sub WaveformButtonOpensChartPerChannel()
@@ -150,7 +150,7 @@ Public Class ChartTests
         Assert.That(a.Page.Lines(2), Does.Contain("Resultant max"))
     End Sub
 
-    ' Job 7: File > Print Preview reaches the active chart (one page), File > Print to PDF writes
+    ' File > Print Preview reaches the active chart (one page), File > Print to PDF writes
     ' ev7 Waveform A.pdf under PrintPDFPrefix, Print Setup keeps the chosen printer.
     <Test>
     Public Sub FileMenuPrintsActiveChart()
@@ -222,7 +222,7 @@ Public Class ChartTests
         Assert.That(h.Page.Strips(0)(0).Y, [Is].EqualTo({0.01}).Within(0.0001))
         h.Close()
     End Sub
-    ' Job 7 for the index and the system log: File > Print and File > Print Setup (printer
+    ' The index and the system log: File > Print and File > Print Setup (printer
     ' dialog answered) reach them through Tag and a Text change; with the PDF printer each page
     ' goes to its file; Print Preview shows one page.
     <Runtime.InteropServices.DllImport("libc")>

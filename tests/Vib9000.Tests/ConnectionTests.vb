@@ -1,4 +1,4 @@
-' Jobs 9, 10, 18, 20 and 32: finding the logger on a serial port, the remote (TCP) connection and
+' Finding the logger on a serial port, the remote (TCP) connection and
 ' its setting, the options, and Test > TCP; with the error paths they rest on.
 Imports System.IO
 Imports System.Net
@@ -135,7 +135,7 @@ Public Class ConnectionTests
         f.Close()
     End Sub
 
-    ''' <summary>Job 9 through a pty bridge: first no logger behind the only bridge, then the
+    ''' <summary>Logger > Connect through a pty bridge: first no logger behind the only bridge, then the
     ''' stand-in.</summary>
     <Test>
     Public Sub SerialConnect()

@@ -1,4 +1,4 @@
-' Jobs 21, 23, 25-31: About's three clicks show the engineering menus; each tool, started from its
+' About's three clicks show the engineering menus; each tool, started from its
 ' menu, changes the stand-in logger's state as the next status read (Logger > Status) shows.
 Imports System.Reflection
 Imports Vib9000.Util1
@@ -77,7 +77,7 @@ Public Class FactoryToolTests
         Assert.That(StatData.Length, [Is].GreaterThan(47))
     End Sub
 
-    ''' <summary>LogBatCalib (first commit), logger battery only: a logger with a modem answers
+    ''' <summary>LogBatCalib, logger battery only: a logger with a modem answers
     ''' 15 bytes (logger and modem sections; the 11-byte layout is in ProgrammeTests).</summary>
     <Test>
     Public Sub BatteryCalibrateLoggerAndModemReply()
@@ -168,7 +168,7 @@ Public Class FactoryToolTests
     End Sub
 End Class
 
-''' <summary>Over the serial bridge of ../shared/serial to a logger without a modem: job 21, a factory
+''' <summary>Over the serial bridge of ../shared/serial to a logger without a modem: Programme V9000, a factory
 ''' command with a wrong serial number, and Battery Calibrate's 11-byte reply (over TCP the program
 ''' waits for 15 bytes, so that layout is a serial one).</summary>
 Public Class ProgrammeTests

@@ -1,4 +1,4 @@
-' Jobs 1, 2, 4, 5, 8, 12, 41, 42 against the stand-in logger: Logger > Index, an event downloaded
+' Event windows against the stand-in logger: Logger > Index, an event downloaded
 ' by double-click, its window's Save / Export / raw data / location, File > Open, dropped files and
 ' File > Download Events; then the rules they rest on.
 Imports System.IO
@@ -80,7 +80,7 @@ Public Class EventTests
         Return f
     End Function
 
-    ' Job 12: the index lists every stand-in event; a click selects and a second click deselects;
+    ' The index lists every stand-in event; a click selects and a second click deselects;
     ' a double-click downloads the event into its window.
     <Test>
     Public Sub IndexListsEventsAndDoubleClickOpensOne()
@@ -101,7 +101,7 @@ Public Class EventTests
         Assert.That(TestSupport.Messages, [Is].Empty)
     End Sub
 
-    ' Jobs 4 and 1: Save writes the event as .vib; File > Open of that file shows the same summary.
+    ' Save writes the event as .vib; File > Open of that file shows the same summary.
     <Test>
     Public Sub SaveThenOpenShowsSameSummary()
         Dim ev = Download(2)
@@ -116,7 +116,7 @@ Public Class EventTests
         Assert.That(TestSupport.Messages, [Is].Empty)
     End Sub
 
-    ' Job 2: each dropped .vib opens its own window; other files are skipped.
+    ' Each dropped .vib opens its own window; other files are skipped.
     <Test>
     Public Sub DroppedVibFilesOpenOneWindowEach()
         Dim a = Path.Combine(Dir, "drop1.vib"), b = Path.Combine(Dir, "drop4.vib"), t = Path.Combine(Dir, "note.txt")
@@ -131,7 +131,7 @@ Public Class EventTests
         Assert.That(titles, [Is].EquivalentTo({"Event 1", "Event 4"}))
     End Sub
 
-    ' Job 5: Export writes the CSV ExportEvent defines: header lines, then one line a record of
+    ' Export writes the CSV ExportEvent defines: header lines, then one line a record of
     ' the waveform (channel A L,V,T and air overpressure).
     <Test>
     Public Sub ExportWritesWaveformCsv()
@@ -156,7 +156,7 @@ Public Class EventTests
         Assert.That(TestSupport.Messages, [Is].EqualTo({"File written: " & f}))
     End Sub
 
-    ' Job 41: in test mode the raw data button writes the tag on a line of its own, the header
+    ' In test mode the raw data button writes the tag on a line of its own, the header
     ' lines, then every byte, 16 to a line.
     <Test>
     Public Sub RawDataWritesEveryByte()
@@ -194,7 +194,7 @@ Public Class EventTests
         Return Array.IndexOf(ids, frame)
     End Function
 
-    ' Job 42: Location opens the editor with the event's name; Done puts the new name into header
+    ' Location opens the editor with the event's name; Done puts the new name into header
     ' bytes 64-79, and Save keeps it.
     <Test>
     Public Sub LocationEditIsSaved()
@@ -237,7 +237,7 @@ Public Class EventTests
         Return Vib9000.My.MyProject.Forms.DownloadSelect
     End Function
 
-    ' Job 8: Download Events, all events, save and export: one .vib and one .csv each.
+    ' Download Events, all events, save and export: one .vib and one .csv each.
     <Test>
     Public Sub DownloadAllSavesAndExportsEach()
         OpenIndex()
@@ -294,7 +294,7 @@ Public Class EventTests
         End Try
     End Sub
 
-    ' Job 8 with "selected": only the selected rows are downloaded, and each is deselected. Rows
+    ' Download Events with "selected": only the selected rows are downloaded, and each is deselected. Rows
     ' are clicked on a grid sorted down by Event No., then up again: a click toggles the event
     ' the row shows, so event 1, clicked once each way, ends unselected.
     <Test>
@@ -338,7 +338,7 @@ Public Class EventTests
         Return M.MdiChildren.Where(Function(f) TypeOf f Is FreqChart OrElse TypeOf f Is PeakChart OrElse TypeOf f Is HourChart).ToList()
     End Function
 
-    ' Job 6: Button4 opens the charts Multi prints for the event's type (Frequency: waveforms, one a
+    ' Button4 opens the charts Multi prints for the event's type (Frequency: waveforms, one a
     ' channel; Peak Max.: contour A, A and B, continuous B; Hour Data: VDV), Button6 the peak chart
     ' of a VDV event with contour (&HE0); each holds the event's signal.
     <Test>
@@ -374,7 +374,7 @@ Public Class EventTests
         Return ms.Cast(Of Text.RegularExpressions.Match).Select(Function(x) CInt(x.Groups(1).Value)).DefaultIfEmpty(0).Max()
     End Function
 
-    ' Job 8, print parts: print and print to PDF of the selected events 3 (continuous B) and 5
+    ' Download Events, print parts: print and print to PDF of the selected events 3 (continuous B) and 5
     ' (contour A and B): each chart Multi picks goes to the printer PrName and to a PDF named
     ' from the PDF prefix.
     <Test>

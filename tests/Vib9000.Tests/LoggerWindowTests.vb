@@ -1,4 +1,4 @@
-' Jobs 11, 13-17, 19, 22, 33-36: the logger windows, opened from their menus, against the stand-in
+' The logger windows, opened from their menus, against the stand-in
 ' logger over TCP.
 Imports System.IO
 

@@ -1,4 +1,4 @@
-' Job 24 and the program's start: the main window loads through its default instance, the key
+' The Windows menu and the program's start: the main window loads through its default instance, the key
 ' check leaves the engineering menus hidden, and the Windows menu manages the children.
 Public Class StartTests
 

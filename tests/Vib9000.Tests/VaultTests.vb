@@ -1,4 +1,4 @@
-' Jobs 37-40: the Vault menu (engineering mode) keeps a logger's status, index and events under
+' The Vault menu (engineering mode) keeps a logger's status, index and events under
 ' DataVaultPath\vault\sn<serial>\va<va>\ and opens them again. The paths need MONO_IOMAP=all.
 Imports System.IO
 Imports System.Reflection
@@ -72,7 +72,7 @@ Public Class VaultTests
         Return String.Join("/", w.Controls.OfType(Of DataGridView).OrderBy(Function(g) g.Name).Select(Function(g) g.Name & "=" & GridText(g)))
     End Function
 
-    ' Job 37: the first Auto-Sync saves status, index and every event; a later one, with the vault
+    ' The first Auto-Sync saves status, index and every event; a later one, with the vault
     ' synced when the logger held 3 events, saves only those after them; one whose link closes
     ' saves no event it could not read and leaves the rest to the next; and a logger whose oldest
     ' events are gone is read from its first event, 16 rows a request.
@@ -146,7 +146,7 @@ Public Class VaultTests
         Assert.That(File.GetLastWriteTime(Folder & "index.ind"), [Is].EqualTo(saved))
     End Sub
 
-    ' Job 38: Vault > Data lists the logger and vault folders (none before the first Auto-Sync,
+    ' Vault > Data lists the logger and vault folders (none before the first Auto-Sync,
     ' none under a logger folder still empty), Index fills the grid from the files, and a
     ' double-click opens the saved event with the summary a direct download shows.
     <Test>
@@ -187,7 +187,7 @@ Public Class VaultTests
         Assert.That(saved, [Is].EqualTo(NewestSummary()))
     End Sub
 
-    ' Job 39: Acol2 collects a new vault row by row with C8; run until it has every row, the vault
+    ' Acol2 collects a new vault row by row with C8; run until it has every row, the vault
     ' holds the logger's index rows and events as Auto-Sync saved them.
     <Test>
     Public Sub Acol2CollectsRowByRow()
@@ -216,7 +216,7 @@ Public Class VaultTests
         End Try
     End Sub
 
-    ' Job 40: Vault > Index reads the vault of vault\sn0\va65535\ (here one holding 4 events).
+    ' Vault > Index reads the vault of vault\sn0\va65535\ (here one holding 4 events).
     <Test>
     Public Sub IndexReadsSn0Va65535()
         Synced()
