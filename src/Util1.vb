@@ -167,7 +167,7 @@ Module Util1 'general purpose routines
         Return 500 / lw
     End Function
     Public Function Etype(ByVal ety) 'event type
-        ety = ety And &HF0
+        ety = ety And b4567
         Select Case ety
             Case b4
                 Return "Trigger A "
@@ -642,7 +642,7 @@ Module Util1 'general purpose routines
                 Next
                 If showgps = 1 Then
                     If GPSData(0) <> 255 Then
-                        If (GPSData(0) And 8) = 8 Then
+                        If (GPSData(0) And b3) = b3 Then
                             status.gpsadd()
                         End If
                     End If
@@ -856,37 +856,37 @@ Module Util1 'general purpose routines
                             index.DataGridView1.Rows(olevent).Cells(1).Value = Edate(ogpsdata(11), ogpsdata(12), ogpsdata(13))
                             index.DataGridView1.Rows(olevent).Cells(2).Value = Etime(ogpsdata(14), ogpsdata(15), ogpsdata(16))
                             index.DataGridView1.Rows(olevent).Cells(3).Value = Etype(ogpsdata(5))
-                            If (ogpsdata(5) And &HF0) = &H30 Then
-                                ametpo = emeasure("", ogpsdata(17) And &HF0)
-                                ametpo = EUnits(ametpo, ogpsdata(17) And &HF0)
+                            If (ogpsdata(5) And b4567) = b45 Then
+                                ametpo = emeasure("", ogpsdata(17) And b4567)
+                                ametpo = EUnits(ametpo, ogpsdata(17) And b4567)
                                 index.DataGridView1.Rows(olevent).Cells(8).Value = ametpo
-                                odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And &HF0))
+                                odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(9).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And &HF0))
+                                odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(10).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And &HF0))
+                                odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(11).Value = odisp
                             Else
-                                ametpo = emeasure("", ogpsdata(17) And &HF)
-                                ametpo = EUnits(ametpo, ogpsdata(17) And &HF)
+                                ametpo = emeasure("", ogpsdata(17) And b0123)
+                                ametpo = EUnits(ametpo, ogpsdata(17) And b0123)
                                 index.DataGridView1.Rows(olevent).Cells(4).Value = ametpo
-                                odisp = Eformat(evalue(ogpsdata(20), ogpsdata(19), ogpsdata(17) And &HF))
+                                odisp = Eformat(evalue(ogpsdata(20), ogpsdata(19), ogpsdata(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(5).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(22), ogpsdata(21), ogpsdata(17) And &HF))
+                                odisp = Eformat(evalue(ogpsdata(22), ogpsdata(21), ogpsdata(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(6).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(24), ogpsdata(23), ogpsdata(17) And &HF))
+                                odisp = Eformat(evalue(ogpsdata(24), ogpsdata(23), ogpsdata(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(7).Value = odisp
                                 If (StatData(6) And b1) Then
-                                    If ogpsdata(5) And &H80 Then
-                                        If (ogpsdata(5) And &HF0) <> &HB0 Then
-                                            ametpo = emeasure("", ogpsdata(17) And &HF0)
-                                            ametpo = EUnits(ametpo, ogpsdata(17) And &HF0)
+                                    If ogpsdata(5) And b7 Then
+                                        If (ogpsdata(5) And b4567) <> b457 Then
+                                            ametpo = emeasure("", ogpsdata(17) And b4567)
+                                            ametpo = EUnits(ametpo, ogpsdata(17) And b4567)
                                             index.DataGridView1.Rows(olevent).Cells(8).Value = ametpo
-                                            odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And &HF0))
+                                            odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(9).Value = odisp
-                                            odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And &HF0))
+                                            odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(10).Value = odisp
-                                            odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And &HF0))
+                                            odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(11).Value = odisp
                                         End If
                                     End If
@@ -1232,12 +1232,12 @@ Module Util1 'general purpose routines
                                         .DataGridView1.Rows(olevent).Cells(2).Value = Etime(sbytes(6), sbytes(7), sbytes(8))
                                         If (sbytes(13) And b3) = 0 Then
                                             sdisplay = "CHA "
-                                            sdisplay = sdisplay & evalue(sbytes(10), sbytes(9), sbytes(13) And &HF)
-                                            sdisplay = EUnits(sdisplay, sbytes(13) And &HF)
+                                            sdisplay = sdisplay & evalue(sbytes(10), sbytes(9), sbytes(13) And b0123)
+                                            sdisplay = EUnits(sdisplay, sbytes(13) And b0123)
                                         End If
                                         sdisplay = sdisplay & " CHB "
-                                        sdisplay = sdisplay & evalue(sbytes(12), sbytes(11), sbytes(13) And &HF0)
-                                        sdisplay = EUnits(sdisplay, sbytes(13) And &HF0)
+                                        sdisplay = sdisplay & evalue(sbytes(12), sbytes(11), sbytes(13) And b4567)
+                                        sdisplay = EUnits(sdisplay, sbytes(13) And b4567)
                                         Select Case slcode
                                             Case 33
                                                 sdchar = " Alarm CHA AL1"
@@ -1454,11 +1454,11 @@ Module Util1 'general purpose routines
                             .DataGridView1.Rows(rc).Cells(1).Value = Edate(cd(3), cd(4), cd(5))
                             .DataGridView1.Rows(rc).Cells(2).Value = Etime(cd(6), cd(7), cd(8))
                             sdval = "CHA "
-                            sdval = sdval & evalue(cd(10), cd(9), cd(13) And &HF)
-                            sdval = EUnits(sdval, cd(13) And &HF)
+                            sdval = sdval & evalue(cd(10), cd(9), cd(13) And b0123)
+                            sdval = EUnits(sdval, cd(13) And b0123)
                             sdval = sdval & " CHB "
-                            sdval = sdval & evalue(cd(12), cd(11), cd(13) And &HF0)
-                            sdval = EUnits(sdval, cd(13) And &HF0)
+                            sdval = sdval & evalue(cd(12), cd(11), cd(13) And b4567)
+                            sdval = EUnits(sdval, cd(13) And b4567)
                             Select Case lcsc
                                 Case 33
                                     sdisplay = " Alarm CHA AL1"
