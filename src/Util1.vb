@@ -718,7 +718,7 @@ Module Util1 'general purpose routines
         Dim occs As Integer 'number of blocks read
         Dim ohcount As Integer 'increment counter for header
         Dim oblocks As Integer 'blocks of data read from logger per request
-        Dim oihour As Integer 'column offset when channel B is fitted
+        Dim ochbcols As Integer 'column offset when channel B is fitted
         Dim oim As Integer 'index event number
         Dim ojc As Integer 'starting address for index
         Dim ojd As Integer 'start data pointer
@@ -734,8 +734,8 @@ Module Util1 'general purpose routines
         Dim oucount As Integer 'query status
         Dim oulen As Integer 'position in the received block
         Dim odisp As Decimal
-        Dim ametpo As String
-        Dim ogpsdata() As Byte
+        Dim otext As String
+        Dim orecord() As Byte
         Vib9000Parent.ToolStripProgressBar1.Maximum = 10
         Vib9000Parent.ToolStripProgressBar1.Value = 1
         Vib9000Parent.ToolStripStatusLabel2.Text = "Logger Index - Port:" & CommPortNumber
@@ -746,9 +746,9 @@ Module Util1 'general purpose routines
             logstatus(0)
             index.DataGridView1.Rows.Clear()
             index.DataGridView1.ColumnCount = 10
-            oihour = 0
+            ochbcols = 0
             If (StatData(6) And b1) Then
-                oihour = 4
+                ochbcols = 4
                 index.DataGridView1.ColumnCount = 14
                 index.DataGridView1.Width = index.DataGridView1.Width + 250
             End If
@@ -845,64 +845,64 @@ Module Util1 'general purpose routines
                             End If
                         End If
                         If opdata = 1 Then
-                            ReDim ogpsdata(64)
-                            For ogpsi = 1 To 64 'fill array value passed to display form
-                                ogpsdata(ogpsi) = CByte(ontoevent(oim, ogpsi))
-                                index.Iarray(oim, ogpsi) = ontoevent(oim, ogpsi)
+                            ReDim orecord(64)
+                            For oreci = 1 To 64 'fill array value passed to display form
+                                orecord(oreci) = CByte(ontoevent(oim, oreci))
+                                index.Iarray(oim, oreci) = ontoevent(oim, oreci)
                             Next
                             index.Visible = True
                             index.DataGridView1.Rows.Add(1)
                             index.DataGridView1.Rows(olevent).Cells(0).Value = oim 'event no
-                            index.DataGridView1.Rows(olevent).Cells(1).Value = Edate(ogpsdata(11), ogpsdata(12), ogpsdata(13))
-                            index.DataGridView1.Rows(olevent).Cells(2).Value = Etime(ogpsdata(14), ogpsdata(15), ogpsdata(16))
-                            index.DataGridView1.Rows(olevent).Cells(3).Value = Etype(ogpsdata(5))
-                            If (ogpsdata(5) And b4567) = b45 Then
-                                ametpo = emeasure("", ogpsdata(17) And b4567)
-                                ametpo = EUnits(ametpo, ogpsdata(17) And b4567)
-                                index.DataGridView1.Rows(olevent).Cells(8).Value = ametpo
-                                odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And b4567))
+                            index.DataGridView1.Rows(olevent).Cells(1).Value = Edate(orecord(11), orecord(12), orecord(13))
+                            index.DataGridView1.Rows(olevent).Cells(2).Value = Etime(orecord(14), orecord(15), orecord(16))
+                            index.DataGridView1.Rows(olevent).Cells(3).Value = Etype(orecord(5))
+                            If (orecord(5) And b4567) = b45 Then
+                                otext = emeasure("", orecord(17) And b4567)
+                                otext = EUnits(otext, orecord(17) And b4567)
+                                index.DataGridView1.Rows(olevent).Cells(8).Value = otext
+                                odisp = Eformat(evalue(orecord(26), orecord(25), orecord(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(9).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And b4567))
+                                odisp = Eformat(evalue(orecord(28), orecord(27), orecord(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(10).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And b4567))
+                                odisp = Eformat(evalue(orecord(30), orecord(29), orecord(17) And b4567))
                                 index.DataGridView1.Rows(olevent).Cells(11).Value = odisp
                             Else
-                                ametpo = emeasure("", ogpsdata(17) And b0123)
-                                ametpo = EUnits(ametpo, ogpsdata(17) And b0123)
-                                index.DataGridView1.Rows(olevent).Cells(4).Value = ametpo
-                                odisp = Eformat(evalue(ogpsdata(20), ogpsdata(19), ogpsdata(17) And b0123))
+                                otext = emeasure("", orecord(17) And b0123)
+                                otext = EUnits(otext, orecord(17) And b0123)
+                                index.DataGridView1.Rows(olevent).Cells(4).Value = otext
+                                odisp = Eformat(evalue(orecord(20), orecord(19), orecord(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(5).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(22), ogpsdata(21), ogpsdata(17) And b0123))
+                                odisp = Eformat(evalue(orecord(22), orecord(21), orecord(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(6).Value = odisp
-                                odisp = Eformat(evalue(ogpsdata(24), ogpsdata(23), ogpsdata(17) And b0123))
+                                odisp = Eformat(evalue(orecord(24), orecord(23), orecord(17) And b0123))
                                 index.DataGridView1.Rows(olevent).Cells(7).Value = odisp
                                 If (StatData(6) And b1) Then
-                                    If ogpsdata(5) And b7 Then
-                                        If (ogpsdata(5) And b4567) <> b457 Then
-                                            ametpo = emeasure("", ogpsdata(17) And b4567)
-                                            ametpo = EUnits(ametpo, ogpsdata(17) And b4567)
-                                            index.DataGridView1.Rows(olevent).Cells(8).Value = ametpo
-                                            odisp = Eformat(evalue(ogpsdata(26), ogpsdata(25), ogpsdata(17) And b4567))
+                                    If orecord(5) And b7 Then
+                                        If (orecord(5) And b4567) <> b457 Then
+                                            otext = emeasure("", orecord(17) And b4567)
+                                            otext = EUnits(otext, orecord(17) And b4567)
+                                            index.DataGridView1.Rows(olevent).Cells(8).Value = otext
+                                            odisp = Eformat(evalue(orecord(26), orecord(25), orecord(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(9).Value = odisp
-                                            odisp = Eformat(evalue(ogpsdata(28), ogpsdata(27), ogpsdata(17) And b4567))
+                                            odisp = Eformat(evalue(orecord(28), orecord(27), orecord(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(10).Value = odisp
-                                            odisp = Eformat(evalue(ogpsdata(30), ogpsdata(29), ogpsdata(17) And b4567))
+                                            odisp = Eformat(evalue(orecord(30), orecord(29), orecord(17) And b4567))
                                             index.DataGridView1.Rows(olevent).Cells(11).Value = odisp
                                         End If
                                     End If
                                 End If
                             End If
 
-                            If ogpsdata(8) = 0 Then
-                                index.DataGridView1.Rows(olevent).Cells(8 + oihour).Value = ((ogpsdata(9) + 256 * ogpsdata(10)) / 4) & "kb"
+                            If orecord(8) = 0 Then
+                                index.DataGridView1.Rows(olevent).Cells(8 + ochbcols).Value = ((orecord(9) + 256 * orecord(10)) / 4) & "kb"
                             Else
-                                index.DataGridView1.Rows(olevent).Cells(8 + oihour).Value = "--"
+                                index.DataGridView1.Rows(olevent).Cells(8 + ochbcols).Value = "--"
                             End If
-                            If testmode = 1 Then index.DataGridView1.Rows(olevent).Cells(8 + oihour).Value = EAddr(ogpsdata, 1)
-                            If ogpsdata(49) <> 255 Then
-                                ametpo = ""
+                            If testmode = 1 Then index.DataGridView1.Rows(olevent).Cells(8 + ochbcols).Value = EAddr(orecord, 1)
+                            If orecord(49) <> 255 Then
+                                otext = ""
                                 For opsi = 49 To 64
-                                    ametpo &= Chr(ogpsdata(opsi))
+                                    otext &= Chr(orecord(opsi))
                                 Next
                                 oistart = oim
                             End If
@@ -1071,7 +1071,7 @@ Module Util1 'general purpose routines
         Dim slcode As Byte
         Dim sls As String
         Dim sbytes() As Byte
-        Dim svol As Short
+        Dim sshow As Short
         Dim sdchar As String
         Dim sdisplay As String
         Vib9000Parent.ToolStripProgressBar1.Maximum = 10
@@ -1163,11 +1163,11 @@ Module Util1 'general purpose routines
                                     sls = "I" 'Start
                                 End If
                                 'select only alarm events
-                                svol = 1
+                                sshow = 1
                                 If slalm = 1 Then
-                                    If sls <> "A" Then svol = 0
+                                    If sls <> "A" Then sshow = 0
                                 End If
-                                If svol = 1 Then
+                                If sshow = 1 Then
                                     .Visible = True
                                     .DataGridView1.Rows.Add(1)
                                     .DataGridView1.Rows(olevent).Cells(0).Value = oim + 1
@@ -1543,18 +1543,18 @@ Module Util1 'general purpose routines
     Public Sub logrunning()
         Dim data(8) As Byte
         FormOpen = 1
-        Dim obits As Integer 'number of bytes to be sent
+        Dim obytes As Integer 'number of bytes to be sent
         Dim odata() As Byte
         Dim a As Integer
         Dim volt As String
         Dim osec As Integer
         Do
             osec = Second(TimeOfDay)
-            obits = 3 'cd1
+            obytes = 3 'cd1
             data(1) = 67 ' C
             data(2) = 51 ' 3 running data
-            data(3) = csumbyte(data, obits - 1)
-            comm(CommPortNumber, data, obits, 243)
+            data(3) = csumbyte(data, obytes - 1)
+            comm(CommPortNumber, data, obytes, 243)
             If FormOpen = 0 Then
                 Exit Do
             End If
