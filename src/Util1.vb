@@ -456,8 +456,8 @@ Module Util1 'general purpose routines
         If CommPortNumber = "TCP" Then
             TCPUtil.TCPComms(Outbyte, outcount, insize)
         Else
-            Dim xxx As Integer 'return code when reading serial port
-            xxx = 0
+            Dim nread As Integer 'return code when reading serial port
+            nread = 0
             Incount = 0
             Try
                 'open port
@@ -474,8 +474,8 @@ Module Util1 'general purpose routines
                         .ReadTimeout = 2000
                         Try
                             Do
-                                xxx = .Read(Inbytes, Incount, 1) 'read byte found
-                                If xxx > 0 Then
+                                nread = .Read(Inbytes, Incount, 1) 'read byte found
+                                If nread > 0 Then
                                     .ReadTimeout = 1000 'revert to short timeout
                                     Incount += 1 'count bytes received
                                     If insize > 0 Then
@@ -503,8 +503,8 @@ Module Util1 'general purpose routines
     End Sub
     Public Sub commstat(ByVal CommPortNumber, ByVal Outbyte, ByVal outcount, ByVal insize, ByVal com1) 'send command to comm port and get response
         ReDim Inbytes(256) 'single serial buffer used for input and output
-        Dim xxx As Integer 'return code when reading serial port
-        xxx = 0
+        Dim nread As Integer 'return code when reading serial port
+        nread = 0
         Incount = 0
         With com1
             .DiscardOutBuffer() 'clear output buffer
@@ -514,8 +514,8 @@ Module Util1 'general purpose routines
             Try
                 Do
                     System.Windows.Forms.Application.DoEvents()
-                    xxx = .Read(Inbytes, Incount, 1) 'read byte found
-                    If xxx > 0 Then
+                    nread = .Read(Inbytes, Incount, 1) 'read byte found
+                    If nread > 0 Then
                         .ReadTimeout = 200 'revert to short timeout
                         Incount += 1 'accumulate number of bytes received
                         If Incount >= insize Then
@@ -530,8 +530,8 @@ Module Util1 'general purpose routines
     End Sub
     Public Sub commboot(ByVal CommPortNumber, ByVal Outbyte, ByVal outcount, ByVal com1) 'send command to comm port and get response
         ReDim Inbytes(20) 'single serial buffer used for input and output
-        Dim xxx As Integer 'return code when reading serial port
-        xxx = 0
+        Dim nread As Integer 'return code when reading serial port
+        nread = 0
         Incount = 0
         With com1
             .DiscardOutBuffer() 'clear output buffer
@@ -540,8 +540,8 @@ Module Util1 'general purpose routines
             .ReadTimeout = 1000
             Try
                 Do
-                    xxx = .Read(Inbytes, Incount, 1) 'read byte found
-                    If xxx > 0 Then
+                    nread = .Read(Inbytes, Incount, 1) 'read byte found
+                    If nread > 0 Then
                         .ReadTimeout = 200 'revert to short timeout
                         Incount += 1 'accumulate number of bytes received
                         If Incount = 3 Then
@@ -557,13 +557,13 @@ Module Util1 'general purpose routines
     Public Sub commblock(ByVal CommPortNumber, ByVal Outbyte, ByVal outcount, ByVal blocksizek) 'send command to comm port and get response
         ReDim Inbytes(blocksizek + 200)
         'single serial buffer used for input and output
-        Dim xxx As Integer 'calculate check sum
+        Dim checksum As Integer 'calculate check sum
         Dim tries As Integer = 0 'attempts made
-        xxx = 0
+        checksum = 0
         Do
             tries += 1
             If tries = 4 Then Exit Do
-            xxx = 0
+            checksum = 0
             Incount = 0
             comm(CommPortNumber, Outbyte, outcount, blocksizek + 8)
             If Util1.CommPortNumber = "" Then
@@ -571,10 +571,10 @@ Module Util1 'general purpose routines
             End If
             If Incount > 0 Then
                 For chicount = 0 To Incount - 1
-                    xxx = xxx + Inbytes(chicount)
-                    xxx = xxx Mod 256
+                    checksum = checksum + Inbytes(chicount)
+                    checksum = checksum Mod 256
                 Next
-                If xxx = (2 * Inbytes(Incount - 1)) Mod 256 Then
+                If checksum = (2 * Inbytes(Incount - 1)) Mod 256 Then
                     Exit Do
                 End If
             End If
