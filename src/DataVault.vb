@@ -127,7 +127,7 @@ Public Class DataVault
         Dim toffset As Integer
         toffset = 0
         ' Bit 1 of status byte 6 adds four columns and widens the grid.
-        If (StatData(6) And &H2) <> 0 Then
+        If (StatData(6) And b1) <> 0 Then
             toffset = 4
             index.DataGridView1.ColumnCount = 10 + toffset
             If Not wide Then index.DataGridView1.Width = index.DataGridView1.Width + 250
@@ -208,29 +208,29 @@ Public Class DataVault
                 index.DataGridView1.Rows(rnum).Cells(3).Value = Etype(Ievent(5))
                 ' The low nibble of byte 17 selects units and scaling for the first group. The
                 ' high nibble is passed unshifted for the second group.
-                units = emeasure("", Ievent(17) And &HF)
-                units = EUnits(units, Ievent(17) And &HF)
+                units = emeasure("", Ievent(17) And b0123)
+                units = EUnits(units, Ievent(17) And b0123)
                 index.DataGridView1.Rows(rnum).Cells(4).Value = units
-                m = Eformat(evalue(Ievent(20), Ievent(19), Ievent(17) And &HF))
+                m = Eformat(evalue(Ievent(20), Ievent(19), Ievent(17) And b0123))
                 index.DataGridView1.Rows(rnum).Cells(5).Value = m
-                m = Eformat(evalue(Ievent(22), Ievent(21), Ievent(17) And &HF))
+                m = Eformat(evalue(Ievent(22), Ievent(21), Ievent(17) And b0123))
                 index.DataGridView1.Rows(rnum).Cells(6).Value = m
-                m = Eformat(evalue(Ievent(24), Ievent(23), Ievent(17) And &HF))
+                m = Eformat(evalue(Ievent(24), Ievent(23), Ievent(17) And b0123))
                 index.DataGridView1.Rows(rnum).Cells(7).Value = m
 
 
-                If (StatData(6) And &H2) <> 0 Then
+                If (StatData(6) And b1) <> 0 Then
                     ' The second group is filled only when bit 7 of byte 5 is set. Otherwise cells
                     ' 8 to 11 stay empty.
-                    If (Ievent(5) And &H80) <> 0 Then
-                        units = emeasure("", Ievent(17) And &HF0)
-                        units = EUnits(units, Ievent(17) And &HF0)
+                    If (Ievent(5) And b7) <> 0 Then
+                        units = emeasure("", Ievent(17) And b4567)
+                        units = EUnits(units, Ievent(17) And b4567)
                         index.DataGridView1.Rows(rnum).Cells(8).Value = units
-                        m = Eformat(evalue(Ievent(26), Ievent(25), Ievent(17) And &HF0))
+                        m = Eformat(evalue(Ievent(26), Ievent(25), Ievent(17) And b4567))
                         index.DataGridView1.Rows(rnum).Cells(9).Value = m
-                        m = Eformat(evalue(Ievent(28), Ievent(27), Ievent(17) And &HF0))
+                        m = Eformat(evalue(Ievent(28), Ievent(27), Ievent(17) And b4567))
                         index.DataGridView1.Rows(rnum).Cells(10).Value = m
-                        m = Eformat(evalue(Ievent(30), Ievent(29), Ievent(17) And &HF0))
+                        m = Eformat(evalue(Ievent(30), Ievent(29), Ievent(17) And b4567))
                         index.DataGridView1.Rows(rnum).Cells(11).Value = m
                     End If
                 End If
