@@ -271,7 +271,7 @@ Public Class DataVault
 
     Public Sub DataVaultEvent(ByVal eisel As Object)
         EvHeadData = New Byte(256) {}
-        Dim kind As Integer
+        Dim I As Integer
         Dim EventForm As New eventheader
         EventForm.Show()
         Application.DoEvents()
@@ -280,9 +280,9 @@ Public Class DataVault
 
         ' The file must hold at least 256 bytes, or the copy throws.
         ReDim EvHeadData(256)
-        For kind = 0 To 255
-            EvHeadData(kind) = EvData(kind)
-        Next kind
+        For I = 0 To 255
+            EvHeadData(I) = EvData(I)
+        Next I
 
         EventForm.evheadload(EvHeadData)
         ' The last index is passed, not the length.
