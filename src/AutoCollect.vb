@@ -108,7 +108,7 @@ Module AutoCollect
                     Dim qblocks As Integer = 0
                     Dim qfirstblockindex As Integer = 0
                     Dim qmaxblocksize As Integer = 24
-                    If CommPortNumber = "TCP" Then qMaxBlockSize = TCPMaxBlockSize
+                    If CommPortNumber = "TCP" Then qmaxblocksize = TCPMaxBlockSize
                     ' Bytes 9 and 10 form a little-endian value, and Int floors it. A value of 266
                     ' gives 1 + 66 = 67 blocks.
                     qblocks = 1 + Int((qrecord(9) + (256 * qrecord(10))) / 4)
