@@ -11,13 +11,13 @@ Public Class LogTCPConnect
 
     Private Sub LogTCPConnect_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MdiParent = vib9000Parent
-        ResetTimerout()
+        ResetTimeout()
     End Sub
 
     ''' <summary>
     ''' Restarts the idle timer; TCPComms calls it on every exchange.
     ''' </summary>
-    Public Sub ResetTimerout()
+    Public Sub ResetTimeout()
         Timer1.Stop()
         Timer1.Interval = IdleMs
         Timer1.Start()

@@ -39,7 +39,7 @@ Module TCPUtil
             MsgBox("Connection Settings not valid", MsgBoxStyle.Exclamation Or MsgBoxStyle.DefaultButton2, "Remote Connection")
             Exit Sub
         End If
-        LogTCPConnect.ResetTimerout()
+        LogTCPConnect.ResetTimeout()
         TCPConnect(TCPipaddress, TCPPort, "i")
     End Sub
 
@@ -256,7 +256,7 @@ Module TCPUtil
         Dim nTimeout As Integer = 0
         Dim instream2 As Integer
 
-        LogTCPConnect.ResetTimerout()
+        LogTCPConnect.ResetTimeout()
         If Stream.CanWrite Then
             nTimeout = 0
             Timer1 = New System.Timers.Timer()
@@ -305,7 +305,7 @@ Module TCPUtil
                                     Timer1.Stop()
                                     Timer1.Interval = 8000
                                     Timer1.Start()
-                                    LogTCPConnect.ResetTimerout()
+                                    LogTCPConnect.ResetTimeout()
                                 End If
                             End If
                         Else
