@@ -57,21 +57,21 @@ Partial Public Class eventheader
         Button2.Enabled = True
         Button3.Enabled = True
 
-        If (Eventdata(6) And &H40) = &H40 Then
+        If (Eventdata(6) And b6) = b6 Then
             Button4.Text = "Hour Data"
-            If (Eventdata(6) And &HA0) = &HA0 Then
+            If (Eventdata(6) And b57) = b57 Then
                 Button6.Visible = True
             End If
         Else
-            If (Eventdata(6) And &H30) = &H10 Or (Eventdata(6) And &HB0) = &HB0 Then
+            If (Eventdata(6) And b45) = b4 Or (Eventdata(6) And b457) = b457 Then
                 Button4.Text = "Frequency"
             Else
                 Button4.Text = "Peak Max."
             End If
         End If
         Button4.Enabled = True
-        If (Eventdata(6) And &H10) = &H10 Then
-            If (Eventdata(6) And &HF0) = &H30 Then
+        If (Eventdata(6) And b4) = b4 Then
+            If (Eventdata(6) And b4567) = b45 Then
             Else
                 ' Resultants are computed only when header byte 12 is non-zero.
                 If EvHeadData(12) And &HFF Then
@@ -80,7 +80,7 @@ Partial Public Class eventheader
                 End If
             End If
         End If
-        If (Eventdata(6) And &H20) = &H20 Then
+        If (Eventdata(6) And b5) = b5 Then
         End If
 
     End Sub
@@ -129,7 +129,7 @@ Partial Public Class eventheader
             i += 6
             ' With these type codes a second three-axis group of 6 bytes follows channel A in the
             ' same record.
-            If (buf(6) And &HF0) = &H90 Or (buf(6) And &HF0) = &HB0 Then
+            If (buf(6) And b4567) = b47 Or (buf(6) And b4567) = b457 Then
                 evstinny = CInt((32768 + Eventdata(i) * 256 + Eventdata(i + 1)) Mod 65536 - 32768)
                 evstruct = evstinny * evstinny
                 evstinny = CInt((32768 + Eventdata(i + 2) * 256 + Eventdata(i + 3)) Mod 65536 - 32768)
@@ -142,21 +142,21 @@ Partial Public Class eventheader
             End If
             ' Temperature and battery words still occupy 2 bytes each, so they must be skipped to
             ' keep the stride. For example, A+B+temp+battery gives 16 bytes per record.
-            If (buf(6) And &H4) = &H4 Then i += 2 'temp
-            If (buf(6) And &H8) = &H8 Then i += 2 'battery
+            If (buf(6) And b2) = b2 Then i += 2 'temp
+            If (buf(6) And b3) = b3 Then i += 2 'battery
         Next
 
         ' The low nibble of header byte 12 selects channel A units; the high nibble selects
         ' channel B units.
-        EHex = Eformat(evalue(0, ResAmax, CByte(buf(12) And &HF))) & EUnits("", CByte(buf(12) And &HF))
+        EHex = Eformat(evalue(0, ResAmax, CByte(buf(12) And b0123))) & EUnits("", CByte(buf(12) And b0123))
         item = {"Resultant", EHex, "", "", ""}
         With DataGridView2
             .Rows.Add(item)
             .Height += 30
         End With
         ' A channel B row is added only for type &H90, not for &HB0.
-        If (buf(6) And &HF0) = &H90 Then
-            EHex = Eformat(evalue(0, ResBmax, CByte(buf(12) And &HF0))) & EUnits("", CByte(buf(12) And &HF0))
+        If (buf(6) And b4567) = b47 Then
+            EHex = Eformat(evalue(0, ResBmax, CByte(buf(12) And b4567))) & EUnits("", CByte(buf(12) And b4567))
             item = {"Resultant", EHex, "", "", ""}
             With DataGridView3
                 .Rows.Add(item)
@@ -168,8 +168,8 @@ Partial Public Class eventheader
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Bit &H2 opens a channel B chart, except for type &HB0.
-        If (Eventdata(6) And &H2) Then
-            If (Eventdata(6) And &HF0) <> &HB0 Then
+        If (Eventdata(6) And b1) Then
+            If (Eventdata(6) And b4567) <> b457 Then
                 Dim newevdisp = New chart
                 newevdisp.kbut(0)
                 newevdisp.evload(Eventdata, ResBmax, TotInCount, "B", 0)
@@ -178,7 +178,7 @@ Partial Public Class eventheader
             End If
         End If
         ' Channel A opens for every type whose upper nibble is not &H30.
-        If (Eventdata(6) And &HF0) <> &H30 Then
+        If (Eventdata(6) And b4567) <> b45 Then
             Dim newevdisp = New chart
             newevdisp.kbut(0)
             newevdisp.evload(Eventdata, ResAmax, TotInCount, "A", 0)
@@ -247,10 +247,10 @@ Partial Public Class eventheader
                     temp = temp & Ssep & Etype(EvHeadData(6))
                 Case 4
                     temp = "Units" & Ssep
-                    temp = EUnits(temp, CByte(EvHeadData(12) And &HF))
-                    If (EvHeadData(6) And &H80) Then
+                    temp = EUnits(temp, CByte(EvHeadData(12) And b0123))
+                    If (EvHeadData(6) And b7) Then
                         temp &= Ssep
-                        temp = EUnits(temp, CByte(EvHeadData(12) And &HF0))
+                        temp = EUnits(temp, CByte(EvHeadData(12) And b4567))
                     End If
                 Case 5
                     temp = "Start Date"

@@ -27,8 +27,8 @@ Partial Public Class eventheader
         Dim sx As String
         Dim cLen As Integer
 
-        Select Case (Util1.EvHeadData(6) And &HF0)
-            Case &H10, &H20, &H40, &H90, &HA0, &HB0, &HE0
+        Select Case (Util1.EvHeadData(6) And b4567)
+            Case b4, b5, b6, b47, b57, b457, b567
         End Select
 
         'HEADER
@@ -50,14 +50,14 @@ Partial Public Class eventheader
                     s = "Units" + comma
                     ' The low nibble of byte 12 is channel A's unit code. The high nibble,
                     ' added below, belongs to the second channel.
-                    s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF)
+                    s = Util1.EUnits(s, Util1.EvHeadData(12) And b0123)
 
                     ' A second unit is listed only when bit &H80 is set and the type is not
                     ' &HB0, whose second set of words is skipped in the sample loop.
-                    If ((Util1.EvHeadData(6) And &H80) <> 0) Then
-                        If ((Util1.EvHeadData(6) And &HF0) <> &HB0) Then
+                    If ((Util1.EvHeadData(6) And b7) <> 0) Then
+                        If ((Util1.EvHeadData(6) And b4567) <> b457) Then
                             s = s + comma
-                            s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF0)
+                            s = Util1.EUnits(s, Util1.EvHeadData(12) And b4567)
                         End If
                     End If
                 Case 5
@@ -70,7 +70,7 @@ Partial Public Class eventheader
                     s = ""
                     ' An empty s suppresses the row at the WriteLine check, so End Time
                     ' appears only when bit &H20 or &H40 is set.
-                    If ((Util1.EvHeadData(6) And &H60) <> 0) Then
+                    If ((Util1.EvHeadData(6) And b56) <> 0) Then
                         s = "End Time"
                         s = s + comma & Util1.Etime(Util1.EvHeadData(39), Util1.EvHeadData(40), Util1.EvHeadData(41))
                     End If
@@ -94,7 +94,7 @@ Partial Public Class eventheader
         MyFile.WriteLine("")
         'GPS LOCATION
         If (Util1.EvHeadData(192) <> 255) Then
-            If ((Util1.EvHeadData(192) And 8) = 8) Then
+            If ((Util1.EvHeadData(192) And b3) = b3) Then
                 s = "GPS" + comma
                 ' Southern latitudes and western longitudes are written as negative numbers.
                 If (Util1.eGPS("ns") = "S") Then s += "-"
@@ -109,12 +109,12 @@ Partial Public Class eventheader
         ' Only types &H10, &H90 and &HB0 take the per-sample waveform path. Every other type
         ' falls through to the hourly branches.
         chan_count = 0
-        Select Case (Util1.EvHeadData(6) And &HF0)
-            Case &H10, &H90, &HB0
+        Select Case (Util1.EvHeadData(6) And b4567)
+            Case b4, b47, b457
                 chan_count = 1
         End Select
         If (chan_count = 1) Then
-            If ((Util1.EvHeadData(6) And 16) = 16) Then
+            If ((Util1.EvHeadData(6) And b4) = b4) Then
                 Dim bh, bv As String
                 Dim num_chan, Records_per_Block, Record_Start, samp, tempy, tempy2 As Integer
                 Dim testval As Single
@@ -123,18 +123,18 @@ Partial Public Class eventheader
                 bh = bh + comma + comma + "Channel A" + comma
                 bv = bv + comma + "L" + comma + "V" + comma + "T"
 
-                If ((Util1.EvHeadData(6) And &HF0) = &H90) Then
+                If ((Util1.EvHeadData(6) And b4567) = b47) Then
                     bh = bh + comma + comma + "Channel B" + comma
                     bv = bv + comma + "L" + comma + "V" + comma + "T"
                 End If
 
                 ' Column headers are added in the same order the record loop reads the words:
                 ' channel A, channel B, air overpressure, then the counter.
-                If ((Util1.EvHeadData(6) And &H4) = &H4) Then
+                If ((Util1.EvHeadData(6) And b2) = b2) Then
                     bh = bh + comma + "Air OP"
                     bv = bv + comma + "Pa"
                 End If
-                If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                If ((Util1.EvHeadData(6) And b3) = b3) Then
                     If (Util1.testmode = 1) Then
                         If (write_initial_data = 1) Then
                             bh = bh + comma + "reading"
@@ -154,8 +154,8 @@ Partial Public Class eventheader
                 Dim V1, V2 As Single
                 ' evalue of the raw pair (0, 1) gives the value of one count in the configured
                 ' unit, used as the per-count multiplier.
-                V1 = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF)
-                V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF0)
+                V1 = Util1.evalue(0, 1, Util1.EvHeadData(12) And b0123)
+                V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And b4567)
 
                 For samp = 0 To Records_per_Block - 1
                     ' The time column is the record index divided by 1000, so record 250 is
@@ -177,17 +177,17 @@ Partial Public Class eventheader
                     Next
                     ' Type &HB0 stores a second set of three words that is not written.
                     ' Record_Start still moves past them so the next record stays aligned.
-                    If ((Util1.EvHeadData(6) And &HF0) = &H90 Or (Util1.EvHeadData(6) And &HF0) = &HB0) Then
+                    If ((Util1.EvHeadData(6) And b4567) = b47 Or (Util1.EvHeadData(6) And b4567) = b457) Then
                         For tempy2 = 1 To 3
                             testval = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
-                            If ((Util1.EvHeadData(6) And &HF0) <> &HB0) Then
+                            If ((Util1.EvHeadData(6) And b4567) <> b457) Then
                                 testval = testval * V2
                                 s = s & comma & testval
                             End If
                             Record_Start = Record_Start + 2
                         Next
                     End If
-                    If ((Util1.EvHeadData(6) And &H4) = &H4) Then
+                    If ((Util1.EvHeadData(6) And b2) = b2) Then
                         testval = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
                         ' Overpressure is 0.1 Pa per count, so raw 123 becomes 12.3.
                         testval = testval * 0.1
@@ -197,7 +197,7 @@ Partial Public Class eventheader
                     ' When bit &H08 is set, each record carries a 2-byte counter. It is
                     ' stepped over even when not printed, or every later record would be
                     ' misread.
-                    If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                    If ((Util1.EvHeadData(6) And b3) = b3) Then
                         If (Util1.testmode = 1) Then
                             testval = &H100 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)
                             If (write_initial_data = 1) Then
@@ -214,8 +214,8 @@ Partial Public Class eventheader
         Else
             ' Continuous hourly data: first one summary row per hour block, then the
             ' individual records.
-            If ((Util1.EvHeadData(6) And &H30) = &H30) Then
-                s = Util1.EUnits("Date,Max Event Time,Cont.", Util1.EvHeadData(12) And &HF0)
+            If ((Util1.EvHeadData(6) And b45) = b45) Then
+                s = Util1.EUnits("Date,Max Event Time,Cont.", Util1.EvHeadData(12) And b4567)
                 MyFile.WriteLine(s)
 
                 Dim Event_block(25) As UInteger
@@ -247,14 +247,14 @@ Partial Public Class eventheader
                     s = s + comma & Util1.Edate(Eventdata(end_addr_1 + 21), Eventdata(end_addr_1 + 22), Eventdata(end_addr_1 + 23))
                     'AXIS DATA TIME
                     s = s + comma & Util1.Etime(Eventdata(end_addr_1 + 20), Eventdata(end_addr_1 + 19), Eventdata(end_addr_1 + 18))
-                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And &HF0)
+                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And b4567)
                     MyFile.WriteLine(s)
                     ' Each hour block holds the absolute address of the next block at offset
                     ' 28. It is rebased at the top of the loop.
                     end_addr_1 = Util1.EAddr(Eventdata, end_addr_1 + 28)
                 End While
                 MyFile.WriteLine("")
-                s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And &HF0)
+                s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And b4567)
                 MyFile.WriteLine(s)
                 MyFile.WriteLine(",L,V,T")
 
@@ -264,7 +264,7 @@ Partial Public Class eventheader
                 Record_Start = 256
                 Dim V As Single
                 ' The records are channel B's, as are the labels and hour maxima above.
-                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF0)
+                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And b4567)
                 ' Seconds between records, taken from byte 13.
                 sample_time = Util1.EvHeadData(13)
                 Dim date_stm_temp As DateTime
@@ -349,7 +349,7 @@ Partial Public Class eventheader
                             Record_Start = Record_Start + 2
                         Next
                         ' The counter word is stepped over here just as in the waveform loop.
-                        If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                        If ((Util1.EvHeadData(6) And b3) = b3) Then
                             If (Util1.testmode = 1) Then
                                 temp_V = &H100 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)
                                 s = s & comma & temp_V
@@ -359,13 +359,13 @@ Partial Public Class eventheader
                         MyFile.WriteLine(s)
                     Next
                 Loop While (Max_Hour_Event_Time <= Max_Hour_Event_Time2)
-            ElseIf ((Util1.EvHeadData(6) And &H70) = &H20) Then
+            ElseIf ((Util1.EvHeadData(6) And b456) = b5) Then
                 ' Type &HA0 has two contour channels, and each label uses its own unit nibble.
-                If ((Util1.EvHeadData(6) And &HF0) = &HA0) Then                       'airblast
-                    s = Util1.EUnits("Date,Max Event Time,Cont. A", Util1.EvHeadData(12) And &HF) & Util1.EUnits("Date,Max Event Time,Cont. B", Util1.EvHeadData(12) And &HF0)
+                If ((Util1.EvHeadData(6) And b4567) = b57) Then                       'airblast
+                    s = Util1.EUnits("Date,Max Event Time,Cont. A", Util1.EvHeadData(12) And b0123) & Util1.EUnits("Date,Max Event Time,Cont. B", Util1.EvHeadData(12) And b4567)
                     MyFile.WriteLine(s)
                 Else
-                    s = Util1.EUnits("Date,Max Event Time,Cont.", Util1.EvHeadData(12) And &HF)
+                    s = Util1.EUnits("Date,Max Event Time,Cont.", Util1.EvHeadData(12) And b0123)
                     MyFile.WriteLine(s)
                 End If
 
@@ -390,26 +390,26 @@ Partial Public Class eventheader
                     s = s + comma & Util1.Edate(Eventdata(end_addr_1 + 13), Eventdata(end_addr_1 + 14), Eventdata(end_addr_1 + 15))
                     'AXIS DATA TIME
                     s = s + comma & Util1.Etime(Eventdata(end_addr_1 + 12), Eventdata(end_addr_1 + 11), Eventdata(end_addr_1 + 10))
-                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 8), Eventdata(end_addr_1 + 9), Util1.EvHeadData(12) And &HF)
+                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 8), Eventdata(end_addr_1 + 9), Util1.EvHeadData(12) And b0123)
 
-                    If ((Util1.EvHeadData(6) And &HF0) = &HA0) Then
+                    If ((Util1.EvHeadData(6) And b4567) = b57) Then
                         s = s + comma & Util1.Edate(Eventdata(end_addr_1 + 21), Eventdata(end_addr_1 + 22), Eventdata(end_addr_1 + 23))
                         'AXIS DATA TIME
                         s = s + comma & Util1.Etime(Eventdata(end_addr_1 + 20), Eventdata(end_addr_1 + 19), Eventdata(end_addr_1 + 18))
-                        s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And &HF0)
+                        s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And b4567)
                     End If
                     MyFile.WriteLine(s)
                     end_addr_1 = Util1.EAddr(Eventdata, end_addr_1 + 28)
                 End While
                 MyFile.WriteLine("")
-                If ((Util1.EvHeadData(6) And &HF0) = &HA0) Then                   'airblast
+                If ((Util1.EvHeadData(6) And b4567) = b57) Then                   'airblast
                     ' The extra comma in the B label places it three columns after the A
                     ' label, over the second L,V,T group of each row.
-                    s = Util1.EUnits(",,Cont. A", Util1.EvHeadData(12) And &HF) & Util1.EUnits(",,,Cont. B", Util1.EvHeadData(12) And &HF0)
+                    s = Util1.EUnits(",,Cont. A", Util1.EvHeadData(12) And b0123) & Util1.EUnits(",,,Cont. B", Util1.EvHeadData(12) And b4567)
                     MyFile.WriteLine(s)
                     MyFile.WriteLine(",L,V,T")
                 Else
-                    s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And &HF)
+                    s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And b0123)
                     MyFile.WriteLine(s)
                     MyFile.WriteLine(",L,V,T")
                 End If
@@ -419,8 +419,8 @@ Partial Public Class eventheader
                 Dim temp_V As Single
                 Record_Start = 256
                 Dim V, V2 As Single
-                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF)
-                V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF0)
+                V = Util1.evalue(0, 1, Util1.EvHeadData(12) And b0123)
+                V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And b4567)
                 sample_time = Util1.EvHeadData(13)
                 Dim date_stm_temp As DateTime
                 date_stm_temp = Util1.Etime(Util1.EvHeadData(19), Util1.EvHeadData(20), Util1.EvHeadData(21))
@@ -484,7 +484,7 @@ Partial Public Class eventheader
                         ' Each &HA0 record carries three more words for channel B, scaled with
                         ' the high-nibble unit. They sit before the counter word, so they must
                         ' be read first.
-                        If ((Util1.EvHeadData(6) And &HF0) = &HA0) Then
+                        If ((Util1.EvHeadData(6) And b4567) = b57) Then
                             'second contour out  record/event starts  here
                             For day2 = 1 To 3
                                 temp_V = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
@@ -494,7 +494,7 @@ Partial Public Class eventheader
                             Next
                         End If
 
-                        If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                        If ((Util1.EvHeadData(6) And b3) = b3) Then
                             If (Util1.testmode = 1) Then
                                 temp_V = &H100 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)
                                 s = s & comma & temp_V
@@ -505,7 +505,7 @@ Partial Public Class eventheader
                         MyFile.WriteLine(s)
                     Next
                 Loop While (Max_Hour_Event_Time <= Max_Hour_Event_Time2)
-            ElseIf ((Util1.EvHeadData(6) And &H40) = &H40) Then               'VDV
+            ElseIf ((Util1.EvHeadData(6) And b6) = b6) Then               'VDV
                 ' Byte 14 chooses only the label. The values come from the same header bytes
                 ' either way.
                 If (Util1.EvHeadData(14) <> 0) Then
@@ -513,24 +513,24 @@ Partial Public Class eventheader
                 Else
                     s = ",,,8 Hour VDV"
                 End If
-                s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF)
+                s = Util1.EUnits(s, Util1.EvHeadData(12) And b0123)
                 s += ",,,Event VDV"
-                s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF)
+                s = Util1.EUnits(s, Util1.EvHeadData(12) And b0123)
                 MyFile.WriteLine(s)
                 MyFile.WriteLine(",,X,Y,Z,X,Y,Z")
                 s = ",,"
                 ' These pairs pass the higher address first and use a fixed unit code 8 rather
                 ' than the nibble from byte 12. The first three fill the period VDV columns
                 ' and the last three the event VDV columns.
-                s = s & Util1.Eformat(Util1.evalue(Util1.EvHeadData(45), Util1.EvHeadData(44), CByte(&H8))) 'X
-                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(47), Util1.EvHeadData(46), CByte(&H8))) 'Y
-                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(49), Util1.EvHeadData(48), CByte(&H8))) 'Z
-                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(51), Util1.EvHeadData(50), CByte(&H8))) 'X
-                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(53), Util1.EvHeadData(52), CByte(&H8))) 'Y
-                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(55), Util1.EvHeadData(54), CByte(&H8))) 'Z
+                s = s & Util1.Eformat(Util1.evalue(Util1.EvHeadData(45), Util1.EvHeadData(44), b3)) 'X
+                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(47), Util1.EvHeadData(46), b3)) 'Y
+                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(49), Util1.EvHeadData(48), b3)) 'Z
+                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(51), Util1.EvHeadData(50), b3)) 'X
+                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(53), Util1.EvHeadData(52), b3)) 'Y
+                s = s + "," & Util1.Eformat(Util1.evalue(Util1.EvHeadData(55), Util1.EvHeadData(54), b3)) 'Z
                 MyFile.WriteLine(s)
                 MyFile.WriteLine("")
-                s = Util1.EUnits(",,,1 Hour VDV", Util1.EvHeadData(12) And &HF) & Util1.EUnits(",,,Cumulative VDV", Util1.EvHeadData(12) And &HF)
+                s = Util1.EUnits(",,,1 Hour VDV", Util1.EvHeadData(12) And b0123) & Util1.EUnits(",,,Cumulative VDV", Util1.EvHeadData(12) And b0123)
                 MyFile.WriteLine(s)
                 MyFile.WriteLine("Date,Time,X,Y,Z,X,Y,Z")
 
@@ -561,9 +561,9 @@ Partial Public Class eventheader
 
                     'AXIS DATA TIME
                     s = s + comma & Util1.Etime(Eventdata(end_addr_1 + 14), Eventdata(end_addr_1 + 15), 0)
-                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 9), Eventdata(end_addr_1 + 8), Util1.EvHeadData(12) And &HF)
-                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 11), Eventdata(end_addr_1 + 10), Util1.EvHeadData(12) And &HF)
-                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 13), Eventdata(end_addr_1 + 12), Util1.EvHeadData(12) And &HF)
+                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 9), Eventdata(end_addr_1 + 8), Util1.EvHeadData(12) And b0123)
+                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 11), Eventdata(end_addr_1 + 10), Util1.EvHeadData(12) And b0123)
+                    s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 13), Eventdata(end_addr_1 + 12), Util1.EvHeadData(12) And b0123)
 
                     ' cvdv_x, cvdv_y and cvdv_z carry a running total across hour blocks, so
                     ' they are zeroed only once, before the loop. EVDVRoot converts the total
@@ -580,7 +580,7 @@ Partial Public Class eventheader
                 End While
                 MyFile.WriteLine("")
                 s = ",,VDV"
-                s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF)
+                s = Util1.EUnits(s, Util1.EvHeadData(12) And b0123)
                 MyFile.WriteLine(s)
                 MyFile.WriteLine(",X,Y,Z")
 
@@ -655,7 +655,7 @@ Partial Public Class eventheader
                             x = x + 2
                         Next
 
-                        If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                        If ((Util1.EvHeadData(6) And b3) = b3) Then
                             If (Util1.testmode = 1) Then
                                 testval = &H100 * Eventdata(x) + Eventdata(x + 1)
                                 s = s & comma & testval
@@ -669,7 +669,7 @@ Partial Public Class eventheader
 
                 ' Events that also have bit &H20 set get their contour records in a second
                 ' file.
-                If ((Util1.EvHeadData(6) And &H20) = &H20) Then
+                If ((Util1.EvHeadData(6) And b5) = b5) Then
                     Dim k2, cLen2, rec, axis As Integer
                     Dim sx2 As String
                     Dim V2 As Single
@@ -699,9 +699,9 @@ Partial Public Class eventheader
                                 s = s + comma & Util1.Etype(Util1.EvHeadData(6))
                             Case 4
                                 s = "Units" + comma
-                                s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF)
+                                s = Util1.EUnits(s, Util1.EvHeadData(12) And b0123)
                                 s += comma
-                                s = Util1.EUnits(s, Util1.EvHeadData(12) And &HF0)
+                                s = Util1.EUnits(s, Util1.EvHeadData(12) And b4567)
                             Case 5
                                 s = "Start Date"
                                 s = s + comma & Util1.Edate(Util1.EvHeadData(16), Util1.EvHeadData(17), Util1.EvHeadData(18))
@@ -726,7 +726,7 @@ Partial Public Class eventheader
                     MyFile.WriteLine("")
                     'GPS LOCATION
                     If (Util1.EvHeadData(192) <> 255) Then
-                        If ((Util1.EvHeadData(192) And 8) = 8) Then
+                        If ((Util1.EvHeadData(192) And b3) = b3) Then
                             s = "GPS" + comma
                             If (Util1.eGPS("ns") = "S") Then s += "-"
                             s = s & Util1.llsplit(Util1.eGPS("lat"), 2) & comma
@@ -737,7 +737,7 @@ Partial Public Class eventheader
                         MyFile.WriteLine("")
                     End If
 
-                    s = Util1.EUnits("Date,,Max Event Time,Cont.", Util1.EvHeadData(12) And &HF0)
+                    s = Util1.EUnits("Date,,Max Event Time,Cont.", Util1.EvHeadData(12) And b4567)
                     MyFile.WriteLine(s)
                     Hour_block_start = 1                        'start for the output
                     end_addr = &H7F800000
@@ -751,20 +751,20 @@ Partial Public Class eventheader
                         If (Eventdata(end_addr_1) <> &H80) Then Exit While
                         Event_block(Hour_block_start) = end_addr_1
                         Hour_block_start = Hour_block_start + 1
-                        If ((Util1.EvHeadData(6) And &H20) = &H20) Then
+                        If ((Util1.EvHeadData(6) And b5) = b5) Then
                             s = Util1.Edate(Eventdata(end_addr_1 + 21), Eventdata(end_addr_1 + 22), Eventdata(end_addr_1 + 23))
                             ' Hour_block_start has already been advanced, so the first block
                             ' is labelled "Hour 1".
                             s = s & comma & "Hour " & (Hour_block_start - 1)
                             'AXIS DATA TIME
                             s = s + comma & Util1.Etime(Eventdata(end_addr_1 + 20), Eventdata(end_addr_1 + 19), Eventdata(end_addr_1 + 18))
-                            s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And &HF0)
+                            s = s + comma & Util1.evalue(Eventdata(end_addr_1 + 16), Eventdata(end_addr_1 + 17), Util1.EvHeadData(12) And b4567)
                         End If
                         MyFile.WriteLine(s)
                         end_addr_1 = Util1.EAddr(Eventdata, end_addr_1 + 28)
                     End While
                     MyFile.WriteLine("")
-                    s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And &HF0)
+                    s = Util1.EUnits(",,Cont.", Util1.EvHeadData(12) And b4567)
                     MyFile.WriteLine(s)
                     MyFile.WriteLine(",L,V,T")
 
@@ -772,7 +772,7 @@ Partial Public Class eventheader
                     ' V is reused here as the contour sample interval from byte 13, in place
                     ' of the fixed 30 s used for VDV records.
                     V = Util1.EvHeadData(13)
-                    V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And &HF0)
+                    V2 = Util1.evalue(0, 1, Util1.EvHeadData(12) And b4567)
                     start_time = Util1.Etime(Util1.EvHeadData(19), Util1.EvHeadData(20), Util1.EvHeadData(21))
                     Hour_start = CInt(Val(Hex(Util1.EvHeadData(19))))
                     If (Val(Hex(Util1.EvHeadData(16))) = Val(Hex(Util1.EvHeadData(36)))) Then
@@ -811,7 +811,7 @@ Partial Public Class eventheader
                         ' is 120 records of 6 bytes, or 720 bytes, and 960 bytes when each
                         ' record also has the 2-byte counter. This matches the 30 s VDV
                         ' spacing above.
-                        If ((Util1.EvHeadData(6) And 8) = 8) Then
+                        If ((Util1.EvHeadData(6) And b3) = b3) Then
                             x = 960 + x
                         Else
                             x = 720 + x
@@ -835,7 +835,7 @@ Partial Public Class eventheader
                             If (Eventdata(x) = &H80 And Eventdata(x + 1) = 1) Then
                                 If (rec = Records_per_Block) Then
                                     x = x - 6
-                                    If ((Util1.EvHeadData(6) And 8) = 8) Then x = x - 2
+                                    If ((Util1.EvHeadData(6) And b3) = b3) Then x = x - 2
                                 Else
                                     Util1.DisplayError(CStr(start_time) & " Export: Data Processing Error - Unexpected Hour Block at record " & Records_per_Block, 2)
                                     Exit Do
@@ -849,7 +849,7 @@ Partial Public Class eventheader
                                 x = x + 2
                             Next
 
-                            If ((Util1.EvHeadData(6) And &H8) = 8) Then
+                            If ((Util1.EvHeadData(6) And b3) = b3) Then
                                 If (Util1.testmode = 1) Then
                                     testval = &H100 * Eventdata(x) + Eventdata(x + 1)
                                     s = s & comma & testval

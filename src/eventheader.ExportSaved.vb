@@ -47,16 +47,16 @@ Partial Public Class eventheader
                     txt = txt & sep & Etype(EvHeadData(6))
                 Case 4
                     txt = "Units" & sep
-                    txt = EUnits(txt, EvHeadData(12) And &HF)
+                    txt = EUnits(txt, EvHeadData(12) And b0123)
                     ' With bit 7 of the type set, a second units column is added from the high
                     ' nibble of byte 12. Type &HB0 is excepted, since its channel B values are
                     ' not exported.
-                    If (EvHeadData(6) And &H80) Then
-                        If (EvHeadData(6) And &HF0) = &HB0 Then
+                    If (EvHeadData(6) And b7) Then
+                        If (EvHeadData(6) And b4567) = b457 Then
 
                         Else
                             txt = txt & sep
-                            txt = EUnits(txt, EvHeadData(12) And &HF0)
+                            txt = EUnits(txt, EvHeadData(12) And b4567)
                         End If
                     End If
 
@@ -87,7 +87,7 @@ Partial Public Class eventheader
         ' A value of 255 in byte 192 skips the GPS test entirely; otherwise bit 3 decides
         ' whether a GPS line is written.
         If EvHeadData(192) <> 255 Then 'then byte char CRC (why not 256 0= pass?)
-            If EvHeadData(192) And &H8 Then ' has the GPS cartridge
+            If EvHeadData(192) And b3 Then ' has the GPS cartridge
 
                 '------- GPS Positions ---------------------------------
                 txt = "GPS" & sep
@@ -114,8 +114,8 @@ Partial Public Class eventheader
         ' Only these event types take the first branch. Every other type falls through to the
         ' bit tests below, in order, so a type with both the &H40 and &H30 bits set is
         ' exported as one channel.
-        Select Case EvHeadData(6) And &HF0
-            Case &H10, &H90, &HB0
+        Select Case EvHeadData(6) And b4567
+            Case b4, b47, b457
                 tran = 1
         End Select
         Dim waveform As Integer, FirstBlock As UInt32
@@ -133,20 +133,20 @@ Partial Public Class eventheader
         Dim jj As Integer
         Dim reading_counter As Integer 'testmode
         If tran = 1 Then
-            If (EvHeadData(6) And &H10) = &H10 Then
+            If (EvHeadData(6) And b4) = b4 Then
                 'include the A_Level data here
                 Linfo = "time" : Vinfo = "seconds"
                 Linfo = Linfo & sep & sep & "Channel A" & sep
                 Vinfo = Vinfo & sep & "L" & sep & "V" & sep & "T"
 
-                If (EvHeadData(6) And &HF0) = &H90 Then
+                If (EvHeadData(6) And b4567) = b47 Then
                     Linfo = Linfo & sep & sep & "Channel B" & sep
                     Vinfo = Vinfo & sep & "L" & sep & "V" & sep & "T"
                 End If
-                If (EvHeadData(6) And &H4) = &H4 Then
+                If (EvHeadData(6) And b2) = b2 Then
                     Linfo = Linfo & sep & "Air OP" : Vinfo = Vinfo & sep & "Pa"
                 End If
-                If (EvHeadData(6) And &H8) = &H8 Then
+                If (EvHeadData(6) And b3) = b3 Then
                     If testmode = 1 Then
                         If reading_counter = 1 Then
                             Linfo = Linfo & sep & "reading" : Vinfo = Vinfo & sep & "counter"
@@ -166,8 +166,8 @@ Partial Public Class eventheader
                 ' Samples start after the 256-byte header block.
                 offset0 = 256
                 ' 5/8/2011 set up the scaling factor for the record(s)
-                Multiplier = evalue(0, 1, EvHeadData(12) And 15) '5/8/2011 have moved these constants out of the subroutine 8/14/2011 added missing }
-                Multiplier_b = evalue(0, 1, EvHeadData(12) And 240)
+                Multiplier = evalue(0, 1, EvHeadData(12) And b0123) '5/8/2011 have moved these constants out of the subroutine 8/14/2011 added missing }
+                Multiplier_b = evalue(0, 1, EvHeadData(12) And b4567)
 
                 For nsrec = 0 To dat_per_rec - 1
                     ' SS counts records from 0, so the time column is the record index / 1000:
@@ -190,21 +190,21 @@ Partial Public Class eventheader
                         Prtline = Prtline & sep & CStr(Rangeval)
                         offset0 = offset0 + 2
                     Next
-                    If ((EvHeadData(6) And &HF0) = &H90) Or ((EvHeadData(6) And &HF0) = &HB0) Then
+                    If ((EvHeadData(6) And b4567) = b47) Or ((EvHeadData(6) And b4567) = b457) Then
                         'this event has 3 x A_L to add
                         For jjj = 1 To 3 'always 3 for 1 channel
                             Rangeval = ((&H8000L + 256 * Eventdata(offset0) + Eventdata(offset0 + 1)) Mod &H10000) - &H8000L
                             ' For type &HB0 the channel B values are read past but not
                             ' written, matching the header, which has no channel B columns for
                             ' that type.
-                            If (EvHeadData(6) And &HF0) <> &HB0 Then
+                            If (EvHeadData(6) And b4567) <> b457 Then
                                 Rangeval = Rangeval * Multiplier_b
                                 Prtline = Prtline & sep & CStr(Rangeval)
                             End If
                             offset0 = offset0 + 2
                         Next
                     End If
-                    If EvHeadData(6) And &H4 Then
+                    If EvHeadData(6) And b2 Then
                         Rangeval = (&H8000L + 256 * Eventdata(offset0) + Eventdata(offset0 + 1)) Mod &H10000 - &H8000L
                         ' Air overpressure is fixed at 0.1 Pa per count whatever the units
                         ' setting: 125 counts prints 12.5.
@@ -214,7 +214,7 @@ Partial Public Class eventheader
                     End If
                     ' When flag &H8 is set, the test channel's two bytes are always skipped,
                     ' whether printed or not, so later records stay aligned.
-                    If EvHeadData(6) And &H8 Then
+                    If EvHeadData(6) And b3 Then
                         ' version 7.42 testmode - display single raw channel data
                         If testmode = 1 Then
                             Rangeval = ((256 * Eventdata(offset0) + Eventdata(offset0 + 1)))
@@ -230,7 +230,7 @@ Partial Public Class eventheader
             End If
 
 botm:
-        ElseIf (EvHeadData(6) And &H40) = &H40 Then
+        ElseIf (EvHeadData(6) And b6) = b6 Then
             'one channel wave form. only onestring of data but may have many records
             Dim Blockaddrs(25) As UInt32, zz As Integer, maxaddr As UInt32
             Dim timemark As UInteger
@@ -267,16 +267,16 @@ botm:
                 Blockaddrs(zz) = nextblock
                 zz = zz + 1
                 hrstime = Etime(Eventdata(nextblock + 14), Eventdata(nextblock + 15), 0)
-                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 9), Eventdata(nextblock + 8), EvHeadData(12) And 15)
-                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 11), Eventdata(nextblock + 10), EvHeadData(12) And 15)
-                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 13), Eventdata(nextblock + 12), EvHeadData(12) And 15)
+                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 9), Eventdata(nextblock + 8), EvHeadData(12) And b0123)
+                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 11), Eventdata(nextblock + 10), EvHeadData(12) And b0123)
+                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 13), Eventdata(nextblock + 12), EvHeadData(12) And b0123)
 
-                If EvHeadData(6) And &H20 Then '5/8/2011 
+                If EvHeadData(6) And b5 Then '5/8/2011 
                     'include the timemark but lose the serial number
                     hrstime = hrstime & sep
                     hrstime = hrstime & sep & Edate(Eventdata(nextblock + 21), Eventdata(nextblock + 22), Eventdata(nextblock + 23))   'date (y/m/d)
                     hrstime = hrstime & sep & Etime(Eventdata(nextblock + 20), Eventdata(nextblock + 19), Eventdata(nextblock + 18))   'time (h/m/s)
-                    hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And &HF0)
+                    hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And b4567)
                 End If
                 sw.WriteLine(hrstime)
                 ' Each block carries its successor's address at offset 28, the same place the
@@ -377,7 +377,7 @@ botm:
                         Prtline = Prtline & sep & CStr(Rangeval)
                         offset0 = offset0 + 2
                     Next
-                    If EvHeadData(6) And &H8 Then
+                    If EvHeadData(6) And b3 Then
                         ' version 7.42 testmode - display single raw channel data
                         If testmode = 1 Then
                             Rangeval = 256 * Eventdata(offset0) + Eventdata(offset0 + 1)
@@ -393,7 +393,7 @@ botm:
             '------------------------------------------------------------------
             'new for continuous data capture
 
-            If (EvHeadData(6) And &H20) = &H20 Then
+            If (EvHeadData(6) And b5) = b5 Then
                 sw.WriteLine("")
                 sw.WriteLine("")
                 sw.WriteLine("Continuous,L,V,T")
@@ -402,7 +402,7 @@ botm:
                 ' Dividing by zero below yields infinity, and CInt then throws
                 ' OverflowException.
                 testtime = EvHeadData(13)
-                Multiplier = evalue(0, 1, EvHeadData(12) And 240)
+                Multiplier = evalue(0, 1, EvHeadData(12) And b4567)
                 '11675 
                 currtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
                 currhour = CInt(Val(Hex(EvHeadData(19))))
@@ -445,7 +445,7 @@ botm:
                     currhour = currhour + 1
                     offset0 = 32 + Blockaddrs(zz) ' this is first all event IMMEDIATE data)
 
-                    If (EvHeadData(6) And &H8) = &H8 Then   'testmode
+                    If (EvHeadData(6) And b3) = b3 Then   'testmode
                         ' Continuous readings follow the hour's VDV records. That is 120
                         ' records (3600 s / 30 s) of 6 bytes, 720 in all, or of 8 bytes with
                         ' the test channel, 960 in all.
@@ -473,7 +473,7 @@ botm:
                             If jj = hourscount Then
                                 ' expected end of block and addition of the timemark (12 bytes)
                                 offset0 = offset0 - 6 'lose the first 6 bytes address pointer
-                                If (EvHeadData(6) And &H8) = &H8 Then   'testmode
+                                If (EvHeadData(6) And b3) = b3 Then   'testmode
                                     offset0 = offset0 - 2 'lose the event marker?
                                 End If
                                 'now do the timemark section but only date and time(hours)
@@ -491,7 +491,7 @@ botm:
                             Prtline = Prtline & sep & CStr(Rangeval)
                             offset0 = offset0 + 2
                         Next
-                        If EvHeadData(6) And &H8 Then
+                        If EvHeadData(6) And b3 Then
                             ' version 7.42 testmode - display single raw channel data
                             If testmode = 1 Then
                                 Rangeval = 256 * Eventdata(offset0) + Eventdata(offset0 + 1)
@@ -505,7 +505,7 @@ botm:
                 Loop Until (currhour > endhour)
             End If
             '------------------------------------------------------------------
-        ElseIf (EvHeadData(6) And &H30) = &H30 Then 'THIS IS A DUAL CHANNEL EVENT and we need to export it correctly in columns
+        ElseIf (EvHeadData(6) And b45) = b45 Then 'THIS IS A DUAL CHANNEL EVENT and we need to export it correctly in columns
             Dim Blockaddrs(25) As UInt32, zz As Integer, maxaddr As UInt32
             Dim timemark As UInteger
 
@@ -530,7 +530,7 @@ botm:
                 zz = zz + 1
                 hrstime = hrstime & sep & Edate(Eventdata(nextblock + 21), Eventdata(nextblock + 22), Eventdata(nextblock + 23))   'date (y/m/d)
                 hrstime = hrstime & sep & Etime(Eventdata(nextblock + 20), Eventdata(nextblock + 19), Eventdata(nextblock + 18))   'time (h/m/s)
-                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And &HF0)
+                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And b4567)
                 sw.WriteLine(hrstime)
                 nextblock = EAddr(Eventdata, nextblock + 28)
             Loop
@@ -542,7 +542,7 @@ botm:
             Dim endhour, nowmins, hourscount As Integer
             Dim timethresh As Double, V_res, D_res As Single
             Dim currtime As Date
-            Multiplier_b = evalue(0, 1, EvHeadData(12) And 240)
+            Multiplier_b = evalue(0, 1, EvHeadData(12) And b4567)
             'code for time_threshold 
             timethresh = EvHeadData(13)
             currtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
@@ -618,7 +618,7 @@ botm:
                         offset0 = offset0 + 2
                     Next
 
-                    If EvHeadData(6) And &H8 Then    'this is now testmode only
+                    If EvHeadData(6) And b3 Then    'this is now testmode only
                         ' version 7.42 testmode - display single raw channel data
                         If testmode = 1 Then
                             Rangeval = 256 * Eventdata(offset0) + Eventdata(offset0 + 1)
@@ -634,7 +634,7 @@ botm:
 
             Loop Until (currhour > endhour)
 
-        ElseIf (EvHeadData(6) And &H20) = &H20 Then
+        ElseIf (EvHeadData(6) And b5) = b5 Then
             'type 2 event CH_B waveform data (8.41) - expects the CH_B records (22) 
             Dim Blockaddrs(25) As UInt32, zz As Integer, maxaddr As UInt32
             Dim timemark As UInteger
@@ -662,18 +662,18 @@ botm:
                 ' is at 16 to 23 and is present only for type &HA0.
                 hrstime = hrstime & sep & Edate(Eventdata(nextblock + 13), Eventdata(nextblock + 14), Eventdata(nextblock + 15))   'date (y/m/d)
                 hrstime = hrstime & sep & Etime(Eventdata(nextblock + 12), Eventdata(nextblock + 11), Eventdata(nextblock + 10))   'time (h/m/s)
-                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 8), Eventdata(nextblock + 9), EvHeadData(12) And &HF)
-                If (EvHeadData(6) And &HF0) = &HA0 Then
+                hrstime = hrstime & sep & evalue(Eventdata(nextblock + 8), Eventdata(nextblock + 9), EvHeadData(12) And b0123)
+                If (EvHeadData(6) And b4567) = b57 Then
                     hrstime = hrstime & sep & Edate(Eventdata(nextblock + 21), Eventdata(nextblock + 22), Eventdata(nextblock + 23))   'date (y/m/d)
                     hrstime = hrstime & sep & Etime(Eventdata(nextblock + 20), Eventdata(nextblock + 19), Eventdata(nextblock + 18))   'time (h/m/s)
-                    hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And &HF0)
+                    hrstime = hrstime & sep & evalue(Eventdata(nextblock + 16), Eventdata(nextblock + 17), EvHeadData(12) And b4567)
                 End If
                 sw.writeline(hrstime)
                 nextblock = EAddr(Eventdata, nextblock + 28)
             Loop
             ' Type &HA0 records carry channel B values after channel A. These header columns
             ' must match the extra loop below.
-            If (EvHeadData(6) And &HF0) = &HA0 Then
+            If (EvHeadData(6) And b4567) = b57 Then
                 sw.writeline("Continuous,,CH A,,,CH B")
                 sw.writeline(",L,V,T,L,V,T")
             Else
@@ -686,8 +686,8 @@ botm:
             Dim endhour, nowmins, hourscount As Integer
             Dim timethresh As Double, V_res, D_res As Single
             Dim currtime As Date
-            Multiplier = evalue(0, 1, EvHeadData(12) And 15)
-            Multiplier_b = evalue(0, 1, EvHeadData(12) And 240)
+            Multiplier = evalue(0, 1, EvHeadData(12) And b0123)
+            Multiplier_b = evalue(0, 1, EvHeadData(12) And b4567)
             timethresh = EvHeadData(13)
             currtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
             currhour = CInt(Val(Hex(EvHeadData(19))))
@@ -756,7 +756,7 @@ botm:
                         offset0 = offset0 + 2
                     Next
 
-                    If (EvHeadData(6) And &HF0) = &HA0 Then
+                    If (EvHeadData(6) And b4567) = b57 Then
                         'this event has 3 x A & B
                         For jjj = 1 To 3 'always 3 for 1 channel
                             Rangeval = ((&H8000L + 256 * Eventdata(offset0) + Eventdata(offset0 + 1)) Mod &H10000) - &H8000L
@@ -766,7 +766,7 @@ botm:
                         Next
                     End If
 
-                    If EvHeadData(6) And &H8 Then    'this is now testmode only
+                    If EvHeadData(6) And b3 Then    'this is now testmode only
                         ' version 7.42 testmode - display single raw channel data
                         If testmode = 1 Then
                             Rangeval = 256 * Eventdata(offset0) + Eventdata(offset0 + 1)

@@ -41,24 +41,24 @@ Partial Public Class eventheader
             emeasmode = 0
             ' Only the high nibble picks the mode. Unlisted values leave emeasmode at 0, and peak
             ' hold shares 34 with Histogram.
-            Select Case evheaddata(6) And CByte(&HF0)
-                Case &H10 'Continuous Monitoring
+            Select Case evheaddata(6) And b4567
+                Case b4 'Continuous Monitoring
                     emeasmode = 1
-                Case &H20 'sound level
+                Case b5 'sound level
                     emeasmode = 2
-                Case &H40 'vibration
+                Case b6 'vibration
                     emeasmode = 4
-                Case &H90 'combo waveform
+                Case b47 'combo waveform
                     emeasmode = 17
-                Case &HA0 'Histogram
+                Case b57 'Histogram
                     emeasmode = 34
-                Case &HE0 'PPV and Histogram
+                Case b567 'PPV and Histogram
                     emeasmode = 36
-                Case &HF0 'PPV and Histogram Peak Hold
+                Case b4567 'PPV and Histogram Peak Hold
                     emeasmode = 34
-                Case &H30 'manual trigger sound
+                Case b45 'manual trigger sound
                     emeasmode = 2
-                Case &HB0 'manual trigger combo
+                Case b457 'manual trigger combo
                     emeasmode = 17
             End Select
 
@@ -82,7 +82,7 @@ Partial Public Class eventheader
             If evheaddata(&HC0) <> 255 Then
                 ' Bit 3 of byte &HC0 flags a GPS position. Its grid takes the next slot and pushes
                 ' later grids down 60.
-                If (evheaddata(&HC0) And CByte(8)) = CByte(8) Then
+                If (evheaddata(&HC0) And b3) = b3 Then
                     gpsdisplay()
                     DataGridView5.Top = ysp
                     Me.Height += 60
@@ -94,7 +94,7 @@ Partial Public Class eventheader
             nextkey = 6 'next key
 
             'add intialize first line about mode and reset cause row mask
-            If ((evheaddata(6) And CByte(&H30)) = CByte(&H20)) Or ((evheaddata(6) And CByte(&HB0)) = CByte(&H30)) Then
+            If ((evheaddata(6) And b45) = b5) Or ((evheaddata(6) And b457) = b45) Then
                 ' Adds case 7, the Stop Time row, for the mode bits tested above.
                 nextkey = 7
             End If
@@ -119,16 +119,16 @@ Partial Public Class eventheader
                         kstr = "Monitoring Mode"
                         ' Bit &H40 shows the VDV unit. Otherwise the low nibble of byte 12 selects
                         ' the unit.
-                        If (evheaddata(6) And CByte(&H40)) <> 0 Then
+                        If (evheaddata(6) And b6) <> 0 Then
                             kbytestr = "VDV ms" & NumbertoSuperScriptedUnicode(-1.75, "")
                         Else
-                            kbytestr = emeasureunit("", (evheaddata(12) And CByte(&HF)))
+                            kbytestr = emeasureunit("", (evheaddata(12) And b0123))
                         End If
                         ' Bit &H80 marks a second channel, whose unit comes from the high nibble
                         ' of byte 12.
-                        If (evheaddata(6) And CByte(&H80)) <> 0 Then
+                        If (evheaddata(6) And b7) <> 0 Then
                             kbytestr += ", "
-                            kbytestr = emeasureunit(kbytestr, (evheaddata(12) And CByte(&HF0)))
+                            kbytestr = emeasureunit(kbytestr, (evheaddata(12) And b4567))
                         End If
 
                     Case 5
@@ -157,7 +157,7 @@ Partial Public Class eventheader
             eh = ""
 
             ' Bit &H4 of byte 6 adds the air overpressure grid.
-            If (evheaddata(6) And CByte(&H4)) <> 0 Then
+            If (evheaddata(6) And b2) <> 0 Then
                 With DataGridView4
                     .Top = ysp
                     .Visible = True
@@ -217,7 +217,7 @@ Partial Public Class eventheader
 
                     ' Manual trigger sound skips the 24 bytes of one channel's three axes, so this
                     ' grid shows Channel B data.
-                    If (evheaddata(6) And CByte(&HF0)) = &H30 Then
+                    If (evheaddata(6) And b4567) = b45 Then
                         nextkey += 24
                         .Columns(0).HeaderText = "Channel B"
                     End If
@@ -226,10 +226,10 @@ Partial Public Class eventheader
                     For kcntr = 0 To 2
                         ' Each axis holds PPV, frequency, acceleration and displacement as byte
                         ' pairs at offsets 0, 2, 4 and 6.
-                        es = Eformat(evalue(evheaddata(nextkey), evheaddata(nextkey + 1), CByte(1))) & " mms" & NumbertoSuperScriptedUnicode(-1, "")
+                        es = Eformat(evalue(evheaddata(nextkey), evheaddata(nextkey + 1), b0)) & " mms" & NumbertoSuperScriptedUnicode(-1, "")
                         ef = Eformatfreq(efreq(evheaddata(nextkey + 2), evheaddata(nextkey + 3))) & " Hz"
-                        eg = Eformat(evalue(evheaddata(nextkey + 4), evheaddata(nextkey + 5), CByte(2))) & " g"
-                        eh = Eformat(evalue(evheaddata(nextkey + 6), evheaddata(nextkey + 7), CByte(4))) & " mm"
+                        eg = Eformat(evalue(evheaddata(nextkey + 4), evheaddata(nextkey + 5), b1)) & " g"
+                        eh = Eformat(evalue(evheaddata(nextkey + 6), evheaddata(nextkey + 7), b2)) & " mm"
                         charow = {tblrow(kcntr), es, ef, eg, eh}
                         .Rows.Add(charow) 'save in transverse row in grid
                         ' After three axes nextkey is 152, or 176 with the manual trigger sound
@@ -265,8 +265,8 @@ Partial Public Class eventheader
                         ' These VDV pairs pass the high index first, unlike the PPV blocks. The
                         ' first column reads bytes 44 to 49 and the event column reads bytes 50 to
                         ' 55.
-                        es = Eformat(evalue(evheaddata(kcntr + 1), evheaddata(kcntr), CByte(8)))
-                        ef = Eformat(evalue(evheaddata(kcntr + 7), evheaddata(kcntr + 6), CByte(8)))
+                        es = Eformat(evalue(evheaddata(kcntr + 1), evheaddata(kcntr), b3))
+                        ef = Eformat(evalue(evheaddata(kcntr + 7), evheaddata(kcntr + 6), b3))
                         vdvrow = {tblrow(kcm), es, ef}
                         .Rows.Add(vdvrow) 'save in transverse row in grid
                         kcntr += 2
@@ -281,9 +281,9 @@ Partial Public Class eventheader
             End If
 
             'loop to fill in waveform definitions and levels
-            If (evheaddata(6) And CByte(&H80)) <> 0 Then
+            If (evheaddata(6) And b7) <> 0 Then
                 ' Manual trigger combo has the second channel bit set but gets no Channel B grid.
-                If (evheaddata(6) And CByte(&HF0)) <> &HB0 Then
+                If (evheaddata(6) And b4567) <> b457 Then
                     With DataGridView3
                         .Top = ysp
                         ' Channel B grows the form but leaves ysp unchanged, since nothing is
@@ -306,10 +306,10 @@ Partial Public Class eventheader
 
                         ' for transverse long, vert get the PPV frequency acceleration and displacement
                         For kcntr = 0 To 2
-                            es = Eformat(evalue(evheaddata(nextkey), evheaddata(nextkey + 1), CByte(1))) & " mms" & NumbertoSuperScriptedUnicode(-1, "")
+                            es = Eformat(evalue(evheaddata(nextkey), evheaddata(nextkey + 1), b0)) & " mms" & NumbertoSuperScriptedUnicode(-1, "")
                             ef = Eformatfreq(efreq(evheaddata(nextkey + 2), evheaddata(nextkey + 3))) & " Hz"
-                            eg = Eformat(evalue(evheaddata(nextkey + 4), evheaddata(nextkey + 5), CByte(2))) & " g"
-                            eh = Eformat(evalue(evheaddata(nextkey + 6), evheaddata(nextkey + 7), CByte(4))) & " mm"
+                            eg = Eformat(evalue(evheaddata(nextkey + 4), evheaddata(nextkey + 5), b1)) & " g"
+                            eh = Eformat(evalue(evheaddata(nextkey + 6), evheaddata(nextkey + 7), b2)) & " mm"
                             chbrow = {tblrow(kcntr), es, ef, eg, eh}
                             .Rows.Add(chbrow) 'save in transverse row in grid
                             nextkey += 8 'next byte

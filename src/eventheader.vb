@@ -81,21 +81,21 @@ Partial Public Class eventheader
     ' Button4 ("Peak Max." / "Frequency" / "Hour Data") opens the charts Multi prints besides the
     ' waveform: channel A by the type's bits 16, 32 and 64, channel B when bit 2 is set.
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
-        If (Eventdata(6) And 16) = 16 Then
-            If (Eventdata(6) And 240) <> 48 Then ShowFreqChart("A")
-        ElseIf (Eventdata(6) And 112) = 32 Then
+        If (Eventdata(6) And b4) = b4 Then
+            If (Eventdata(6) And b4567) <> b45 Then ShowFreqChart("A")
+        ElseIf (Eventdata(6) And b456) = b5 Then
             ShowPeakChart("A")
-        ElseIf (Eventdata(6) And 64) = 64 Then
+        ElseIf (Eventdata(6) And b6) = b6 Then
             Dim hc As New HourChart
             hc.MdiParent = vib9000Parent
             hc.evload(Eventdata, TotInCount, "A", 0)
             hc.Text = ehtext & " Hour Data"
             hc.Show()
         End If
-        If (Eventdata(6) And 2) <> 0 Then
-            If (Eventdata(6) And 240) = 144 Then
+        If (Eventdata(6) And b1) <> 0 Then
+            If (Eventdata(6) And b4567) = b47 Then
                 ShowFreqChart("B")
-            ElseIf (Eventdata(6) And 176) = 160 Or (Eventdata(6) And 176) = 48 Then
+            ElseIf (Eventdata(6) And b457) = b57 Or (Eventdata(6) And b457) = b45 Then
                 ShowPeakChart("B")
             End If
         End If
