@@ -113,11 +113,11 @@ Partial Public Class eventheader
             End If
             ' Converts a big-endian byte pair to a signed 16-bit value: bytes 255,254 give 65534,
             ' then (32768+65534) Mod 65536 - 32768 = -2; bytes 0,5 give 5.
-            evstinny = CInt((32768 + Eventdata(i) * 256 + Eventdata(i + 1)) Mod 65536 - 32768)
+            evstinny = (32768 + Eventdata(i) * 256 + Eventdata(i + 1)) Mod 65536 - 32768
             evstruct = evstinny * evstinny
-            evstinny = CInt((32768 + Eventdata(i + 2) * 256 + Eventdata(i + 3)) Mod 65536 - 32768)
+            evstinny = (32768 + Eventdata(i + 2) * 256 + Eventdata(i + 3)) Mod 65536 - 32768
             evstruct += evstinny * evstinny
-            evstinny = CInt((32768 + Eventdata(i + 4) * 256 + Eventdata(i + 5)) Mod 65536 - 32768)
+            evstinny = (32768 + Eventdata(i + 4) * 256 + Eventdata(i + 5)) Mod 65536 - 32768
             evstruct += evstinny * evstinny
             ' The resultant is the floor of the square root of the sum of squares of three axes,
             ' e.g. 3, 4, 0 gives 5. Each square fits in an Integer, but three of them can exceed
@@ -130,11 +130,11 @@ Partial Public Class eventheader
             ' With these type codes a second three-axis group of 6 bytes follows channel A in the
             ' same record.
             If (buf(6) And b4567) = b47 Or (buf(6) And b4567) = b457 Then
-                evstinny = CInt((32768 + Eventdata(i) * 256 + Eventdata(i + 1)) Mod 65536 - 32768)
+                evstinny = (32768 + Eventdata(i) * 256 + Eventdata(i + 1)) Mod 65536 - 32768
                 evstruct = evstinny * evstinny
-                evstinny = CInt((32768 + Eventdata(i + 2) * 256 + Eventdata(i + 3)) Mod 65536 - 32768)
+                evstinny = (32768 + Eventdata(i + 2) * 256 + Eventdata(i + 3)) Mod 65536 - 32768
                 evstruct += evstinny * evstinny
-                evstinny = CInt((32768 + Eventdata(i + 4) * 256 + Eventdata(i + 5)) Mod 65536 - 32768)
+                evstinny = (32768 + Eventdata(i + 4) * 256 + Eventdata(i + 5)) Mod 65536 - 32768
                 evstruct += evstinny * evstinny
                 evstruct = Int(Math.Sqrt(evstruct))
                 If evstruct > ResBmax Then ResBmax = evstruct
@@ -148,7 +148,7 @@ Partial Public Class eventheader
 
         ' The low nibble of header byte 12 selects channel A units; the high nibble selects
         ' channel B units.
-        EHex = Eformat(evalue(0, ResAmax, CByte(buf(12) And b0123))) & EUnits("", CByte(buf(12) And b0123))
+        EHex = Eformat(evalue(0, ResAmax, buf(12) And b0123)) & EUnits("", buf(12) And b0123)
         item = {"Resultant", EHex, "", "", ""}
         With DataGridView2
             .Rows.Add(item)
@@ -156,7 +156,7 @@ Partial Public Class eventheader
         End With
         ' A channel B row is added only for type &H90, not for &HB0.
         If (buf(6) And b4567) = b47 Then
-            EHex = Eformat(evalue(0, ResBmax, CByte(buf(12) And b4567))) & EUnits("", CByte(buf(12) And b4567))
+            EHex = Eformat(evalue(0, ResBmax, buf(12) And b4567)) & EUnits("", buf(12) And b4567)
             item = {"Resultant", EHex, "", "", ""}
             With DataGridView3
                 .Rows.Add(item)
@@ -247,10 +247,10 @@ Partial Public Class eventheader
                     temp = temp & Ssep & Etype(EvHeadData(6))
                 Case 4
                     temp = "Units" & Ssep
-                    temp = EUnits(temp, CByte(EvHeadData(12) And b0123))
+                    temp = EUnits(temp, EvHeadData(12) And b0123)
                     If (EvHeadData(6) And b7) Then
                         temp &= Ssep
-                        temp = EUnits(temp, CByte(EvHeadData(12) And b4567))
+                        temp = EUnits(temp, EvHeadData(12) And b4567)
                     End If
                 Case 5
                     temp = "Start Date"
