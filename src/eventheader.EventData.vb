@@ -41,15 +41,15 @@ Partial Public Class eventheader
     End Sub
 
 
-    Public Sub evload(evdata, TotIncoun)
-        ' ReDim with TotIncoun gives TotIncoun+1 elements, so indices 0 to TotIncoun are all
+    Public Sub evload(evdata, lastindex)
+        ' ReDim with lastindex gives lastindex+1 elements, so indices 0 to lastindex are all
         ' copied.
-        ReDim Eventdata(TotIncoun)
-        For i = 0 To TotIncoun
+        ReDim Eventdata(lastindex)
+        For i = 0 To lastindex
             Eventdata(i) = evdata(i)
         Next
 
-        TotInCount = TotIncoun
+        TotInCount = lastindex
         Label1.Text = " "
         Label2.Text = " "
 
@@ -189,10 +189,10 @@ Partial Public Class eventheader
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim savefile As String = ""
-        Dim behind As String = VibFilePath
+        Dim initDir As String = VibFilePath
         Dim typ As String = "vib files (*.vib)|*.vib"
         Dim SaveFileDialog1 As New SaveFileDialog
-        SaveFileDialog1.InitialDirectory = behind
+        SaveFileDialog1.InitialDirectory = initDir
         SaveFileDialog1.Filter = typ
         SaveFileDialog1.FilterIndex = 1
         SaveFileDialog1.RestoreDirectory = True
@@ -208,11 +208,11 @@ Partial Public Class eventheader
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim savefile As String = ""
-        Dim behind As String = VibFilePath
+        Dim initDir As String = VibFilePath
         Dim typ As String = "csv files (*.csv)|*.csv"
         Dim SaveFileDialog1 As New SaveFileDialog
 
-        SaveFileDialog1.InitialDirectory = behind
+        SaveFileDialog1.InitialDirectory = initDir
         SaveFileDialog1.Filter = typ
         SaveFileDialog1.FilterIndex = 1
         SaveFileDialog1.RestoreDirectory = True
@@ -306,10 +306,10 @@ Partial Public Class eventheader
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim savefile As String = ""
-        Dim behind As String = VibFilePath
+        Dim initDir As String = VibFilePath
         Dim typ As String = "csv files (*.csv)|*.csv"
         Dim SaveFileDialog1 As New SaveFileDialog
-        SaveFileDialog1.InitialDirectory = behind
+        SaveFileDialog1.InitialDirectory = initDir
         SaveFileDialog1.Filter = typ
         SaveFileDialog1.FilterIndex = 1
         SaveFileDialog1.RestoreDirectory = True

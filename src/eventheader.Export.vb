@@ -116,7 +116,7 @@ Partial Public Class eventheader
         If (chan_count = 1) Then
             If ((Util1.EvHeadData(6) And b4) = b4) Then
                 Dim bh, bv As String
-                Dim num_chan, Records_per_Block, Record_Start, samp, tempy, tempy2 As Integer
+                Dim num_chan, Records_per_Block, Record_Start, samp, axis, axis2 As Integer
                 Dim testval As Single
                 bh = "time"
                 bv = "seconds"
@@ -167,7 +167,7 @@ Partial Public Class eventheader
                         MsgBox("Unexpected end marker at record " & samp, MsgBoxStyle.Critical Or MsgBoxStyle.DefaultButton2, Nothing)
                         Exit For
                     End If
-                    For tempy = 1 To 3
+                    For axis = 1 To 3
                         ' Reads a big-endian signed 16-bit word. &HFF, &HFE gives (&H8000 +
                         ' &HFFFE) Mod &H10000 − &H8000 = −2, and &H00, &H05 gives 5.
                         testval = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
@@ -178,7 +178,7 @@ Partial Public Class eventheader
                     ' Type &HB0 stores a second set of three words that is not written.
                     ' Record_Start still moves past them so the next record stays aligned.
                     If ((Util1.EvHeadData(6) And b4567) = b47 Or (Util1.EvHeadData(6) And b4567) = b457) Then
-                        For tempy2 = 1 To 3
+                        For axis2 = 1 To 3
                             testval = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
                             If ((Util1.EvHeadData(6) And b4567) <> b457) Then
                                 testval = testval * V2
@@ -258,7 +258,7 @@ Partial Public Class eventheader
                 MyFile.WriteLine(s)
                 MyFile.WriteLine(",L,V,T")
 
-                Dim Record_Start, Max_Hour_Event_Time, Max_Hour_Event_Time2, Records_per_Block, time_stamp_diff, seconds_last_block, j, day As Integer
+                Dim Record_Start, Max_Hour_Event_Time, Max_Hour_Event_Time2, Records_per_Block, time_stamp_diff, seconds_last_block, j, axis As Integer
                 Dim sample_time As Double
                 Dim temp_V As Single
                 Record_Start = 256
@@ -342,7 +342,7 @@ Partial Public Class eventheader
                             Exit Do
                         End If
 
-                        For day = 1 To 3
+                        For axis = 1 To 3
                             temp_V = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
                             temp_V = temp_V * V
                             s = s & comma & temp_V
@@ -414,7 +414,7 @@ Partial Public Class eventheader
                     MyFile.WriteLine(",L,V,T")
                 End If
 
-                Dim Record_Start, Max_Hour_Event_Time, Max_Hour_Event_Time2, Records_per_Block, time_stamp_diff, seconds_last_block, j, day, day2 As Integer
+                Dim Record_Start, Max_Hour_Event_Time, Max_Hour_Event_Time2, Records_per_Block, time_stamp_diff, seconds_last_block, j, axis, axis2 As Integer
                 Dim sample_time As Double
                 Dim temp_V As Single
                 Record_Start = 256
@@ -474,7 +474,7 @@ Partial Public Class eventheader
                             Exit Do
                         End If
 
-                        For day = 1 To 3
+                        For axis = 1 To 3
                             temp_V = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
                             temp_V = temp_V * V
                             s = s & comma & temp_V
@@ -486,7 +486,7 @@ Partial Public Class eventheader
                         ' be read first.
                         If ((Util1.EvHeadData(6) And b4567) = b57) Then
                             'second contour out  record/event starts  here
-                            For day2 = 1 To 3
+                            For axis2 = 1 To 3
                                 temp_V = (&H8000 + 256 * Eventdata(Record_Start) + Eventdata(Record_Start + 1)) Mod &H10000 - &H8000
                                 temp_V = temp_V * V2
                                 s = s & comma & temp_V
@@ -584,7 +584,7 @@ Partial Public Class eventheader
                 MyFile.WriteLine(s)
                 MyFile.WriteLine(",X,Y,Z")
 
-                Dim x, Hour_start, max_event_dur, Records_per_Block, time_stamp_diff, j, day As Integer
+                Dim x, Hour_start, max_event_dur, Records_per_Block, time_stamp_diff, j, axis As Integer
                 Dim testval As Single
                 x = 256
                 Dim V As Double
@@ -646,7 +646,7 @@ Partial Public Class eventheader
                             Exit Do
                         End If
 
-                        For day = 1 To 3
+                        For axis = 1 To 3
                             testval = (&H8000 + 256 * Eventdata(x) + Eventdata(x + 1)) Mod &H10000 - &H8000
                             ' VDV counts are scaled by a fixed 0.001 instead of a unit
                             ' multiplier, so raw 1234 gives 1.234.
@@ -670,7 +670,7 @@ Partial Public Class eventheader
                 ' Events that also have bit &H20 set get their contour records in a second
                 ' file.
                 If ((Util1.EvHeadData(6) And b5) = b5) Then
-                    Dim k2, cLen2, rec, axis As Integer
+                    Dim k2, cLen2, rec, axis2 As Integer
                     Dim sx2 As String
                     Dim V2 As Single
                     ' The first file must be closed before MyFile is reused for the second.
@@ -842,7 +842,7 @@ Partial Public Class eventheader
                                 End If
                             End If
 
-                            For axis = 1 To 3
+                            For axis2 = 1 To 3
                                 testval = (&H8000 + 256 * Eventdata(x) + Eventdata(x + 1)) Mod &H10000 - &H8000
                                 testval = testval * V2
                                 s = s & comma & testval
