@@ -22,7 +22,7 @@ Partial Public Class eventheader
         MyFile = My.Computer.FileSystem.OpenTextFileWriter(fnfilename, True)
         Dim ss As String = ""
         Dim temp As String = ""
-        Dim chan_count As Short
+        Dim waveform As Short
         Dim k As Integer
         Dim sx As String
         Dim cLen As Integer
@@ -108,12 +108,12 @@ Partial Public Class eventheader
 
         ' Only types &H10, &H90 and &HB0 take the per-sample waveform path. Every other type
         ' falls through to the hourly branches.
-        chan_count = 0
+        waveform = 0
         Select Case (Util1.EvHeadData(6) And b4567)
             Case b4, b47, b457
-                chan_count = 1
+                waveform = 1
         End Select
-        If (chan_count = 1) Then
+        If (waveform = 1) Then
             If ((Util1.EvHeadData(6) And b4) = b4) Then
                 Dim bh, bv As String
                 Dim num_chan, Records_per_Block, Record_Start, samp, axis, axis2 As Integer
