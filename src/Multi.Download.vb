@@ -116,7 +116,7 @@ Partial Public Class Multi
             If x > ResAmax Then ResAmax = x
             addr = addr + 6
             ' High nibble 9 or B means a second sensor with its own three axes.
-            If ((Evlocal(6) And &HF0) = &H90) Or ((Evlocal(6) And &HF0) = &HB0) Then
+            If ((Evlocal(6) And b4567) = b47) Or ((Evlocal(6) And b4567) = b457) Then
                 rdb = ((Eventdata(addr) * 256 + Eventdata(addr + 1) + 32768) Mod 65536) - 32768
                 x = rdb * rdb
                 rdb = ((Eventdata(addr + 2) * 256 + Eventdata(addr + 3) + 32768) Mod 65536) - 32768
@@ -128,11 +128,11 @@ Partial Public Class Multi
                 addr = addr + 6
             End If
             ' Each of these flag bits adds two more bytes per record, which are skipped.
-            If (Evlocal(6) And &H4) = &H4 Then
+            If (Evlocal(6) And b2) = b2 Then
                 addr += 2
 
             End If
-            If (Evlocal(6) And &H8) = &H8 Then
+            If (Evlocal(6) And b3) = b3 Then
                 addr += 2
 
             End If

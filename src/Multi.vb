@@ -207,7 +207,7 @@ Partial Public Class Multi
         Dpoint = 0
         ' When bit 2 of StatData(6) is set, the selection mark is read from cell 13 instead of
         ' cell 9.
-        If (StatData(6) And 2) <> 0 Then
+        If (StatData(6) And b1) <> 0 Then
             Dpoint = 4
         End If
 
@@ -328,8 +328,8 @@ Partial Public Class Multi
                 ' not the previous event's resolution.
                 ResAmax = 0
                 ResBmax = 0
-                If ((Eventdata(6) And 16) = 16) Then 'tri a on
-                    If ((Eventdata(6) And 240) <> 48) Then 'tranv or long    
+                If ((Eventdata(6) And b4) = b4) Then 'tri a on
+                    If ((Eventdata(6) And b4567) <> b45) Then 'tranv or long    
                         ' And 255 keeps every bit of a byte, so this only tests for a nonzero
                         ' resolution byte.
                         If ((Eventdata(12) And 255) <> 0) Then 'resolution
@@ -340,8 +340,8 @@ Partial Public Class Multi
                 ' The Else below pairs with this bit-16 test, not with the mode test. With bit 16
                 ' set and the upper nibble equal to 48, channel A prints nothing. The peak and
                 ' histogram charts are reached only when bit 16 is clear.
-                If ((Eventdata(6) And 16) = 16) Then 'tri a on
-                    If ((Eventdata(6) And 240) <> 48) Then 'diffreent mode tranv or long
+                If ((Eventdata(6) And b4) = b4) Then 'tri a on
+                    If ((Eventdata(6) And b4567) <> b45) Then 'diffreent mode tranv or long
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                         chart1.Show()
@@ -368,7 +368,7 @@ Partial Public Class Multi
                 Else
                     ' Reached only with bit 16 clear, so masking with 112 and getting 32 means bit
                     ' 32 set and bit 64 clear. Bit 64 selects the histogram below.
-                    If ((Eventdata(6) And 112) = 32) Then 'peak wave
+                    If ((Eventdata(6) And b456) = b5) Then 'peak wave
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                         chart1.Show()
@@ -390,7 +390,7 @@ Partial Public Class Multi
                         End If
                         peakchart.Close()
                     Else
-                        If ((Eventdata(6) And 64) = 64) Then 'histogram
+                        If ((Eventdata(6) And b6) = b6) Then 'histogram
                             Dim chart1 As New chart
                             chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                             chart1.Show()
@@ -418,8 +418,8 @@ Partial Public Class Multi
                 ' Worked case: mode byte 146 (128+16+2) has bit 16 and upper nibble 144, so
                 ' channel A takes the time and frequency charts. Bit 2 with nibble 144 sends
                 ' channel B the same way.
-                If ((Eventdata(6) And 2) <> 0) Then 'tri b on
-                    If ((Eventdata(6) And 240) = 144) Then 'tranv or long
+                If ((Eventdata(6) And b1) <> 0) Then 'tri b on
+                    If ((Eventdata(6) And b4567) = b47) Then 'tranv or long
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                         chart1.Show()
@@ -444,7 +444,7 @@ Partial Public Class Multi
                     Else
                         ' 176 masks bits 128, 32 and 16. 160 needs 128 and 32 set with 16 clear,
                         ' and 48 needs 32 and 16 set with 128 clear.
-                        If ((Eventdata(6) And 176) = 160) Then 'peak wave
+                        If ((Eventdata(6) And b457) = b57) Then 'peak wave
                             Dim chart1 As New chart
                             chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                             chart1.Show()
@@ -467,7 +467,7 @@ Partial Public Class Multi
                             End If
                             peakchart2.Close()
                         Else
-                            If ((Eventdata(6) And 176) = 48) Then 'histogram
+                            If ((Eventdata(6) And b457) = b45) Then 'histogram
                                 Dim chart1 As New chart
                                 chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                                 chart1.Show()
@@ -504,15 +504,15 @@ Partial Public Class Multi
                 Label5.Update()
                 ResAmax = 0
                 ResBmax = 0
-                If ((Eventdata(6) And 16) = 16) Then 'tri a on
-                    If ((Eventdata(6) And 240) <> 48) Then 'tranv or long    
+                If ((Eventdata(6) And b4) = b4) Then 'tri a on
+                    If ((Eventdata(6) And b4567) <> b45) Then 'tranv or long    
                         If ((Eventdata(12) And 255) <> 0) Then 'resolution
                             EvResCalc()
                         End If
                     End If
                 End If
-                If ((Eventdata(6) And 16) = 16) Then 'tri a on
-                    If ((Eventdata(6) And 240) <> 48) Then 'diffreent mode tranv or long
+                If ((Eventdata(6) And b4) = b4) Then 'tri a on
+                    If ((Eventdata(6) And b4567) <> b45) Then 'diffreent mode tranv or long
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                         chart1.Show()
@@ -528,7 +528,7 @@ Partial Public Class Multi
                     End If
 
                 Else
-                    If ((Eventdata(6) And 112) = 32) Then 'peak wave
+                    If ((Eventdata(6) And b456) = b5) Then 'peak wave
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                         chart1.Show()
@@ -546,7 +546,7 @@ Partial Public Class Multi
                         peakchart.printpdf()
                         peakchart.Close()
                     Else
-                        If ((Eventdata(6) And 64) = 64) Then 'histogram
+                        If ((Eventdata(6) And b6) = b6) Then 'histogram
                             Dim chart1 As New chart
                             chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
                             chart1.Show()
@@ -565,8 +565,8 @@ Partial Public Class Multi
                     End If
                 End If
 
-                If ((Eventdata(6) And 2) <> 0) Then 'tri b on
-                    If ((Eventdata(6) And 240) = 144) Then 'tranv or long
+                If ((Eventdata(6) And b1) <> 0) Then 'tri b on
+                    If ((Eventdata(6) And b4567) = b47) Then 'tranv or long
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                         chart1.Show()
@@ -583,7 +583,7 @@ Partial Public Class Multi
                         freqchart2.Close()
 
                     Else
-                        If ((Eventdata(6) And 176) = 160) Then 'peak wave
+                        If ((Eventdata(6) And b457) = b57) Then 'peak wave
                             Dim chart1 As New chart
                             chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                             chart1.Show()
@@ -601,7 +601,7 @@ Partial Public Class Multi
                             peakchart2.printpdf()
                             peakchart2.Close()
                         Else
-                            If ((Eventdata(6) And 176) = 48) Then 'histogram
+                            If ((Eventdata(6) And b457) = b45) Then 'histogram
                                 Dim chart1 As New chart
                                 chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
                                 chart1.Show()
