@@ -64,10 +64,10 @@ Partial Public Class Multi
         Dim y2 As String
 
         'Applying Appropriate Event Title based upon Event Type-------------------------------------------------------------------------------------
-        utr = EvHeadData(6) And &HF0
+        utr = EvHeadData(6) And b4567
 
         Select Case utr
-            Case 16, 32, 64, 144, 160, 176, 224 'Standard waveform or PVS/ No linear Unit conversion performed
+            Case b4, b5, b6, b47, b57, b457, b567 'Standard waveform or PVS/ No linear Unit conversion performed
             Case Else
 
         End Select
@@ -89,13 +89,13 @@ Partial Public Class Multi
                     EventString = EventString + Sep & Etype(EvHeadData(6))
                 Case 4 'Units
                     EventString = "Units" + Sep
-                    EventString = EUnits(EventString, EvHeadData(12) And &HF)
+                    EventString = EUnits(EventString, EvHeadData(12) And b0123)
                     ' A second unit is listed only for types with bit 7 set, excluding &HB0, whose
                     ' channel B is never printed.
-                    If ((EvHeadData(6) And &H80) <> 0) Then
-                        If ((EvHeadData(6) And &HF0) <> &HB0) Then
+                    If ((EvHeadData(6) And b7) <> 0) Then
+                        If ((EvHeadData(6) And b4567) <> b457) Then
                             EventString = EventString + Sep
-                            EventString = EUnits(EventString, EvHeadData(12) And &HF0)
+                            EventString = EUnits(EventString, EvHeadData(12) And b4567)
                         End If
                     End If
                 Case 5 'Starting Date as a string
@@ -108,7 +108,7 @@ Partial Public Class Multi
                     EventString = ""
                     ' End Time appears only when bit 5 or bit 6 of the type byte is set. Otherwise
                     ' the string stays empty and the row is skipped.
-                    If ((EvHeadData(6) And &H60) <> 0) Then
+                    If ((EvHeadData(6) And b56) <> 0) Then
                         EventString = "End Time"
                         EventString = EventString + Sep & Etime(EvHeadData(39), EvHeadData(40), EvHeadData(41))
                     End If
@@ -135,7 +135,7 @@ Partial Public Class Multi
         ' when bit 3 is also set.
         If ((EvHeadData(192) <> &HFF)) Then
             ' this is an event with the GPS attachment. Output the position
-            If (EvHeadData(192) And &H8) = &H8 Then
+            If (EvHeadData(192) And b3) = b3 Then
                 EventString = "GPS" & Sep
                 ' Hemisphere becomes a sign, so south latitudes and west longitudes are written as
                 ' negative numbers.
@@ -153,13 +153,13 @@ Partial Public Class Multi
 
         ' Only upper nibbles &H10, &H90 and &HB0 export raw waveform samples. Every other type
         ' goes to the summary branch.
-        Select Case EvHeadData(6) And &HF0
-            Case 16, 144, 176
+        Select Case EvHeadData(6) And b4567
+            Case b4, b47, b457
                 HrOnly = 1
         End Select
 
         If HrOnly = 1 Then
-            If ((EvHeadData(6) And &H10) = &H10) Then
+            If ((EvHeadData(6) And b4) = b4) Then
                 'Display Channel A----------------------------------------------------------------------------------------------------
                 y = "time"
                 y2 = "seconds"
@@ -167,15 +167,15 @@ Partial Public Class Multi
                 y2 += Sep & "L" & Sep & "V" & Sep & "T"
                 ' Channel B columns appear only for &H90, matching the Units row, which leaves out
                 ' the second unit for &HB0.
-                If (EvHeadData(6) And &HF0) = &H90 Then
+                If (EvHeadData(6) And b4567) = b47 Then
                     y += Sep & Sep & "Channel B" & Sep
                     y2 += Sep & "L" & Sep & "V" & Sep & "T"
                 End If
-                If (EvHeadData(6) And &H4) = &H4 Then
+                If (EvHeadData(6) And b2) = b2 Then
                     y += Sep + "Air OP"
                     y2 += Sep + "Pa"
                 End If
-                If (EvHeadData(6) And &H8) = &H8 Then
+                If (EvHeadData(6) And b3) = b3 Then
                     If (testmode = 1) Then
                         If (debugging = 1) Then
                             y += Sep + "reading"
@@ -194,8 +194,8 @@ Partial Public Class Multi
                 'Data Conversion
                 ThePtr = 256
                 ' this value represent a single off value
-                Scale1 = evalue(0, 1, EvHeadData(12) And &HF)
-                Scale2 = evalue(0, 1, EvHeadData(12) And &HF0)
+                Scale1 = evalue(0, 1, EvHeadData(12) And b0123)
+                Scale2 = evalue(0, 1, EvHeadData(12) And b4567)
                 'Output Results
                 For I = 0 To Nsamples - 1
                     ' The time column assumes 1000 samples per second: sample 1500 prints as 1.5.
@@ -221,17 +221,17 @@ Partial Public Class Multi
                     ' Types &H90 and &HB0 both store channel B, but only &H90 prints it, which
                     ' matches the header above. For &HB0, ThePtr still has to move past the three
                     ' words.
-                    If ((EvHeadData(6) And &HF0) = &H90) Or ((EvHeadData(6) And &HF0) = &HB0) Then
+                    If ((EvHeadData(6) And b4567) = b47) Or ((EvHeadData(6) And b4567) = b457) Then
                         For J = 1 To 3
                             v1 = (32768 + (256 * Eventdata(ThePtr)) + Eventdata(ThePtr + 1)) Mod 65536 - 32768
-                            If ((EvHeadData(6) And &HF0) <> &HB0) Then
+                            If ((EvHeadData(6) And b4567) <> b457) Then
                                 v1 = v1 * Scale2
                                 Outhead = Outhead + Sep + CStr(v1)
                             End If
                             ThePtr = ThePtr + 2
                         Next J 'channel  B
                     End If
-                    If ((EvHeadData(6) And &H4) = &H4) Then
+                    If ((EvHeadData(6) And b2) = b2) Then
                         v1 = (32768 + (256 * Eventdata(ThePtr)) + Eventdata(ThePtr + 1)) Mod 65536 - 32768
                         ' Air overpressure is stored in tenths of a pascal: raw 125 prints as
                         ' 12.5.
@@ -241,7 +241,7 @@ Partial Public Class Multi
                     End If
                     ' ThePtr must skip the counter word whether or not it is printed. debugging is
                     ' set to 0 above, so this column is not written here.
-                    If ((EvHeadData(6) And &H8) = &H8) Then
+                    If ((EvHeadData(6) And b3) = b3) Then
                         If (testmode = 1) Then
                             v1 = (256 * Eventdata(ThePtr)) + (Eventdata(ThePtr + 1))
                             If (debugging = 1) Then
@@ -257,9 +257,9 @@ Partial Public Class Multi
         Else
             ' IF THE EVENT IS NOT A WAVE FORM --------------------------------------------------------------------------
             '********************** Immediate Periodic ***********************************************************************
-            If ((EvHeadData(6) And &H30) = &H30) Then 'Check only for type byte bits
+            If ((EvHeadData(6) And b45) = b45) Then 'Check only for type byte bits
                 'Event Type is IMmediate Periodic
-                Outhead = EUnits("Date,Max Event Time,Cont.", EvHeadData(12) And &HF0)
+                Outhead = EUnits("Date,Max Event Time,Cont.", EvHeadData(12) And b4567)
                 svfs.WriteLine(Outhead)
                 Dim faraddr() As UInt32
                 ReDim faraddr(25)
@@ -297,17 +297,17 @@ Partial Public Class Multi
                     ' units of byte 12.
                     Outhead = Outhead + Sep & Edate(Eventdata(VDVCumAddr2 + 21), Eventdata(VDVCumAddr2 + 22), Eventdata(VDVCumAddr2 + 23))
                     Outhead = Outhead + Sep & Etime(Eventdata(VDVCumAddr2 + 20), Eventdata(VDVCumAddr2 + 19), Eventdata(VDVCumAddr2 + 18))
-                    Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And &HF0)
+                    Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And b4567)
                     svfs.WriteLine(Outhead)
                     VDVCumAddr2 = EAddr(Eventdata, VDVCumAddr2 + 28)
                 Loop
                 svfs.WriteLine("")
-                Outhead = EUnits(",,Cont.", EvHeadData(12) And &HF0)
+                Outhead = EUnits(",,Cont.", EvHeadData(12) And b4567)
                 svfs.WriteLine(Outhead)
                 svfs.WriteLine(",L,V,T")
                 ThePtr = 256 ' data starts after file header 
                 ' The rows are channel B's, as are the labels and hour peaks above.
-                Scale1 = evalue(0, 1, EvHeadData(12) And &HF0)
+                Scale1 = evalue(0, 1, EvHeadData(12) And b4567)
                 'output Data
                 SecondCount = EvHeadData(13)
                 HourTime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
@@ -393,7 +393,7 @@ Partial Public Class Multi
                         Next J
                         ' The counter word is stored whenever bit 3 is set. Icount must skip it
                         ' even when testmode hides it, or every later value shifts by two bytes.
-                        If ((EvHeadData(6) And &H8) = &H8) Then
+                        If ((EvHeadData(6) And b3) = b3) Then
                             If (testmode = 1) Then
                                 v1 = (256 * Eventdata(Icount)) + (Eventdata(Icount + 1))
                                 Outhead = Outhead + Sep + CStr(v1)
@@ -406,12 +406,12 @@ Partial Public Class Multi
             Else
                 ' Bit 5 set with bits 4 and 6 clear selects periodic peak summaries. Type &HA0
                 ' adds a second channel's columns.
-                If ((EvHeadData(6) And &H70) = &H20) Then  '&H70= 0111 0000
-                    If ((EvHeadData(6) And &HF0) = &HA0) Then
-                        Outhead = EUnits("Date,Max Event Time,Cont. A", EvHeadData(12) And &HF) & EUnits("Date,Max Event Time,Cont. B", EvHeadData(12) And &HF0)
+                If ((EvHeadData(6) And b456) = b5) Then  '&H70= 0111 0000
+                    If ((EvHeadData(6) And b4567) = b57) Then
+                        Outhead = EUnits("Date,Max Event Time,Cont. A", EvHeadData(12) And b0123) & EUnits("Date,Max Event Time,Cont. B", EvHeadData(12) And b4567)
                         svfs.WriteLine(Outhead)
                     Else
-                        Outhead = EUnits("Date,Max Event Time,Cont.", EvHeadData(12) And &HF)
+                        Outhead = EUnits("Date,Max Event Time,Cont.", EvHeadData(12) And b0123)
                         svfs.WriteLine(Outhead)
                     End If
                     Dim VDVCumAddrArr() As UInt32
@@ -438,28 +438,28 @@ Partial Public Class Multi
                         ' +10 and its peak at +8,+9. Channel B uses the +16..+23 fields.
                         Outhead = Outhead + Sep & Edate(Eventdata(VDVCumAddr2 + 13), Eventdata(VDVCumAddr2 + 14), Eventdata(VDVCumAddr2 + 15))
                         Outhead = Outhead + Sep & Etime(Eventdata(VDVCumAddr2 + 12), Eventdata(VDVCumAddr2 + 11), Eventdata(VDVCumAddr2 + 10))
-                        Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 8), Eventdata(VDVCumAddr2 + 9), EvHeadData(12) And &HF)
-                        If (EvHeadData(6) And &HF0) = &HA0 Then
+                        Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 8), Eventdata(VDVCumAddr2 + 9), EvHeadData(12) And b0123)
+                        If (EvHeadData(6) And b4567) = b57 Then
                             Outhead = Outhead + Sep & Edate(Eventdata(VDVCumAddr2 + 21), Eventdata(VDVCumAddr2 + 22), Eventdata(VDVCumAddr2 + 23))
                             Outhead = Outhead + Sep & Etime(Eventdata(VDVCumAddr2 + 20), Eventdata(VDVCumAddr2 + 19), Eventdata(VDVCumAddr2 + 18))
-                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And &HF0)
+                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And b4567)
                         End If
                         svfs.WriteLine(Outhead)
                         VDVCumAddr2 = EAddr(Eventdata, VDVCumAddr2 + 28)
                     Loop
                     svfs.WriteLine("")
-                    If (EvHeadData(6) And &HF0) = &HA0 Then
-                        Outhead = EUnits(",,Cont. A", EvHeadData(12) And &HF) & EUnits(",,,Cont. B", EvHeadData(12) And &HF0)
+                    If (EvHeadData(6) And b4567) = b57 Then
+                        Outhead = EUnits(",,Cont. A", EvHeadData(12) And b0123) & EUnits(",,,Cont. B", EvHeadData(12) And b4567)
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine(",L,V,T")
                     Else
-                        Outhead = EUnits(",,Cont.", EvHeadData(12) And &HF)
+                        Outhead = EUnits(",,Cont.", EvHeadData(12) And b0123)
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine(",L,V,T")
                     End If
                     ThePtr = 256 ' data starts after file header 
-                    Scale1 = evalue(0, 1, EvHeadData(12) And &HF)
-                    Scale2 = evalue(0, 1, EvHeadData(12) And &HF0)
+                    Scale1 = evalue(0, 1, EvHeadData(12) And b0123)
+                    Scale2 = evalue(0, 1, EvHeadData(12) And b4567)
                     'output Data
                     SecondCount = EvHeadData(13)
                     HourTime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
@@ -523,7 +523,7 @@ Partial Public Class Multi
                             Next J
                             ' For &HA0 each row holds six words, channel A then channel B, and
                             ' Icount depends on that order.
-                            If (EvHeadData(6) And &HF0) = &HA0 Then
+                            If (EvHeadData(6) And b4567) = b57 Then
                                 For J = 1 To 3
                                     v1 = (32768 + (256 * Eventdata(Icount)) + (Eventdata(Icount + 1))) Mod 65536 - 32768
                                     v1 = v1 * Scale2
@@ -531,7 +531,7 @@ Partial Public Class Multi
                                     Icount = Icount + 2
                                 Next J
                             End If
-                            If ((EvHeadData(6) And &H8) = &H8) Then
+                            If ((EvHeadData(6) And b3) = b3) Then
                                 If (testmode = 1) Then
                                     v1 = (256 * Eventdata(Icount)) + (Eventdata(Icount + 1))
                                     Outhead = Outhead + Sep + CStr(v1)
@@ -542,15 +542,15 @@ Partial Public Class Multi
                         Next
                     Loop Until HrOffset > HrOffsetTime
                 Else
-                    If ((EvHeadData(6) And &H40) = &H40) Then
+                    If ((EvHeadData(6) And b6) = b6) Then
                         ' Byte 14 set to zero labels the daily dose as 8 hour; any other value
                         ' labels it 16 hour.
                         If ((EvHeadData(14) And &HFF) = 0) Then
-                            Outhead = EUnits(",,,8 Hour VDV", EvHeadData(12) And &HF)
+                            Outhead = EUnits(",,,8 Hour VDV", EvHeadData(12) And b0123)
                         Else
-                            Outhead = EUnits(",,,16 Hour VDV", EvHeadData(12) And &HF)
+                            Outhead = EUnits(",,,16 Hour VDV", EvHeadData(12) And b0123)
                         End If
-                        Outhead = EUnits(Outhead + ",,,Event VDV", EvHeadData(12) And &HF)
+                        Outhead = EUnits(Outhead + ",,,Event VDV", EvHeadData(12) And b0123)
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine(",,X,Y,Z,X,Y,Z")
                         Outhead = ",,"
@@ -565,7 +565,7 @@ Partial Public Class Multi
                         Outhead = Outhead + "," & Eformat(evalue(EvHeadData(55), EvHeadData(54), CByte(8)))
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine("")
-                        Outhead = EUnits(",,,1 Hour VDV", EvHeadData(12) And &HF) & EUnits(",,,Cumulative VDV", EvHeadData(12) And &HF)
+                        Outhead = EUnits(",,,1 Hour VDV", EvHeadData(12) And b0123) & EUnits(",,,Cumulative VDV", EvHeadData(12) And b0123)
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine("Date,Time,X,Y,Z,X,Y,Z")
                         Dim VDVCumAddrArr() As UInt32
@@ -594,9 +594,9 @@ Partial Public Class Multi
                             ' Only +14 and +15 are read for the time, and seconds are written as
                             ' 0.
                             Outhead = Outhead + Sep & Etime(Eventdata(VDVCumAddr2 + 14), Eventdata(VDVCumAddr2 + 15), 0)
-                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 9), Eventdata(VDVCumAddr2 + 8), EvHeadData(12) And &HF)
-                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 11), Eventdata(VDVCumAddr2 + 10), EvHeadData(12) And &HF)
-                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 13), Eventdata(VDVCumAddr2 + 12), EvHeadData(12) And &HF)
+                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 9), Eventdata(VDVCumAddr2 + 8), EvHeadData(12) And b0123)
+                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 11), Eventdata(VDVCumAddr2 + 10), EvHeadData(12) And b0123)
+                            Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 13), Eventdata(VDVCumAddr2 + 12), EvHeadData(12) And b0123)
 
                             ' The running totals start at 0 before the loop and carry across
                             ' records, so each row shows the cumulative figure through that hour.
@@ -615,7 +615,7 @@ Partial Public Class Multi
                         Loop
                         svfs.WriteLine("")
                         Outhead = ",,VDV"
-                        Outhead = EUnits(Outhead, EvHeadData(12) And &HF)
+                        Outhead = EUnits(Outhead, EvHeadData(12) And b0123)
                         svfs.WriteLine(Outhead)
                         svfs.WriteLine(",X,Y,Z")
                         ThePtr = 256 ' data starts after file header 
@@ -678,7 +678,7 @@ Partial Public Class Multi
                                     Outhead = Outhead + Sep + CStr(v1)
                                     Icount = Icount + 2
                                 Next J
-                                If ((EvHeadData(6) And &H8) = &H8) Then
+                                If ((EvHeadData(6) And b3) = b3) Then
                                     If (testmode = 1) Then
                                         v1 = (256 * Eventdata(Icount)) + (Eventdata(Icount + 1))
                                         Outhead = Outhead + Sep + CStr(v1)
@@ -690,7 +690,7 @@ Partial Public Class Multi
                         Loop Until DateHr > TimeHr
                         ' With bit 5 set, the air channel goes into a second file. The first
                         ' writer is closed before fnfilename is changed to point at the new file.
-                        If (EvHeadData(6) And &H20) = &H20 Then
+                        If (EvHeadData(6) And b5) = b5 Then
                             svfs.Close()
                             ' Assumes a four-character extension: "evt12.csv" becomes
                             ' "evt12a.csv". A name shorter than four characters makes Mid throw.
@@ -718,9 +718,9 @@ Partial Public Class Multi
                                         Outhead = Outhead + Sep & Etype(EvHeadData(6))
                                     Case 4 'Units
                                         Outhead = "Units" + Sep
-                                        Outhead = EUnits(Outhead, EvHeadData(12) And &HF)
+                                        Outhead = EUnits(Outhead, EvHeadData(12) And b0123)
                                         Outhead = Outhead + Sep
-                                        Outhead = EUnits(Outhead, EvHeadData(12) And &HF0)
+                                        Outhead = EUnits(Outhead, EvHeadData(12) And b4567)
                                     Case 5 'Starting Date as a string
                                         Outhead = "Start Date"
                                         Outhead = Outhead + Sep & Edate(EvHeadData(16), EvHeadData(17), EvHeadData(18))
@@ -747,7 +747,7 @@ Partial Public Class Multi
 
                             If ((EvHeadData(192) <> &HFF)) Then
                                 ' this is an event with the GPS attachment. Output the position
-                                If (EvHeadData(192) And &H8) = &H8 Then
+                                If (EvHeadData(192) And b3) = b3 Then
                                     EventString = "GPS" & Sep
                                     If (eGPS("ns") = "S") Then EventString += "-"
                                     EventString = EventString & llsplit(eGPS("lat"), 2) & Sep
@@ -758,7 +758,7 @@ Partial Public Class Multi
 
                                 svfs.WriteLine("") ' get a blank line after GPS info if displayed
                             End If
-                            Outhead = EUnits("Date,,Max Event Time,Cont.", EvHeadData(12) And &HF0)
+                            Outhead = EUnits("Date,,Max Event Time,Cont.", EvHeadData(12) And b4567)
                             svfs.WriteLine(Outhead)
                             ' VDVCumAddrArr is refilled from slot 1 by walking the same chain
                             ' again, and slot 0 is reset to &HE0 below.
@@ -779,24 +779,24 @@ Partial Public Class Multi
 
                                 VDVCumAddrArr(I) = VDVCumAddr2
                                 I = I + 1
-                                If (EvHeadData(6) And &H20) = &H20 Then
+                                If (EvHeadData(6) And b5) = b5 Then
                                     Outhead = Edate(Eventdata(VDVCumAddr2 + 21), Eventdata(VDVCumAddr2 + 22), Eventdata(VDVCumAddr2 + 23))
                                     ' Hours are numbered from 1 in chain order.
                                     Outhead = Outhead + Sep + "Hour " & CStr(I - 1)
                                     Outhead = Outhead + Sep & Etime(Eventdata(VDVCumAddr2 + 20), Eventdata(VDVCumAddr2 + 19), Eventdata(VDVCumAddr2 + 18))
-                                    Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And &HF0)
+                                    Outhead = Outhead + Sep & evalue(Eventdata(VDVCumAddr2 + 16), Eventdata(VDVCumAddr2 + 17), EvHeadData(12) And b4567)
                                 End If
                                 svfs.WriteLine(Outhead)
                                 VDVCumAddr2 = EAddr(Eventdata, VDVCumAddr2 + 28)
                             Loop
                             svfs.WriteLine("")
-                            Outhead = EUnits(",,Cont.", EvHeadData(12) And &HF0)
+                            Outhead = EUnits(",,Cont.", EvHeadData(12) And b4567)
                             svfs.WriteLine(Outhead)
                             svfs.WriteLine(",L,V,T")
                             ThePtr = 256 ' data starts after file header 
                             'output data-------------------------------------------------------------------------------------------------------------
                             SampRate = EvHeadData(13)
-                            Scale2 = evalue(0, 1, EvHeadData(12) And &HF0)
+                            Scale2 = evalue(0, 1, EvHeadData(12) And b4567)
                             HourTime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
                             DateHr = Val(Hex(EvHeadData(19)))
                             If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
@@ -834,7 +834,7 @@ Partial Public Class Multi
                                 ' That is 120 rows of 3 words (720 bytes), or 120 rows of 4 words
                                 ' when the counter is present (960 bytes), matching the 30 s rows
                                 ' above.
-                                If (EvHeadData(6) And &H8) = &H8 Then
+                                If (EvHeadData(6) And b3) = b3 Then
                                     Icount += 960
                                 Else
                                     Icount += 720
@@ -860,7 +860,7 @@ Partial Public Class Multi
                                         ' repeated instead of reading the next block.
                                         If (J1 = HalfHrCont) Then
                                             Icount = Icount - 6
-                                            If ((EvHeadData(6) And &H8) = &H8) Then
+                                            If ((EvHeadData(6) And b3) = b3) Then
                                                 Icount = Icount - 2
                                             End If
                                         Else
@@ -877,7 +877,7 @@ Partial Public Class Multi
                                         Icount = Icount + 2
                                     Next J
 
-                                    If ((EvHeadData(6) And &H8) = &H8) Then
+                                    If ((EvHeadData(6) And b3) = b3) Then
                                         If (testmode = 1) Then
                                             v1 = (256 * Eventdata(Icount)) + (Eventdata(Icount + 1))
                                             Outhead = Outhead + Sep + CStr(v1)

@@ -28,9 +28,9 @@ Partial Public Class Multi
         objReader = My.Computer.FileSystem.OpenTextFileWriter(fnfilename, True)
         OutLine = ""
         Dim type As String = ""
-        Select Case (EvHeadData(6) And &HF0) ' unmask bit 8 which indicates which event (most signifcant hi nibble)
-            Case &H10
-            Case &H20, &H40, &H90, &HA0, &HB0, &HE0
+        Select Case (EvHeadData(6) And b4567) ' unmask bit 8 which indicates which event (most signifcant hi nibble)
+            Case b4
+            Case b5, b6, b47, b57, b457, b567
             Case Else ' other types
         End Select
         For i = 1 To 7
@@ -51,11 +51,11 @@ Partial Public Class Multi
                     ' The low nibble of byte 12 is the channel A units code. A second unit from
                     ' the high nibble is added only when bit &H80 of the type is set and the type
                     ' is not &HB0.
-                    OutLine = EUnits(OutLine, EvHeadData(12) And &HF)
-                    If Not (EvHeadData(6) And &H80) = 0 Then
-                        If Not (EvHeadData(6) And &HF0) = &HB0 Then
+                    OutLine = EUnits(OutLine, EvHeadData(12) And b0123)
+                    If Not (EvHeadData(6) And b7) = 0 Then
+                        If Not (EvHeadData(6) And b4567) = b457 Then
                             OutLine += seperator
-                            OutLine = EUnits(OutLine, EvHeadData(12) And &HF0)
+                            OutLine = EUnits(OutLine, EvHeadData(12) And b4567)
                         End If
                     End If
                 Case 5
@@ -84,7 +84,7 @@ Partial Public Class Multi
         If Not EvHeadData(192) = 255 Then
             ' GPS is written only when byte 192 is not 255 and bit 3 is set. Southern and western
             ' values get a leading minus.
-            If (EvHeadData(192) And 8) = 8 Then ' GPS data exists
+            If (EvHeadData(192) And b3) = b3 Then ' GPS data exists
                 OutLine = "GPS" & seperator
                 If eGPS("ns") = "S" Then
                     OutLine = OutLine & "-"
@@ -102,30 +102,30 @@ Partial Public Class Multi
         objReader.WriteLine("")
         Dim channel As Short = 0
         ' Types &H10, &H90 and &HB0 are waveform events. All three have bit &H10 set.
-        Select Case EvHeadData(6) And &HF0 ' unmask bits saying which channel is being used
-            Case &H10, &H90, &HB0 'x12, x123
+        Select Case EvHeadData(6) And b4567 ' unmask bits saying which channel is being used
+            Case b4, b47, b457 'x12, x123
                 channel = 1
             Case Else
         End Select
         ' The order of these tests matters. &HB0 has the &H30 bits but is taken here first. &H30
         ' is tested before &H20, since any type with both &H10 and &H20 also passes the &H20 test.
         If channel = 1 Then ' if channel = 1 then vector has been selected
-            If (EvHeadData(6) And &H10) = &H10 Then
+            If (EvHeadData(6) And b4) = b4 Then
                 'Channel A vector
                 Dim itemheader1 As String
                 Dim itemheader2 As String
                 itemheader1 = "time" + seperator + seperator + "Channel A" + seperator
                 itemheader2 = "seconds" + seperator + "L" + seperator + "V" + seperator + "T"
-                If (EvHeadData(6) And &HF0) = &H90 Then 'channel B
+                If (EvHeadData(6) And b4567) = b47 Then 'channel B
                     itemheader1 = itemheader1 + seperator + seperator + "Channel B" + seperator
                     itemheader2 = itemheader2 + seperator + "L" + seperator + "V" + seperator + "T"
                 End If
                 'air option
-                If (EvHeadData(6) And &H4) = &H4 Then
+                If (EvHeadData(6) And b2) = b2 Then
                     itemheader1 = itemheader1 + seperator + "Air OP"
                     itemheader2 = itemheader2 + seperator + "Pa"
                 End If
-                If (EvHeadData(6) And &H8) = &H8 Then
+                If (EvHeadData(6) And b3) = b3 Then
                     If testmode = 1 Then
                         If Printit = 1 Then
                             itemheader1 = itemheader1 + seperator + "reading"
@@ -144,8 +144,8 @@ Partial Public Class Multi
                 Dim offset As Integer
                 offset = 256
                 Dim xconvert, yconvert As Single
-                xconvert = CSng(evalue(0, 1, EvHeadData(12) And &HF))
-                yconvert = CSng(evalue(0, 1, EvHeadData(12) And &HF0))
+                xconvert = CSng(evalue(0, 1, EvHeadData(12) And b0123))
+                yconvert = CSng(evalue(0, 1, EvHeadData(12) And b4567))
                 Dim record, chan, checkvalue As Integer
                 For record = 0 To numrecords - 1
                     ' The first column is record/1000, so record 1500 prints 1.5.
@@ -167,24 +167,24 @@ Partial Public Class Multi
                         offset = offset + 2
                     Next
                     ' if Channel  B use
-                    If (EvHeadData(6) And &HF0) = &H90 Or (EvHeadData(6) And &HF0) = &HB0 Then
+                    If (EvHeadData(6) And b4567) = b47 Or (EvHeadData(6) And b4567) = b457 Then
                         For checkvalue = 1 To 3 'T L V
                             sample = (32768 + 256 * Eventdata(offset) + Eventdata(offset + 1)) Mod 65536 - 32768
-                            If Not (EvHeadData(6) And &HF0) = &HB0 Then
+                            If Not (EvHeadData(6) And b4567) = b457 Then
                                 sample = sample * yconvert
                                 side = side & seperator & CStr(sample)
                             End If
                             offset = offset + 2
                         Next
                     End If
-                    If (EvHeadData(6) And &H4) = &H4 Then ' air option
+                    If (EvHeadData(6) And b2) = b2 Then ' air option
                         sample = (32768 + 256 * Eventdata(offset) + Eventdata(offset + 1)) Mod 65536 - 32768
                         ' Air overpressure is stored in tenths, so a raw 125 prints 12.5.
                         sample = CSng(sample * 0.1)
                         side = side & seperator & CStr(sample)
                         offset = offset + 2
                     End If
-                    If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                    If (EvHeadData(6) And b3) = b3 Then ' counter
                         If testmode = 1 Then
                             ' The counter is read unsigned, without the sign conversion used for
                             ' samples.
@@ -200,7 +200,7 @@ Partial Public Class Multi
                     objReader.WriteLine(side)
                 Next record
             End If
-        ElseIf (EvHeadData(6) And &H40) = &H40 Then
+        ElseIf (EvHeadData(6) And b6) = b6 Then
             'Immediate
 
             Dim evptr(25) As UInteger
@@ -230,14 +230,14 @@ Partial Public Class Multi
                 evptr(eventcount) = x
                 eventcount += 1
                 side = CStr(Etime(Eventdata(CInt(x + 14)), Eventdata(CInt(x + 15)), 0))
-                side = side & seperator & evalue(Eventdata(CInt(x + 9)), Eventdata(CInt(x + 8)), CByte(EvHeadData(12) And &HF))
-                side = side & seperator & evalue(Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10)), CByte(EvHeadData(12) And &HF))
-                side = side & seperator & evalue(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 12)), CByte(EvHeadData(12) And &HF))
-                If (EvHeadData(6) And &H20) = &H20 Then ' Tran option
+                side = side & seperator & evalue(Eventdata(CInt(x + 9)), Eventdata(CInt(x + 8)), CByte(EvHeadData(12) And b0123))
+                side = side & seperator & evalue(Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10)), CByte(EvHeadData(12) And b0123))
+                side = side & seperator & evalue(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 12)), CByte(EvHeadData(12) And b0123))
+                If (EvHeadData(6) And b5) = b5 Then ' Tran option
                     side = side & seperator
                     side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And &HF0))
+                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
                 End If
                 objReader.WriteLine(side)
                 ' The next link is 28 bytes into the current record.
@@ -331,7 +331,7 @@ Partial Public Class Multi
                         side = side & seperator & CStr(yconvert1)
                         offset = offset + 2
                     Next
-                    If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                    If (EvHeadData(6) And b3) = b3 Then ' counter
                         If testmode = 1 Then
                             yconvert1 = 256 * Eventdata(offset) + Eventdata(offset + 1)
                             side = side & seperator & CStr(yconvert1)
@@ -343,7 +343,7 @@ Partial Public Class Multi
             Loop While eventstart1 <= eventend
 
             'Tran traces
-            If (EvHeadData(6) And &H20) = &H20 Then
+            If (EvHeadData(6) And b5) = b5 Then
                 objReader.WriteLine("")
                 objReader.WriteLine("")
                 objReader.WriteLine("Continuous,L,V,T")
@@ -354,7 +354,7 @@ Partial Public Class Multi
                 ' From here on, ravtime is the trace record period from byte 13, replacing the 30
                 ' s used for VDV rows.
                 ravtime = CSng(EvHeadData(13)) ' tran record period in seconds, != 0 if tran exist and acquiring
-                sterad = CSng(evalue(0, 1, EvHeadData(12) And &HF0)) ' set velc per bit
+                sterad = CSng(evalue(0, 1, EvHeadData(12) And b4567)) ' set velc per bit
                 eventtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
                 eventstart1 = CInt(Val(Hex(EvHeadData(19))))
                 If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
@@ -388,7 +388,7 @@ Partial Public Class Multi
                     End If
                     eventstart1 = eventstart1 + 1
                     offset = CInt(32 + evptr(eventcount))
-                    If (EvHeadData(6) And &H8) = &H8 Then
+                    If (EvHeadData(6) And b3) = b3 Then
                         ' Each hour holds its VDV rows before the trace samples. That is 120 rows
                         ' of 30 s at 3 words each (720 bytes), or 4 words each with the counter
                         ' (960 bytes).
@@ -416,7 +416,7 @@ Partial Public Class Multi
                                 ' or 8 with the counter. That row then repeats the previous row's
                                 ' samples instead of reading the marker.
                                 offset = offset - 6
-                                If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                                If (EvHeadData(6) And b3) = b3 Then ' counter
                                     offset = offset - 2
                                 Else
                                 End If
@@ -432,7 +432,7 @@ Partial Public Class Multi
                             side = side & seperator & CStr(xconvert0)
                             offset = offset + 2
                         Next
-                        If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                        If (EvHeadData(6) And b3) = b3 Then ' counter
                             If testmode = 1 Then
                                 xconvert0 = 256 * Eventdata(offset) + Eventdata(offset + 1)
                                 side = side & seperator & CStr(xconvert0)
@@ -443,7 +443,7 @@ Partial Public Class Multi
                     Next twave
                 Loop While eventstart1 <= eventend
             End If
-        ElseIf (EvHeadData(6) And &H30) = &H30 Then
+        ElseIf (EvHeadData(6) And b45) = b45 Then
             'Combination
 
             Dim evptr(25) As UInteger
@@ -469,7 +469,7 @@ Partial Public Class Multi
                 ' Each row starts with a separator, so the first column stays empty.
                 side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                 side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And &HF0))
+                side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
                 objReader.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
             Loop
@@ -488,7 +488,7 @@ Partial Public Class Multi
 
             ' interval, from the high nibble of byte 12 (channel B, as the labels and
             ' peaks above), scales all three trace columns.
-            interval = CSng(evalue(0, 1, EvHeadData(12) And &HF0))
+            interval = CSng(evalue(0, 1, EvHeadData(12) And b4567))
             ' set tran sample interval value
 
             ravtime = CSng(EvHeadData(13))
@@ -558,7 +558,7 @@ Partial Public Class Multi
                         side = side & seperator & CStr(yconvert1)
                         offset = offset + 2
                     Next
-                    If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                    If (EvHeadData(6) And b3) = b3 Then ' counter
                         If testmode = 1 Then
                             yconvert1 = 256 * Eventdata(offset) + Eventdata(offset + 1)
                             side = side & seperator & CStr(yconvert1)
@@ -569,7 +569,7 @@ Partial Public Class Multi
                 Next counter
             Loop While eventstart1 <= eventend
 
-        ElseIf (EvHeadData(6) And &H20) = &H20 Then
+        ElseIf (EvHeadData(6) And b5) = b5 Then
             ' Continuous
 
             Dim evptr(25) As UInteger           ' Tran headers
@@ -600,18 +600,18 @@ Partial Public Class Multi
                 ' channel B's at bytes 16-23.
                 side = side & seperator & CStr(Edate(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 14)), Eventdata(CInt(x + 15))))
                 side = side & seperator & CStr(Etime(Eventdata(CInt(x + 12)), Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10))))
-                side = side & seperator & evalue(Eventdata(CInt(x + 8)), Eventdata(CInt(x + 9)), CByte(EvHeadData(12) And &HF))
+                side = side & seperator & evalue(Eventdata(CInt(x + 8)), Eventdata(CInt(x + 9)), CByte(EvHeadData(12) And b0123))
 
-                If (EvHeadData(6) And &HF0) = &HA0 Then ' pre average and average traces 
+                If (EvHeadData(6) And b4567) = b57 Then ' pre average and average traces 
                     side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And &HF0))
+                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
                 End If
                 objReader.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
             Loop
 
-            If (EvHeadData(6) And &HF0) = &HA0 Then
+            If (EvHeadData(6) And b4567) = b57 Then
                 ' Type &HA0 carries a second set of three trace words in each row.
                 objReader.WriteLine("Continuous,,CH A,,,CH B")
                 objReader.WriteLine(",L,V,T,L,V,T")
@@ -629,8 +629,8 @@ Partial Public Class Multi
             Dim numevents As Integer
             Dim eventstart1, eventend, framestart, frameend As Integer
             Dim twave, count3 As Integer
-            interval = CSng(evalue(0, 1, EvHeadData(12) And &HF)) ' set tran sample interval value
-            xsterad = CSng(evalue(0, 1, EvHeadData(12) And &HF0))
+            interval = CSng(evalue(0, 1, EvHeadData(12) And b0123)) ' set tran sample interval value
+            xsterad = CSng(evalue(0, 1, EvHeadData(12) And b4567))
             ravtime = CSng(EvHeadData(13)) ' tran record period in seconds
             eventtime = CDate(Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21)))
             eventstart1 = CInt(Val(Hex(EvHeadData(19))))
@@ -700,7 +700,7 @@ Partial Public Class Multi
                         side = side & seperator & CStr(yconvert1)
                         offset = offset + 2
                     Next
-                    If (EvHeadData(6) And &HF0) = &HA0 Then ' pre average and average traces 
+                    If (EvHeadData(6) And b4567) = b57 Then ' pre average and average traces 
                         For count3 = 1 To 3
                             yconvert1 = (32768 + 256 * Eventdata(offset) + Eventdata(offset + 1)) Mod 65536 - 32768
                             yconvert1 = yconvert1 * xsterad
@@ -708,7 +708,7 @@ Partial Public Class Multi
                             offset = offset + 2
                         Next
                     End If
-                    If (EvHeadData(6) And &H8) = &H8 Then ' counter
+                    If (EvHeadData(6) And b3) = b3 Then ' counter
                         If testmode = 1 Then
                             yconvert1 = 256 * Eventdata(offset) + Eventdata(offset + 1)
                             side = side & seperator & CStr(yconvert1)

@@ -41,10 +41,10 @@ Partial Public Class Multi
         'write data to the file
         Dim loc As String = ""
         Dim GPS As String = ""
-        Dim buf As Byte = EvHeadData(6) And &HF0UI
+        Dim buf As Byte = EvHeadData(6) And b4567
 
         Select Case buf
-            Case &H10, &H20, &H40, &H90, &HA0, &HB0, &HE0
+            Case b4, b5, b6, b47, b57, b457, b567
                 'standard event type - do nothing
         End Select
 
@@ -62,12 +62,12 @@ Partial Public Class Multi
                     data = data + csv & Etype(EvHeadData(6))
                 Case 4
                     data = "Units" + csv
-                    data = EUnits(data, (EvHeadData(12) And &HFUI))
+                    data = EUnits(data, (EvHeadData(12) And b0123))
                     ' The second unit, from the high nibble of byte 12, is written only when
                     ' bit 7 of the event type is set and the type is not &HB0.
-                    If ((EvHeadData(6) And 128) <> 0) AndAlso ((EvHeadData(6) And &HF0) <> &HB0) Then
+                    If ((EvHeadData(6) And b7) <> 0) AndAlso ((EvHeadData(6) And b4567) <> b457) Then
                         data += csv
-                        data = EUnits(data, (EvHeadData(12) And &HF0UI))
+                        data = EUnits(data, (EvHeadData(12) And b4567))
                     End If
                     'updates from here down to get the start date - uses existing routine
                 Case 5
@@ -80,7 +80,7 @@ Partial Public Class Multi
                     data = ""
                     ' Only types with bit &H40 or &H20 set have an end time. Otherwise data
                     ' stays empty and the write below skips it.
-                    If (EvHeadData(6) And &H60) <> 0 Then
+                    If (EvHeadData(6) And b56) <> 0 Then
                         data = "End Time"
                         data = data + csv & Etime(EvHeadData(39), EvHeadData(40), EvHeadData(41))
                     End If
@@ -110,7 +110,7 @@ Partial Public Class Multi
             ' The position is written only when bit 3 of byte &HC0 is set, with south and west
             ' written as negative values. The blank line follows whenever byte &HC0 is not
             ' 255.
-            If ((EvHeadData(&HC0) And &H8) = &H8) Then
+            If ((EvHeadData(&HC0) And b3) = b3) Then
                 data = "GPS" + csv
                 If eGPS("ns") = "S" Then data += "-"
                 data = data & llsplit(eGPS("lat"), 2) & csv
@@ -126,35 +126,35 @@ Partial Public Class Multi
         'set a variable to shut up the compiler
         Dim numch As Short = 0
 
-        buf = EvHeadData(6) And &HF0UI
+        buf = EvHeadData(6) And b4567
         ' Only types &H10, &H90 and &HB0 use the single-record layout; every other type goes
         ' to the multi event format below.
         Select Case buf
-            Case &H10, &H90 'short Tran supported in Rev10. Bargraph not
+            Case b4, b47 'short Tran supported in Rev10. Bargraph not
                 numch = 1
-            Case &HB0 'single channel long record block
+            Case b457 'single channel long record block
                 numch = 1
         End Select
 
         If numch = 1 Then
-            If (EvHeadData(6) And 16) = 16 Then
+            If (EvHeadData(6) And b4) = b4 Then
                 Dim tt, ttt As String
                 tt = "time"
                 ttt = "seconds"
                 tt = tt + csv + csv + "Channel A" + csv
                 ttt = ttt + csv + "L" + csv + "V" + csv + "T"
                 '
-                If (EvHeadData(6) And &HF0) = &H90 Then
+                If (EvHeadData(6) And b4567) = b47 Then
                     tt = tt + csv + csv + "Channel B" + csv
                     ttt = ttt + csv + "L" + csv + "V" + csv + "T"
                 End If
                 '
-                If (EvHeadData(6) And 4) = 4 Then
+                If (EvHeadData(6) And b2) = b2 Then
                     tt = tt + csv + "Air OP"
                     ttt = ttt + csv + "Pa"
                 End If
 
-                If (EvHeadData(6) And 8) = 8 Then
+                If (EvHeadData(6) And b3) = b3 Then
                     If testmode = 1 Then
                         ' session is 0 throughout this routine, so the counter heading and
                         ' column are never written here. The counter bytes are still skipped.
@@ -184,8 +184,8 @@ Partial Public Class Multi
                 'Voltage (X 0.0183 / 1.828)
                 'Temperature (X 0.0152)
                 'Pressure (X 1)
-                factor = evalue(0, 1, (EvHeadData(12) And &HFUI))
-                Ar = evalue(0, 1, (EvHeadData(12) And &HF0UI))
+                factor = evalue(0, 1, (EvHeadData(12) And b0123))
+                Ar = evalue(0, 1, (EvHeadData(12) And b4567))
                 For ic = 0 To nrec - 1
                     ' Each record adds one thousandth to the seconds column, so record 1234
                     ' prints as 1.234.
@@ -206,11 +206,11 @@ Partial Public Class Multi
                         data += csv + CStr(value)
                         hf += 2
                     Next
-                    If ((EvHeadData(6) And &HF0) = &H90) Or ((EvHeadData(6) And &HF0) = &HB0) Then
+                    If ((EvHeadData(6) And b4567) = b47) Or ((EvHeadData(6) And b4567) = b457) Then
                         For ik = 1 To 3
                             value = ((&H8000 + 256 * Eventdata(hf) + Eventdata(hf + 1)) Mod &H10000) - &H8000
                             'don't record screen position information
-                            If (EvHeadData(6) And &HF0) <> &HB0 Then
+                            If (EvHeadData(6) And b4567) <> b457 Then
                                 value *= Ar
                                 data += csv + CStr(value)
                             End If
@@ -218,7 +218,7 @@ Partial Public Class Multi
                         Next
                     End If
                     'refreshing record for test purposes
-                    If ((EvHeadData(6) And 4) = 4) Then
+                    If ((EvHeadData(6) And b2) = b2) Then
                         value = ((&H8000 + 256 * Eventdata(hf) + Eventdata(hf + 1)) Mod &H10000) - &H8000
                         ' The air word is scaled by a fixed 0.1, not by the unit code.
                         value = value * 0.1
@@ -227,7 +227,7 @@ Partial Public Class Multi
                     End If
 
                     'add record counter for test purposes
-                    If ((EvHeadData(6) And 8) = 8) Then
+                    If ((EvHeadData(6) And b3) = b3) Then
                         If testmode = 1 Then
                             value = 256 * CShort(Eventdata(hf)) + CShort(Eventdata(hf + 1))
                             If session = 1 Then
@@ -241,7 +241,7 @@ Partial Public Class Multi
             End If
         Else  'multi event format
             'first write the sample data records
-            If (EvHeadData(6) And &H40) = &H40 Then
+            If (EvHeadData(6) And b6) = b6 Then
                 Dim aa(25) As UInteger
                 Dim curblock As Integer
                 curblock = 1
@@ -279,14 +279,14 @@ Partial Public Class Multi
                     aa(curblock) = end_point
                     curblock += 1
                     data = Etime(Eventdata(end_point + 14), Eventdata(end_point + 15), 0)
-                    data = data + csv & evalue(Eventdata(end_point + 9), Eventdata(end_point + 8), EvHeadData(12) And &HFUI)
-                    data = data + csv & evalue(Eventdata(end_point + 11), Eventdata(end_point + 10), EvHeadData(12) And &HFUI)
-                    data = data + csv & evalue(Eventdata(end_point + 13), Eventdata(end_point + 12), EvHeadData(12) And &HFUI)
-                    If (EvHeadData(6) And &H20) = &H20 Then
+                    data = data + csv & evalue(Eventdata(end_point + 9), Eventdata(end_point + 8), EvHeadData(12) And b0123)
+                    data = data + csv & evalue(Eventdata(end_point + 11), Eventdata(end_point + 10), EvHeadData(12) And b0123)
+                    data = data + csv & evalue(Eventdata(end_point + 13), Eventdata(end_point + 12), EvHeadData(12) And b0123)
+                    If (EvHeadData(6) And b5) = b5 Then
                         data += csv
                         data = data + csv & Edate(Eventdata(end_point + 21), Eventdata(end_point + 22), Eventdata(end_point + 23))
                         data = data + csv & Etime(Eventdata(end_point + 20), Eventdata(end_point + 19), Eventdata(end_point + 18))
-                        data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And &HF0UI)
+                        data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And b4567)
                     End If
                     objWriter.WriteLine(data)
                     ' The next link sits 28 bytes into the current block and is rebased at the
@@ -378,7 +378,7 @@ Partial Public Class Multi
                         Next
                         ' The counter word after each record is skipped even when it is not
                         ' printed, which keeps nrecs on record boundaries.
-                        If ((EvHeadData(6) And 8) = 8) Then
+                        If ((EvHeadData(6) And b3) = b3) Then
                             If testmode = 1 Then
                                 ms = 256 * CShort(Eventdata(nrecs)) + CShort(Eventdata(nrecs + 1))
                                 data += csv + CStr(ms)
@@ -389,14 +389,14 @@ Partial Public Class Multi
                     Next
                 Loop Until hhf > rhh
                 '
-                If (EvHeadData(6) And &H20) = &H20 Then
+                If (EvHeadData(6) And b5) = b5 Then
                     objWriter.WriteLine("")
                     objWriter.WriteLine("")
                     objWriter.WriteLine("Continuous,L,V,T")
                     nrecs = 256 'skip first data point
                     ' Continuous rows are spaced by the interval in byte 13, in seconds.
                     rval = EvHeadData(13)
-                    factor = evalue(0, 1, (EvHeadData(12) And &HF0UI))
+                    factor = evalue(0, 1, (EvHeadData(12) And b4567))
                     ctime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
                     hhf = Val(Hex(EvHeadData(19)))
                     If Val(Hex(EvHeadData(16))) = Val(Hex(EvHeadData(36))) Then
@@ -434,7 +434,7 @@ Partial Public Class Multi
                         End If
                         hhf += 1
                         nrecs = 32 + aa(curblock)
-                        If (EvHeadData(6) And 8) = 8 Then  'adjust for recording interval
+                        If (EvHeadData(6) And b3) = b3 Then  'adjust for recording interval
                             ' In each hourly block the continuous records follow the VDV
                             ' records. The 720 and 960 offsets match 120 half-minute VDV
                             ' records of 6 bytes each, or 8 bytes each with the counter word.
@@ -464,7 +464,7 @@ Partial Public Class Multi
                                     ' with the counter), so the previous record's values are
                                     ' written again in place of the marker.
                                     nrecs -= 6
-                                    If (EvHeadData(6) And 8) = 8 Then nrecs -= 2
+                                    If (EvHeadData(6) And b3) = b3 Then nrecs -= 2
                                 Else
                                     DisplayError(ctime + " Export: Data Processing Error - Unexpected Hour Block at record " + CStr(trec), 0 + 2)
                                     Exit Do
@@ -476,7 +476,7 @@ Partial Public Class Multi
                                 data += csv + CStr(ms)
                                 nrecs += 2
                             Next
-                            If ((EvHeadData(6) And 8) = 8) Then
+                            If ((EvHeadData(6) And b3) = b3) Then
                                 If testmode = 1 Then
                                     ms = 256 * CShort(Eventdata(nrecs)) + CShort(Eventdata(nrecs + 1))
                                     data += csv + CStr(ms)
@@ -487,7 +487,7 @@ Partial Public Class Multi
                         Next
                     Loop Until hhf > rhh
                 End If
-            ElseIf (EvHeadData(6) And &H30) = &H30 Then
+            ElseIf (EvHeadData(6) And b45) = b45 Then
                 'now dealing with either no histories or 2-channel histories
                 Dim aa(25) As UInteger
                 Dim curblock As Integer
@@ -521,7 +521,7 @@ Partial Public Class Multi
                     curblock += 1
                     data = data + csv & Edate(Eventdata(end_point + 21), Eventdata(end_point + 22), Eventdata(end_point + 23))
                     data = data + csv & Etime(Eventdata(end_point + 20), Eventdata(end_point + 19), Eventdata(end_point + 18))
-                    data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And &HF0UI)   'event refran a is not date sensitive
+                    data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And b4567)   'event refran a is not date sensitive
                     objWriter.WriteLine(data)
                     end_point = EAddr(Eventdata, end_point + 28)
                 End While
@@ -530,7 +530,7 @@ Partial Public Class Multi
                 objWriter.WriteLine(",L,V,T")
                 '
                 nrecs = &H100 'first data point following the header
-                factor = evalue(0, 1, (EvHeadData(12) And &HF0UI))
+                factor = evalue(0, 1, (EvHeadData(12) And b4567))
                 drval = EvHeadData(13)
                 ctime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
                 hhf = Val(Hex(EvHeadData(19)))
@@ -605,7 +605,7 @@ Partial Public Class Multi
                             nrecs += 2
                         Next
                         '
-                        If ((EvHeadData(6) And 8) = 8) Then
+                        If ((EvHeadData(6) And b3) = b3) Then
                             If testmode = 1 Then
                                 ms = 256 * CShort(Eventdata(nrecs)) + CShort(Eventdata(nrecs + 1))
                                 data += csv + CStr(ms)
@@ -616,7 +616,7 @@ Partial Public Class Multi
                         objWriter.WriteLine(data)
                     Next
                 Loop Until hhf > rhh
-            ElseIf (EvHeadData(6) And 32) = 32 Then 'OK for either 0 or 20 single channel histories
+            ElseIf (EvHeadData(6) And b5) = b5 Then 'OK for either 0 or 20 single channel histories
                 Dim aa(25) As UInteger
                 Dim curblock As Integer
                 curblock = 1
@@ -647,16 +647,16 @@ Partial Public Class Multi
                     curblock += 1
                     data = data + csv & Edate(Eventdata(end_point + 13), Eventdata(end_point + 14), Eventdata(end_point + 15))
                     data = data + csv & Etime(Eventdata(end_point + 12), Eventdata(end_point + 11), Eventdata(end_point + 10))
-                    data = data + csv & evalue(Eventdata(end_point + 8), Eventdata(end_point + 9), EvHeadData(12) And &HFUI)   'event refran a is not date sensitive
-                    If (EvHeadData(6) And &HF0) = &HA0 Then
+                    data = data + csv & evalue(Eventdata(end_point + 8), Eventdata(end_point + 9), EvHeadData(12) And b0123)   'event refran a is not date sensitive
+                    If (EvHeadData(6) And b4567) = b57 Then
                         data = data + csv & Edate(Eventdata(end_point + 21), Eventdata(end_point + 22), Eventdata(end_point + 23))
                         data = data + csv & Etime(Eventdata(end_point + 20), Eventdata(end_point + 19), Eventdata(end_point + 18))
-                        data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And &HF0UI)
+                        data = data + csv & evalue(Eventdata(end_point + 16), Eventdata(end_point + 17), EvHeadData(12) And b4567)
                     End If
                     objWriter.WriteLine(data)
                     end_point = EAddr(Eventdata, end_point + 28)
                 End While
-                If (EvHeadData(6) And &HF0) = &HA0 Then
+                If (EvHeadData(6) And b4567) = b57 Then
                     objWriter.WriteLine("Continuous,,CH A,,,CH B")
                     objWriter.WriteLine(",L,V,T,L,V,T")
                 Else
@@ -666,8 +666,8 @@ Partial Public Class Multi
                 '
                 nrecs = &H100 'first data point following the header
                 Dim scaleA, scaleB As Single
-                scaleA = evalue(0, 1, (EvHeadData(12) And &HFUI)) 'get the scale factor for A. The low order bits are for Chan A
-                scaleB = evalue(0, 1, (EvHeadData(12) And &HF0UI)) 'get the scale factor for B. The high order bits are for Chan B
+                scaleA = evalue(0, 1, (EvHeadData(12) And b0123)) 'get the scale factor for A. The low order bits are for Chan A
+                scaleB = evalue(0, 1, (EvHeadData(12) And b4567)) 'get the scale factor for B. The high order bits are for Chan B
                 drval = EvHeadData(13)
                 ctime = Etime(EvHeadData(19), EvHeadData(20), EvHeadData(21))
                 hhf = Val(Hex(EvHeadData(19)))
@@ -741,7 +741,7 @@ Partial Public Class Multi
                             nrecs += 2
                         Next
                         '
-                        If (EvHeadData(6) And &HF0) = &HA0 Then
+                        If (EvHeadData(6) And b4567) = b57 Then
                             For i = 1 To 3
                                 ms = ((&H8000 + 256 * Eventdata(nrecs) + Eventdata(nrecs + 1)) Mod &H10000) - &H8000
                                 ms *= scaleB
@@ -749,7 +749,7 @@ Partial Public Class Multi
                                 nrecs += 2
                             Next
                         End If
-                        If ((EvHeadData(6) And 8) = 8) Then
+                        If ((EvHeadData(6) And b3) = b3) Then
                             If testmode = 1 Then
                                 ms = 256 * CShort(Eventdata(nrecs)) + CShort(Eventdata(nrecs + 1))
                                 data += csv + CStr(ms)
