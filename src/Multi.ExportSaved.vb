@@ -230,14 +230,14 @@ Partial Public Class Multi
                 evptr(eventcount) = x
                 eventcount += 1
                 side = CStr(Etime(Eventdata(CInt(x + 14)), Eventdata(CInt(x + 15)), 0))
-                side = side & seperator & evalue(Eventdata(CInt(x + 9)), Eventdata(CInt(x + 8)), CByte(EvHeadData(12) And b0123))
-                side = side & seperator & evalue(Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10)), CByte(EvHeadData(12) And b0123))
-                side = side & seperator & evalue(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 12)), CByte(EvHeadData(12) And b0123))
+                side = side & seperator & evalue(Eventdata(CInt(x + 9)), Eventdata(CInt(x + 8)), EvHeadData(12) And b0123)
+                side = side & seperator & evalue(Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10)), EvHeadData(12) And b0123)
+                side = side & seperator & evalue(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 12)), EvHeadData(12) And b0123)
                 If (EvHeadData(6) And b5) = b5 Then ' Tran option
                     side = side & seperator
                     side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
+                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
                 End If
                 objReader.WriteLine(side)
                 ' The next link is 28 bytes into the current record.
@@ -298,7 +298,7 @@ Partial Public Class Multi
                     ' in the trace loops.
                     numevents = CInt(frameend / ravtime - 1)
                 Else
-                    frameend = CInt(3600 - framestart)
+                    frameend = 3600 - framestart
                     numevents = CInt(frameend / ravtime)
                 End If
                 eventstart1 += 1
@@ -314,10 +314,10 @@ Partial Public Class Multi
                     Exit Do
                 End If
                 For counter = 1 To numevents
-                    side = CStr(eventtime.ToString("HH:mm:ss"))
+                    side = eventtime.ToString("HH:mm:ss")
                     ' Each row shows the time before it is advanced, so the first row carries the
                     ' event start time.
-                    eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
+                    eventtim3 = DateAdd(DateInterval.Second, ravtime, eventtime)
                     eventtime = eventtim3
                     If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H1) Then
                         ' Check for end of waveform marker respectively
@@ -383,7 +383,7 @@ Partial Public Class Multi
                         ' be nonzero here because it divides the frame length.
                         numevents = CInt(Int(frameend / EvHeadData(13)))
                     Else
-                        frameend = CInt(3600 - framestart)
+                        frameend = 3600 - framestart
                         numevents = CInt(Int(frameend / EvHeadData(13)))
                     End If
                     eventstart1 = eventstart1 + 1
@@ -406,7 +406,7 @@ Partial Public Class Multi
                     End If
                     For twave = 1 To numevents
                         side = eventtime.ToString("HH:mm:ss")
-                        eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
+                        eventtim3 = DateAdd(DateInterval.Second, ravtime, eventtime)
                         eventtime = eventtim3
 
                         If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H1) Then
@@ -428,7 +428,7 @@ Partial Public Class Multi
 
                         For count3 = 1 To 3 ' X Y Z
                             xconvert0 = (32768 + 256 * Eventdata(offset) + Eventdata(offset + 1)) Mod 65536 - 32768
-                            xconvert0 = CSng(xconvert0 * sterad)
+                            xconvert0 = xconvert0 * sterad
                             side = side & seperator & CStr(xconvert0)
                             offset = offset + 2
                         Next
@@ -469,7 +469,7 @@ Partial Public Class Multi
                 ' Each row starts with a separator, so the first column stays empty.
                 side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                 side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
+                side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
                 objReader.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
             Loop
@@ -518,7 +518,7 @@ Partial Public Class Multi
                     End If
                     numevents = CInt(Int(frameend / EvHeadData(13)))
                 Else
-                    frameend = CInt(3600 - framestart)
+                    frameend = 3600 - framestart
                     numevents = CInt(Int(frameend / EvHeadData(13)))
                 End If
                 eventstart1 = eventstart1 + 1
@@ -545,7 +545,7 @@ Partial Public Class Multi
                     ' The time of day (also after midnight) in the current culture's long time
                     ' format, unlike the HH:mm:ss used for immediate events.
                     side = eventtime.ToString("T")
-                    eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
+                    eventtim3 = DateAdd(DateInterval.Second, ravtime, eventtime)
                     eventtime = eventtim3
                     If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H1) Then
                         ' Check for end of waveform marker respectively
@@ -600,12 +600,12 @@ Partial Public Class Multi
                 ' channel B's at bytes 16-23.
                 side = side & seperator & CStr(Edate(Eventdata(CInt(x + 13)), Eventdata(CInt(x + 14)), Eventdata(CInt(x + 15))))
                 side = side & seperator & CStr(Etime(Eventdata(CInt(x + 12)), Eventdata(CInt(x + 11)), Eventdata(CInt(x + 10))))
-                side = side & seperator & evalue(Eventdata(CInt(x + 8)), Eventdata(CInt(x + 9)), CByte(EvHeadData(12) And b0123))
+                side = side & seperator & evalue(Eventdata(CInt(x + 8)), Eventdata(CInt(x + 9)), EvHeadData(12) And b0123)
 
                 If (EvHeadData(6) And b4567) = b57 Then ' pre average and average traces 
                     side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
-                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), CByte(EvHeadData(12) And b4567))
+                    side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
                 End If
                 objReader.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
@@ -659,7 +659,7 @@ Partial Public Class Multi
                     End If
                     numevents = CInt(Int(frameend / EvHeadData(13)))
                 Else
-                    frameend = CInt(3600 - framestart)
+                    frameend = 3600 - framestart
                     numevents = CInt(Int(frameend / EvHeadData(13)))
                 End If
 
@@ -685,7 +685,7 @@ Partial Public Class Multi
 
                 For twave = 1 To numevents
                     side = eventtime.ToString("T")
-                    eventtim3 = CDate(DateAdd(DateInterval.Second, ravtime, eventtime))
+                    eventtim3 = DateAdd(DateInterval.Second, ravtime, eventtime)
                     eventtime = eventtim3
 
                     If (Eventdata(offset) = &H80) And (Eventdata(offset + 1) = &H1) Then
