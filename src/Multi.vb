@@ -262,10 +262,10 @@ Partial Public Class Multi
     End Sub
 
     Private Sub MultiEvents()
-        Dim TotalAccels As Integer
-        Dim TotalBccels As Integer
-        Dim Traces As Integer
-        Dim Tracee As Integer
+        Dim addrcs As Integer
+        Dim addrho As Integer
+        Dim addrmo As Integer
+        Dim addrlo As Integer
         Dim inlen As Integer
         Dim Lpointer As Integer
         Dim Blocksize As Integer
@@ -283,11 +283,11 @@ Partial Public Class Multi
 
             Label5.Text = "Loading Event " & mcou + 1 & " of " & macou
 
-            TotalAccels = 0
-            TotalBccels = 0
+            addrcs = 0
+            addrho = 0
 
-            Traces = 0
-            Tracee = 0
+            addrmo = 0
+            addrlo = 0
 
             inlen = 0
 
@@ -300,11 +300,11 @@ Partial Public Class Multi
             ' and adds one. For example, 100 and 2 give 612, then 153, then 154.
             inlen = 1 + Int((marray(mcou, 9) + 256 * marray(mcou, 10)) / 4)
             'creates event file sent message to logger
-            TotalAccels = marray(mcou, 4)
-            TotalBccels = marray(mcou, 3)
-            Traces = marray(mcou, 2)
-            Tracee = marray(mcou, 1)
-            LogEventLoad(TotalAccels, TotalBccels, Traces, Tracee, inlen, Lpointer, Blocksize)
+            addrcs = marray(mcou, 4)
+            addrho = marray(mcou, 3)
+            addrmo = marray(mcou, 2)
+            addrlo = marray(mcou, 1)
+            LogEventLoad(addrcs, addrho, addrmo, addrlo, inlen, Lpointer, Blocksize)
             Application.DoEvents()
             ' After Cancel nothing more is printed, saved, exported or deselected.
             If DlCancel = 1 Then Exit For
