@@ -135,12 +135,12 @@ Partial Public Class Multi
                 End If
                 objReader.WriteLine(itemheader1)
                 objReader.WriteLine(itemheader2)
-                Dim numcahans As Integer = CInt(EChanCount(EvHeadData(6)))
+                Dim numchans As Integer = CInt(EChanCount(EvHeadData(6)))
                 Dim sample As Single
                 Dim numrecords As Integer
                 ' Bytes 32-33 give the page count, and the first 256-byte page is the header. So 5
                 ' pages with 4 channels give 4*256/(4*2) = 128 records.
-                numrecords = ((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) \ (numcahans * 2)  ' multiply by pages = 256 to get numrecords
+                numrecords = ((EvHeadData(32) + 256 * EvHeadData(33) - 1) * 256) \ (numchans * 2)  ' multiply by pages = 256 to get numrecords
                 Dim offset As Integer
                 offset = 256
                 Dim xconvert, yconvert As Single
