@@ -24,8 +24,8 @@ Partial Public Class Multi
         ' Append False creates or empties the file and writes "V9000" with no line end. The first
         ' header line therefore continues it, as "V9000 Serial Number,...".
         My.Computer.FileSystem.WriteAllText(fnfilename, OutLine, False)
-        Dim objReader As IO.StreamWriter
-        objReader = My.Computer.FileSystem.OpenTextFileWriter(fnfilename, True)
+        Dim objWriter As IO.StreamWriter
+        objWriter = My.Computer.FileSystem.OpenTextFileWriter(fnfilename, True)
         OutLine = ""
         Dim type As String = ""
         Select Case (EvHeadData(6) And b4567) ' unmask bit 8 which indicates which event (most signifcant hi nibble)
@@ -77,7 +77,7 @@ Partial Public Class Multi
                     OutLine = "Location"
                     OutLine = OutLine + seperator & s
             End Select
-            objReader.WriteLine(OutLine)
+            objWriter.WriteLine(OutLine)
         Next i
 
         'Gps information
@@ -94,12 +94,12 @@ Partial Public Class Multi
                     OutLine = OutLine & "-"
                 End If
                 OutLine = OutLine & llsplit(eGPS("long"), 3)
-                objReader.WriteLine(OutLine)
+                objWriter.WriteLine(OutLine)
             End If
         End If
 
         'format waveform here
-        objReader.WriteLine("")
+        objWriter.WriteLine("")
         Dim channel As Short = 0
         ' Types &H10, &H90 and &HB0 are waveform events. All three have bit &H10 set.
         Select Case EvHeadData(6) And b4567 ' unmask bits saying which channel is being used
@@ -133,8 +133,8 @@ Partial Public Class Multi
                         End If
                     End If
                 End If
-                objReader.WriteLine(itemheader1)
-                objReader.WriteLine(itemheader2)
+                objWriter.WriteLine(itemheader1)
+                objWriter.WriteLine(itemheader2)
                 Dim numchans As Integer = CInt(EChanCount(EvHeadData(6)))
                 Dim sample As Single
                 Dim numrecords As Integer
@@ -197,7 +197,7 @@ Partial Public Class Multi
                         ' next record aligned.
                         offset = offset + 2
                     End If
-                    objReader.WriteLine(side)
+                    objWriter.WriteLine(side)
                 Next record
             End If
         ElseIf (EvHeadData(6) And b6) = b6 Then
@@ -239,13 +239,13 @@ Partial Public Class Multi
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
                     side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
                 End If
-                objReader.WriteLine(side)
+                objWriter.WriteLine(side)
                 ' The next link is 28 bytes into the current record.
                 x = EAddr(Eventdata, x + 28)
             Loop
-            objReader.WriteLine("")
-            objReader.WriteLine("")
-            objReader.WriteLine("VDV,X,Y,Z")
+            objWriter.WriteLine("")
+            objWriter.WriteLine("")
+            objWriter.WriteLine("VDV,X,Y,Z")
             Dim offset As Integer
             offset = 256
 
@@ -338,15 +338,15 @@ Partial Public Class Multi
                         End If
                         offset = offset + 2
                     End If
-                    objReader.WriteLine(side)
+                    objWriter.WriteLine(side)
                 Next counter
             Loop While eventstart1 <= eventend
 
             'Tran traces
             If (EvHeadData(6) And b5) = b5 Then
-                objReader.WriteLine("")
-                objReader.WriteLine("")
-                objReader.WriteLine("Continuous,L,V,T")
+                objWriter.WriteLine("")
+                objWriter.WriteLine("")
+                objWriter.WriteLine("Continuous,L,V,T")
                 offset = 256
 
                 Dim xconvert0, sterad As Single
@@ -439,7 +439,7 @@ Partial Public Class Multi
                             End If
                             offset = offset + 2
                         End If
-                        objReader.WriteLine(side)
+                        objWriter.WriteLine(side)
                     Next twave
                 Loop While eventstart1 <= eventend
             End If
@@ -470,11 +470,11 @@ Partial Public Class Multi
                 side = side & seperator & CStr(Edate(Eventdata(CInt(x + 21)), Eventdata(CInt(x + 22)), Eventdata(CInt(x + 23))))
                 side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
                 side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
-                objReader.WriteLine(side)
+                objWriter.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
             Loop
-            objReader.WriteLine("Continuous,,CH B")
-            objReader.WriteLine(",L,V,T")
+            objWriter.WriteLine("Continuous,,CH B")
+            objWriter.WriteLine(",L,V,T")
             Dim offset As Integer
             offset = 256
 
@@ -565,7 +565,7 @@ Partial Public Class Multi
                         End If
                         offset = offset + 2
                     End If
-                    objReader.WriteLine(side)
+                    objWriter.WriteLine(side)
                 Next counter
             Loop While eventstart1 <= eventend
 
@@ -607,17 +607,17 @@ Partial Public Class Multi
                     side = side & seperator & CStr(Etime(Eventdata(CInt(x + 20)), Eventdata(CInt(x + 19)), Eventdata(CInt(x + 18))))
                     side = side & seperator & evalue(Eventdata(CInt(x + 16)), Eventdata(CInt(x + 17)), EvHeadData(12) And b4567)
                 End If
-                objReader.WriteLine(side)
+                objWriter.WriteLine(side)
                 x = EAddr(Eventdata, x + 28)
             Loop
 
             If (EvHeadData(6) And b4567) = b57 Then
                 ' Type &HA0 carries a second set of three trace words in each row.
-                objReader.WriteLine("Continuous,,CH A,,,CH B")
-                objReader.WriteLine(",L,V,T,L,V,T")
+                objWriter.WriteLine("Continuous,,CH A,,,CH B")
+                objWriter.WriteLine(",L,V,T,L,V,T")
             Else
-                objReader.WriteLine("Continuous,,CH A")
-                objReader.WriteLine(",L,V,T")
+                objWriter.WriteLine("Continuous,,CH A")
+                objWriter.WriteLine(",L,V,T")
             End If
             Dim offset As Integer
             offset = 256
@@ -715,16 +715,16 @@ Partial Public Class Multi
                         End If
                         offset = offset + 2
                     End If
-                    objReader.WriteLine(side)
+                    objWriter.WriteLine(side)
                 Next twave
 
                 ' A blank line separates the blocks for each hour.
-                objReader.WriteLine("")
+                objWriter.WriteLine("")
 
             Loop While eventstart1 <= eventend
 
         End If
-        objReader.Close()
+        objWriter.Close()
     End Sub
 
 
