@@ -35,9 +35,9 @@ Public Class index
         Label1.Text = Mid(LoggerID, 1, 16) & " S/N " & Mid(LoggerID, 17, Math.Max(Len(LoggerID) - 17, 0))
         Label1.Update()
 
-        If ((StatData(6) And 2) <> 0) Then
+        If ((StatData(6) And b1) <> 0) Then
         End If
-        If ((StatData(6) And 4) <> 0) Then
+        If ((StatData(6) And b2) <> 0) Then
         End If
 
         With DataGridView1
@@ -53,7 +53,7 @@ Public Class index
             .Columns(7).HeaderText = "Ch A " & Chr(13) & "Tran."
             ' Bit 2 of StatData(6) adds four Ch B columns, moving Size and Selected from 8 and 9
             ' to 12 and 13.
-            If ((StatData(6) And 2) <> 0) Then
+            If ((StatData(6) And b1) <> 0) Then
                 chboff = 4
                 .ColumnCount = 14
                 .Columns(8).HeaderText = "Ch B " & Chr(13) & "Units"
@@ -302,7 +302,7 @@ Public Class index
         colpos = psy * 750
         colw = psx * 400
         Rectcolor = psy * 50
-        If (StatData(6) And 2) = 2 Then
+        If (StatData(6) And b1) = b1 Then
             ' With a Ch B column there are six columns of 337, about 2022 wide, against five
             ' columns of 400, which is 2000. The table keeps roughly the same width.
             colw = psx * 337
@@ -333,7 +333,7 @@ Public Class index
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
         ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
         rowpos = rowpos + colw
-        If (StatData(6) And 2) <> 0 Then
+        If (StatData(6) And b1) <> 0 Then
             label = "Ch B max "
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
             ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
@@ -377,50 +377,50 @@ Public Class index
             rowpos = rowpos + colw
             ' The low nibble of byte 17 holds the Ch A units. Bit 8 of byte 17 switches the axis
             ' labels from L/V/T to X/Y/Z.
-            PE = Eformat(evalue(EventData(20), EventData(19), CByte(EventData(17) And &HF)))
-            If (EventData(17) And 8) <> 0 Then
+            PE = Eformat(evalue(EventData(20), EventData(19), CByte(EventData(17) And b0123)))
+            If (EventData(17) And b3) <> 0 Then
                 label = "(X)  "
             Else
                 label = "(L)  "
             End If
             ' The <= test hands ties to the later axis, so equal peaks show as V or T.
-            If PE <= Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And &HF))) Then
-                PE = Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And &HF)))
-                If (EventData(17) And 8) <> 0 Then
+            If PE <= Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And b0123))) Then
+                PE = Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And b0123)))
+                If (EventData(17) And b3) <> 0 Then
                     label = "(Y)  "
                 Else
                     label = "(V)  "
                 End If
             End If
-            If PE <= Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And &HF))) Then
-                PE = Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And &HF)))
-                If (EventData(17) And 8) <> 0 Then
+            If PE <= Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And b0123))) Then
+                PE = Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And b0123)))
+                If (EventData(17) And b3) <> 0 Then
                     label = "(Z)  "
                 Else
                     label = "(T)  "
                 End If
             End If
             label = label & PE
-            label = EUnits(label, CByte(EventData(17) And &HF))
+            label = EUnits(label, CByte(EventData(17) And b0123))
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
             ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
             rowpos = rowpos + colw
 
             ' Bit 0x80 of the mode byte marks a record that has Ch B data. Its units are in the
             ' high nibble of byte 17.
-            If (EventData(5) And &H80) Then
-                PE = Eformat(evalue(EventData(26), EventData(25), CByte(EventData(17) And &HF0)))
+            If (EventData(5) And b7) Then
+                PE = Eformat(evalue(EventData(26), EventData(25), CByte(EventData(17) And b4567)))
                 label = "(L)  "
-                If PE <= Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And &HF0))) Then
-                    PE = Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And &HF0)))
+                If PE <= Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And b4567))) Then
+                    PE = Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And b4567)))
                     label = "(V)  "
                 End If
-                If PE <= Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And &HF0))) Then
-                    PE = Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And &HF0)))
+                If PE <= Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And b4567))) Then
+                    PE = Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And b4567)))
                     label = "(T)  "
                 End If
                 label = label & PE
-                label = EUnits(label, CByte(EventData(17) And &HF0))
+                label = EUnits(label, CByte(EventData(17) And b4567))
                 ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
                 ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
                 rowpos = rowpos + colw
@@ -428,7 +428,7 @@ Public Class index
             Else
                 ' A blank cell is drawn so the grid lines stay aligned when the logger has Ch B
                 ' but this event does not.
-                If (StatData(6) And 2) <> 0 Then
+                If (StatData(6) And b1) <> 0 Then
                     ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
                     rowpos = rowpos + colw
                 End If

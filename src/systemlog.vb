@@ -35,7 +35,7 @@ Public Class systemlog
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        SysLogCommand(1, CByte(240)) ' &HF0
+        SysLogCommand(1, b4567)
     End Sub
     Private Sub SysLogCommand(ByVal sldel As Object, ByVal slenab As Object)
         Dim outlen As Integer = 6
@@ -47,8 +47,8 @@ Public Class systemlog
         outbytes(4) = 0
         ' Byte 4 holds flags: &H80 asks for delete, and bit 0 is set when slenab is nonzero.
         ' Button3 passes 1 and &HF0, giving &H81 and &HF0.
-        If (sldel = 1) Then outbytes(4) = outbytes(4) Or &H80
-        If (slenab <> 0) Then outbytes(4) = outbytes(4) Or 1
+        If (sldel = 1) Then outbytes(4) = outbytes(4) Or b7
+        If (slenab <> 0) Then outbytes(4) = outbytes(4) Or b0
         outbytes(5) = CByte(slenab)
 
         outlen = 6

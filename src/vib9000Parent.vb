@@ -293,7 +293,7 @@ Public Class vib9000Parent
         ' The GPS read runs only when the status reply has at least 42 bytes and bit 0x40 of byte
         ' 6 is set.
         If statdata.Length > 41 Then
-            If (statdata(6) And 64) = 64 Then loggps(1)
+            If (statdata(6) And b6) = b6 Then loggps(1)
         End If
 
     End Sub
