@@ -377,23 +377,23 @@ Public Class index
             rowpos = rowpos + colw
             ' The low nibble of byte 17 holds the Ch A units. Bit 8 of byte 17 switches the axis
             ' labels from L/V/T to X/Y/Z.
-            PE = Eformat(evalue(EventData(20), EventData(19), CByte(EventData(17) And b0123)))
+            PE = Eformat(evalue(EventData(20), EventData(19), EventData(17) And b0123))
             If (EventData(17) And b3) <> 0 Then
                 label = "(X)  "
             Else
                 label = "(L)  "
             End If
             ' The <= test hands ties to the later axis, so equal peaks show as V or T.
-            If PE <= Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And b0123))) Then
-                PE = Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And b0123)))
+            If PE <= Eformat(evalue(EventData(22), EventData(21), EventData(17) And b0123)) Then
+                PE = Eformat(evalue(EventData(22), EventData(21), EventData(17) And b0123))
                 If (EventData(17) And b3) <> 0 Then
                     label = "(Y)  "
                 Else
                     label = "(V)  "
                 End If
             End If
-            If PE <= Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And b0123))) Then
-                PE = Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And b0123)))
+            If PE <= Eformat(evalue(EventData(24), EventData(23), EventData(17) And b0123)) Then
+                PE = Eformat(evalue(EventData(24), EventData(23), EventData(17) And b0123))
                 If (EventData(17) And b3) <> 0 Then
                     label = "(Z)  "
                 Else
@@ -401,7 +401,7 @@ Public Class index
                 End If
             End If
             label = label & PE
-            label = EUnits(label, CByte(EventData(17) And b0123))
+            label = EUnits(label, EventData(17) And b0123)
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
             ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
             rowpos = rowpos + colw
@@ -409,18 +409,18 @@ Public Class index
             ' Bit 0x80 of the mode byte marks a record that has Ch B data. Its units are in the
             ' high nibble of byte 17.
             If (EventData(5) And b7) Then
-                PE = Eformat(evalue(EventData(26), EventData(25), CByte(EventData(17) And b4567)))
+                PE = Eformat(evalue(EventData(26), EventData(25), EventData(17) And b4567))
                 label = "(L)  "
-                If PE <= Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And b4567))) Then
-                    PE = Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And b4567)))
+                If PE <= Eformat(evalue(EventData(28), EventData(27), EventData(17) And b4567)) Then
+                    PE = Eformat(evalue(EventData(28), EventData(27), EventData(17) And b4567))
                     label = "(V)  "
                 End If
-                If PE <= Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And b4567))) Then
-                    PE = Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And b4567)))
+                If PE <= Eformat(evalue(EventData(30), EventData(29), EventData(17) And b4567)) Then
+                    PE = Eformat(evalue(EventData(30), EventData(29), EventData(17) And b4567))
                     label = "(T)  "
                 End If
                 label = label & PE
-                label = EUnits(label, CByte(EventData(17) And b4567))
+                label = EUnits(label, EventData(17) And b4567)
                 ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
                 ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
                 rowpos = rowpos + colw
