@@ -259,12 +259,12 @@ Public Class index
         ev.Graphics.PageUnit = GraphicsUnit.Document
         ev.Graphics.DrawImage(AboutBox1.LogoPictureBox.Image, psx * 2000, psy * 100, psx * 290, psy * 347)
 
-        Dim colw, colpos, rowpos, event_no, i, j As Integer
+        Dim colw, colpos, rowpos, rowno, i, j As Integer
         Dim EventData() As Byte
         Dim PE As Double
         Dim font15, font12, font10, font9 As Font
         Dim out As String
-        Dim Rectcolor As Integer
+        Dim ht As Integer
         out = ""
 
 
@@ -296,83 +296,82 @@ Public Class index
         ev.Graphics.DrawString(label, font12, Brushes.Black, psx * 1225, psy * 625)
 
 
-        ' rowpos moves across the page (x) and colpos moves down (y). Rectcolor is the cell
-        ' height.
+        ' rowpos moves across the page (x) and colpos moves down (y). ht is the cell height.
         rowpos = psx * 225
         colpos = psy * 750
         colw = psx * 400
-        Rectcolor = psy * 50
+        ht = psy * 50
         If (StatData(6) And b1) = b1 Then
             ' With a Ch B column there are six columns of 337, about 2022 wide, against five
             ' columns of 400, which is 2000. The table keeps roughly the same width.
             colw = psx * 337
         End If
-        event_no = 0
+        rowno = 0
 
         label = "Event no."
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Date"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Time"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Mode"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
         rowpos = rowpos + colw
 
         label = "Ch A max"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
         rowpos = rowpos + colw
         If (StatData(6) And b1) <> 0 Then
             label = "Ch B max "
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
             rowpos = rowpos + colw
         End If
 
-        For event_no = IndexCount To IndexCount + 49
+        For rowno = IndexCount To IndexCount + 49
             ' Stops at the last grid row when the final page holds fewer than 50 rows.
-            If event_no = DataGridView1.Rows.Count Then
+            If rowno = DataGridView1.Rows.Count Then
                 Exit For
             End If
 
 
             rowpos = psx * 225
             colpos = colpos + psy * 50
-            i = DataGridView1.Rows(event_no).Cells(0).Value
+            i = DataGridView1.Rows(rowno).Cells(0).Value
             ReDim EventData(64)
             For j = 1 To 64
                 EventData(j) = Iarray(i, j)
             Next
             label = CStr(i)
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Edate(EventData(11), EventData(12), EventData(13)))
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Etime(EventData(14), EventData(15), EventData(16)))
 
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Etype(EventData(5)))
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             ' The low nibble of byte 17 holds the Ch A units. Bit 8 of byte 17 switches the axis
@@ -403,7 +402,7 @@ Public Class index
             label = label & PE
             label = EUnits(label, EventData(17) And b0123)
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
             rowpos = rowpos + colw
 
             ' Bit 0x80 of the mode byte marks a record that has Ch B data. Its units are in the
@@ -422,14 +421,14 @@ Public Class index
                 label = label & PE
                 label = EUnits(label, EventData(17) And b4567)
                 ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-                ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+                ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
                 rowpos = rowpos + colw
 
             Else
                 ' A blank cell is drawn so the grid lines stay aligned when the logger has Ch B
                 ' but this event does not.
                 If (StatData(6) And b1) <> 0 Then
-                    ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+                    ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
                     rowpos = rowpos + colw
                 End If
             End If
