@@ -12,16 +12,16 @@ Public Class vib9000Parent
             ' The last four characters are compared case-sensitively, so "X.VIB" is skipped, and
             ' other dropped files are ignored without a message.
             If Mid(Vfil, Len(Vfil) - 3, 4) = ".vib" Then
-                Dim Oilstring As String = ""
+                Dim Evfile As String = ""
                 Dim bitem As Integer
                 Dim bdata() As Byte
                 Dim eitem As Integer
-                Oilstring = Vfil
-                bdata = My.Computer.FileSystem.ReadAllBytes(Oilstring)
+                Evfile = Vfil
+                bdata = My.Computer.FileSystem.ReadAllBytes(Evfile)
                 ' A file shorter than its 256-byte header is no event: it is skipped with a message
                 ' before anything is cleared, and the other dropped files still open.
                 If bdata.Length < 256 Then
-                    MsgBox("Not an event file: " & Oilstring, MsgBoxStyle.Exclamation)
+                    MsgBox("Not an event file: " & Evfile, MsgBoxStyle.Exclamation)
                     Continue For
                 End If
                 ' Only indices 1 to 64 are cleared, so values from the previous file do not carry
@@ -123,15 +123,15 @@ Public Class vib9000Parent
 
         If OpenFileDialog.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
             Dim FileName As String = OpenFileDialog.FileName
-            Dim Oilstring As String = ""
+            Dim Evfile As String = ""
             Dim bdata() As Byte
             Dim eitem As Integer
 
-            Oilstring = OpenFileDialog.FileName
+            Evfile = OpenFileDialog.FileName
 
-            bdata = My.Computer.FileSystem.ReadAllBytes(Oilstring)
+            bdata = My.Computer.FileSystem.ReadAllBytes(Evfile)
             If bdata.Length < 256 Then
-                MsgBox("Not an event file: " & Oilstring, MsgBoxStyle.Exclamation)
+                MsgBox("Not an event file: " & Evfile, MsgBoxStyle.Exclamation)
                 Exit Sub
             End If
             For eitem = 1 To 64
