@@ -22,7 +22,7 @@ Public Class index
 
     Public IfileSource
     ''' <summary>
-    ''' Column offset for the Ch B block: 0 for one channel, 4 when StatData(6) bit 2 is set. Size
+    ''' Column offset for the Ch B block: 0 for one channel, 4 when StatData(6) bit b1 is set. Size
     ''' sits at 8 + chboff and Selected at 9 + chboff.
     ''' </summary>
     Public chboff As Integer = 0
@@ -51,7 +51,7 @@ Public Class index
             .Columns(5).HeaderText = "Ch A " & Chr(13) & "Long."
             .Columns(6).HeaderText = "Ch A " & Chr(13) & "Vert.  "
             .Columns(7).HeaderText = "Ch A " & Chr(13) & "Tran."
-            ' Bit 2 of StatData(6) adds four Ch B columns, moving Size and Selected from 8 and 9
+            ' Bit b1 of StatData(6) adds four Ch B columns, moving Size and Selected from 8 and 9
             ' to 12 and 13.
             If ((StatData(6) And b1) <> 0) Then
                 chboff = 4
@@ -374,7 +374,7 @@ Public Class index
             ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
-            ' The low nibble of byte 17 holds the Ch A units. Bit 8 of byte 17 switches the axis
+            ' The low nibble of byte 17 holds the Ch A units. Bit b3 of byte 17 switches the axis
             ' labels from L/V/T to X/Y/Z.
             PE = Eformat(evalue(EventData(20), EventData(19), EventData(17) And b0123))
             If (EventData(17) And b3) <> 0 Then
