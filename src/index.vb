@@ -22,7 +22,7 @@ Public Class index
 
     Public IfileSource
     ''' <summary>
-    ''' Column offset for the Ch B block: 0 for one channel, 4 when StatData(6) bit 2 is set. Size
+    ''' Column offset for the Ch B block: 0 for one channel, 4 when StatData(6) bit b1 is set. Size
     ''' sits at 8 + chboff and Selected at 9 + chboff.
     ''' </summary>
     Public chboff As Integer = 0
@@ -35,9 +35,9 @@ Public Class index
         Label1.Text = Mid(LoggerID, 1, 16) & " S/N " & Mid(LoggerID, 17, Math.Max(Len(LoggerID) - 17, 0))
         Label1.Update()
 
-        If ((StatData(6) And 2) <> 0) Then
+        If ((StatData(6) And b1) <> 0) Then
         End If
-        If ((StatData(6) And 4) <> 0) Then
+        If ((StatData(6) And b2) <> 0) Then
         End If
 
         With DataGridView1
@@ -51,9 +51,9 @@ Public Class index
             .Columns(5).HeaderText = "Ch A " & Chr(13) & "Long."
             .Columns(6).HeaderText = "Ch A " & Chr(13) & "Vert.  "
             .Columns(7).HeaderText = "Ch A " & Chr(13) & "Tran."
-            ' Bit 2 of StatData(6) adds four Ch B columns, moving Size and Selected from 8 and 9
+            ' Bit b1 of StatData(6) adds four Ch B columns, moving Size and Selected from 8 and 9
             ' to 12 and 13.
-            If ((StatData(6) And 2) <> 0) Then
+            If ((StatData(6) And b1) <> 0) Then
                 chboff = 4
                 .ColumnCount = 14
                 .Columns(8).HeaderText = "Ch B " & Chr(13) & "Units"
@@ -259,12 +259,12 @@ Public Class index
         ev.Graphics.PageUnit = GraphicsUnit.Document
         ev.Graphics.DrawImage(AboutBox1.LogoPictureBox.Image, psx * 2000, psy * 100, psx * 290, psy * 347)
 
-        Dim colw, colpos, rowpos, event_no, i, j As Integer
+        Dim colw, colpos, rowpos, rowno, i, j As Integer
         Dim EventData() As Byte
         Dim PE As Double
         Dim font15, font12, font10, font9 As Font
         Dim out As String
-        Dim Rectcolor As Integer
+        Dim ht As Integer
         out = ""
 
 
@@ -296,140 +296,139 @@ Public Class index
         ev.Graphics.DrawString(label, font12, Brushes.Black, psx * 1225, psy * 625)
 
 
-        ' rowpos moves across the page (x) and colpos moves down (y). Rectcolor is the cell
-        ' height.
+        ' rowpos moves across the page (x) and colpos moves down (y). ht is the cell height.
         rowpos = psx * 225
         colpos = psy * 750
         colw = psx * 400
-        Rectcolor = psy * 50
-        If (StatData(6) And 2) = 2 Then
+        ht = psy * 50
+        If (StatData(6) And b1) = b1 Then
             ' With a Ch B column there are six columns of 337, about 2022 wide, against five
             ' columns of 400, which is 2000. The table keeps roughly the same width.
             colw = psx * 337
         End If
-        event_no = 0
+        rowno = 0
 
         label = "Event no."
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Date"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Time"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
         rowpos = rowpos + colw
         label = "Mode"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
         rowpos = rowpos + colw
 
         label = "Ch A max"
         ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+        ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
         rowpos = rowpos + colw
-        If (StatData(6) And 2) <> 0 Then
+        If (StatData(6) And b1) <> 0 Then
             label = "Ch B max "
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
             rowpos = rowpos + colw
         End If
 
-        For event_no = IndexCount To IndexCount + 49
+        For rowno = IndexCount To IndexCount + 49
             ' Stops at the last grid row when the final page holds fewer than 50 rows.
-            If event_no = DataGridView1.Rows.Count Then
+            If rowno = DataGridView1.Rows.Count Then
                 Exit For
             End If
 
 
             rowpos = psx * 225
             colpos = colpos + psy * 50
-            i = DataGridView1.Rows(event_no).Cells(0).Value
+            i = DataGridView1.Rows(rowno).Cells(0).Value
             ReDim EventData(64)
             For j = 1 To 64
                 EventData(j) = Iarray(i, j)
             Next
             label = CStr(i)
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Edate(EventData(11), EventData(12), EventData(13)))
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Etime(EventData(14), EventData(15), EventData(16)))
 
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
             label = CStr(Etype(EventData(5)))
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
 
             rowpos = rowpos + colw
-            ' The low nibble of byte 17 holds the Ch A units. Bit 8 of byte 17 switches the axis
+            ' The low nibble of byte 17 holds the Ch A units. Bit b3 of byte 17 switches the axis
             ' labels from L/V/T to X/Y/Z.
-            PE = Eformat(evalue(EventData(20), EventData(19), CByte(EventData(17) And &HF)))
-            If (EventData(17) And 8) <> 0 Then
+            PE = Eformat(evalue(EventData(20), EventData(19), EventData(17) And b0123))
+            If (EventData(17) And b3) <> 0 Then
                 label = "(X)  "
             Else
                 label = "(L)  "
             End If
             ' The <= test hands ties to the later axis, so equal peaks show as V or T.
-            If PE <= Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And &HF))) Then
-                PE = Eformat(evalue(EventData(22), EventData(21), CByte(EventData(17) And &HF)))
-                If (EventData(17) And 8) <> 0 Then
+            If PE <= Eformat(evalue(EventData(22), EventData(21), EventData(17) And b0123)) Then
+                PE = Eformat(evalue(EventData(22), EventData(21), EventData(17) And b0123))
+                If (EventData(17) And b3) <> 0 Then
                     label = "(Y)  "
                 Else
                     label = "(V)  "
                 End If
             End If
-            If PE <= Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And &HF))) Then
-                PE = Eformat(evalue(EventData(24), EventData(23), CByte(EventData(17) And &HF)))
-                If (EventData(17) And 8) <> 0 Then
+            If PE <= Eformat(evalue(EventData(24), EventData(23), EventData(17) And b0123)) Then
+                PE = Eformat(evalue(EventData(24), EventData(23), EventData(17) And b0123))
+                If (EventData(17) And b3) <> 0 Then
                     label = "(Z)  "
                 Else
                     label = "(T)  "
                 End If
             End If
             label = label & PE
-            label = EUnits(label, CByte(EventData(17) And &HF))
+            label = EUnits(label, EventData(17) And b0123)
             ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+            ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
             rowpos = rowpos + colw
 
             ' Bit 0x80 of the mode byte marks a record that has Ch B data. Its units are in the
             ' high nibble of byte 17.
-            If (EventData(5) And &H80) Then
-                PE = Eformat(evalue(EventData(26), EventData(25), CByte(EventData(17) And &HF0)))
+            If (EventData(5) And b7) Then
+                PE = Eformat(evalue(EventData(26), EventData(25), EventData(17) And b4567))
                 label = "(L)  "
-                If PE <= Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And &HF0))) Then
-                    PE = Eformat(evalue(EventData(28), EventData(27), CByte(EventData(17) And &HF0)))
+                If PE <= Eformat(evalue(EventData(28), EventData(27), EventData(17) And b4567)) Then
+                    PE = Eformat(evalue(EventData(28), EventData(27), EventData(17) And b4567))
                     label = "(V)  "
                 End If
-                If PE <= Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And &HF0))) Then
-                    PE = Eformat(evalue(EventData(30), EventData(29), CByte(EventData(17) And &HF0)))
+                If PE <= Eformat(evalue(EventData(30), EventData(29), EventData(17) And b4567)) Then
+                    PE = Eformat(evalue(EventData(30), EventData(29), EventData(17) And b4567))
                     label = "(T)  "
                 End If
                 label = label & PE
-                label = EUnits(label, CByte(EventData(17) And &HF0))
+                label = EUnits(label, EventData(17) And b4567)
                 ev.Graphics.DrawString(label, font9, Brushes.Black, rowpos, colpos)
-                ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+                ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
                 rowpos = rowpos + colw
 
             Else
                 ' A blank cell is drawn so the grid lines stay aligned when the logger has Ch B
                 ' but this event does not.
-                If (StatData(6) And 2) <> 0 Then
-                    ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, Rectcolor)
+                If (StatData(6) And b1) <> 0 Then
+                    ev.Graphics.DrawRectangle(System.Drawing.Pens.Gray, rowpos, colpos, colw, ht)
                     rowpos = rowpos + colw
                 End If
             End If
