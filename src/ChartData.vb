@@ -25,13 +25,13 @@ Module ChartData
 
     ''' <summary>The records of one channel ("A" or "B"), chosen by the event type as ExportEvent does.</summary>
     Public Function Records(ByVal d() As Byte, ByVal ch As String) As EvRecords
-        Dim t As Integer = d(6) And &HF0
-        If (t = &H10 Or t = &H90 Or t = &HB0) And (d(6) And &H10) = &H10 Then Return Waveform(d, ch)
-        If (d(6) And &H30) = &H30 Then Return HourRecords(d, ch, 0)
-        If (d(6) And &H70) = &H20 Then Return HourRecords(d, ch, 1)
-        If (d(6) And &H40) = &H40 Then
+        Dim t As Integer = d(6) And b4567
+        If (t = b4 Or t = b47 Or t = b457) And (d(6) And b4) = b4 Then Return Waveform(d, ch)
+        If (d(6) And b45) = b45 Then Return HourRecords(d, ch, 0)
+        If (d(6) And b456) = b5 Then Return HourRecords(d, ch, 1)
+        If (d(6) And b6) = b6 Then
             ' VDV events keep a contour (channel B) after the VDV records of each hour block.
-            If ch = "B" And (d(6) And &H20) = &H20 Then Return HourRecords(d, ch, 3)
+            If ch = "B" And (d(6) And b5) = b5 Then Return HourRecords(d, ch, 3)
             Return HourRecords(d, ch, 2)
         End If
         Return New EvRecords With {.Names = {"L", "V", "T"}, .Note = "No records for type " & Hex(d(6))}
@@ -40,11 +40,11 @@ Module ChartData
     ''' <summary>Waveform records: A (L,V,T), B for &amp;H90/&amp;HB0, air overpressure, counter.</summary>
     Public Function Waveform(ByVal d() As Byte, ByVal ch As String) As EvRecords
         Dim r As New EvRecords
-        Dim t As Integer = d(6) And &HF0
-        Dim two As Boolean = (t = &H90 Or t = &HB0)
-        Dim aop As Boolean = (d(6) And &H4) = &H4
+        Dim t As Integer = d(6) And b4567
+        Dim two As Boolean = (t = b47 Or t = b457)
+        Dim aop As Boolean = (d(6) And b2) = b2
         r.Names = If(aop, New String() {"L", "V", "T", "Air OP"}, New String() {"L", "V", "T"})
-        Dim unitcode As Integer = If(ch = "B", d(12) And &HF0, d(12) And &HF)
+        Dim unitcode As Integer = If(ch = "B", d(12) And b4567, d(12) And b0123)
         r.Units = EUnits("", CByte(unitcode))
         Dim V As Single = evalue(0, 1, unitcode)
         Dim num_chan As Integer = CInt(EChanCount(d(6)))
@@ -55,7 +55,7 @@ Module ChartData
                 r.Note = "End marker at record " & samp
                 Exit For
             End If
-            If i + 6 * If(two, 2, 1) + If(aop, 2, 0) + If((d(6) And &H8) = 8, 2, 0) > d.Length Then
+            If i + 6 * If(two, 2, 1) + If(aop, 2, 0) + If((d(6) And b3) = b3, 2, 0) > d.Length Then
                 r.Note = "Data ends at record " & samp
                 Exit For
             End If
@@ -71,7 +71,7 @@ Module ChartData
                 row(3) = EWord(d, i) * 0.1
                 i += 2
             End If
-            If (d(6) And &H8) = 8 Then i += 2
+            If (d(6) And b3) = b3 Then i += 2
             r.Rows.Add(row)
         Next
         Return r
@@ -105,9 +105,9 @@ Module ChartData
         Dim r As New EvRecords
         Dim blocks As List(Of Integer) = HourBlocks(d)
         blocks.Insert(0, &HE0)
-        Dim counter As Boolean = (d(6) And &H8) = 8
-        Dim two As Boolean = (kind = 1 And (d(6) And &HF0) = &HA0)
-        Dim unitcode As Integer = If(kind = 3 Or (two And ch = "B"), d(12) And &HF0, d(12) And &HF)
+        Dim counter As Boolean = (d(6) And b3) = b3
+        Dim two As Boolean = (kind = 1 And (d(6) And b4567) = b57)
+        Dim unitcode As Integer = If(kind = 3 Or (two And ch = "B"), d(12) And b4567, d(12) And b0123)
         Dim V As Double = evalue(0, 1, unitcode)
         r.Interval = d(13)
         If kind = 2 Then

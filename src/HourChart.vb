@@ -34,7 +34,7 @@ Public Class HourChart
 
     Private Sub BuildPage()
         Dim d() As Byte = Evdata
-        Dim u As Integer = d(12) And &HF
+        Dim u As Integer = d(12) And b0123
         Page = New ChartPage With {.XLabel = "hour block"}
         Page.Lines.AddRange(EventLines(d, Evchan, "Hour Data"))
         Page.Lines.Add("Event VDV  X " & Eformat(evalue(d(51), d(50), CByte(8))) & "  Y " & Eformat(evalue(d(53), d(52), CByte(8))) & "  Z " & Eformat(evalue(d(55), d(54), CByte(8))) & EUnits("", CByte(8)))

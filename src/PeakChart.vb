@@ -29,9 +29,9 @@ Public Class PeakChart
         Me.Evchan = evchan
         Me.Evmode = evmode
         Dim d() As Byte = Me.Evdata
-        If (d(6) And &H40) = &H40 Then
+        If (d(6) And b6) = b6 Then
             Recs = HourRecords(d, Me.Evchan, 3)
-        ElseIf (d(6) And &H30) = &H30 Then
+        ElseIf (d(6) And b45) = b45 Then
             Recs = HourRecords(d, Me.Evchan, 0)
         Else
             Recs = HourRecords(d, Me.Evchan, 1)

@@ -47,7 +47,7 @@ Public Class chart
 
     Private Sub BuildPage()
         Dim d() As Byte = Evdata
-        Dim unitcode As Integer = If(Evchan = "B", d(12) And &HF0, d(12) And &HF)
+        Dim unitcode As Integer = If(Evchan = "B", d(12) And b4567, d(12) And b0123)
         Page = New ChartPage
         Page.Lines.AddRange(EventLines(d, Evchan, "Waveform"))
         Page.Lines.Add("Units" & Recs.Units & "   Resultant max " & Eformat(evalue(0, Resmax, CByte(unitcode))) & EUnits("", CByte(unitcode)) & "   " & Recs.Rows.Count & " records " & Recs.Note)
