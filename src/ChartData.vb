@@ -114,7 +114,7 @@ Module ChartData
             V = 0.001
             r.Interval = 30
             r.Names = {"X", "Y", "Z"}
-            r.Units = EUnits("", CByte(8))
+            r.Units = EUnits("", b3)
         Else
             r.Names = {"L", "V", "T"}
             r.Units = EUnits("", CByte(unitcode))

@@ -76,7 +76,7 @@ Public Class FreqChart
         Dim hk As Integer = If(Evchan = "B", 152, 128)
         Dim hl As String = "Header"
         For a = 0 To 2
-            hl &= "  " & Recs.Names(a) & " " & Eformat(evalue(d(hk), d(hk + 1), CByte(1))) & " at " & Eformatfreq(efreq(d(hk + 2), d(hk + 3))) & " Hz"
+            hl &= "  " & Recs.Names(a) & " " & Eformat(evalue(d(hk), d(hk + 1), b0)) & " at " & Eformatfreq(efreq(d(hk + 2), d(hk + 3))) & " Hz"
             hk += 8
         Next
         Page.Lines.Add(hl)

@@ -37,7 +37,7 @@ Public Class HourChart
         Dim u As Integer = d(12) And b0123
         Page = New ChartPage With {.XLabel = "hour block"}
         Page.Lines.AddRange(EventLines(d, Evchan, "Hour Data"))
-        Page.Lines.Add("Event VDV  X " & Eformat(evalue(d(51), d(50), CByte(8))) & "  Y " & Eformat(evalue(d(53), d(52), CByte(8))) & "  Z " & Eformat(evalue(d(55), d(54), CByte(8))) & EUnits("", CByte(8)))
+        Page.Lines.Add("Event VDV  X " & Eformat(evalue(d(51), d(50), b3)) & "  Y " & Eformat(evalue(d(53), d(52), b3)) & "  Z " & Eformat(evalue(d(55), d(54), b3)) & EUnits("", b3))
         Dim names() As String = {"X", "Y", "Z"}
         Dim colors() As Color = {Color.Blue, Color.Green, Color.Red}
         Dim bars(2), cum(2) As ChartTrace
