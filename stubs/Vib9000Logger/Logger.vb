@@ -1,4 +1,4 @@
-' Vib9000Logger: a STAND-IN for the vibration logger (the device), so that every logger job of
+' Vib9000Logger: a stand-in for the vibration logger (the device), so that every logger job of
 ' Vib9000 can run on a machine without one. It is not the logger's firmware: it keeps a small state
 ' (flash image, clock, settings) and computes every reply from it. The program reaches it over TCP
 ' (Logger > Remote Connect) or as a serial port through a pty bridge (socat, see README).
@@ -354,7 +354,7 @@ Module Logger
             Case ":"
                 Return BootRecord(q)
 
-                ' ---- operate, LogLocation, ModemSet, LogRestart (logger windows, issue 4) ----
+                ' ---- operate, LogLocation, ModemSet, LogRestart (logger windows) ----
                 ' CO 5 action sum         -> 4: "CO" state (1 logging, 0 standby) sum. action 1 starts
                 '                            logging (log code 21), 2 stops it: the session's event is
                 '                            recorded (with the location set now) and log code 22,
