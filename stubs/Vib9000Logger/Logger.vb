@@ -1,4 +1,4 @@
-' Vib9000Logger: a stand-in for the vibration logger (the device), so that every logger job of
+' Vib9000Logger: a stand-in for the vibration logger (the device), so that every logger menu of
 ' Vib9000 can run on a machine without one. It is not the logger's firmware: it keeps a small state
 ' (flash image, clock, settings) and computes every reply from it. The program reaches it over TCP
 ' (Logger > Remote Connect) or as a serial port through a pty bridge (socat, see README).
