@@ -366,8 +366,8 @@ Partial Public Class Multi
                     End If
 
                 Else
-                    ' Reached only with bit 16 clear, so masking with 112 and getting 32 means bit
-                    ' 32 set and bit 64 clear. Bit 64 selects the histogram below.
+                    ' Reached only with b4 clear, so masking with b456 and getting b5 means b5 set
+                    ' and b6 clear. b6 selects the histogram below.
                     If ((Eventdata(6) And b456) = b5) Then 'peak wave
                         Dim chart1 As New chart
                         chart1.evload(Eventdata, ResAmax, TotInCount, "A", 1)
@@ -442,8 +442,8 @@ Partial Public Class Multi
                         freqchart2.Close()
 
                     Else
-                        ' 176 masks bits 128, 32 and 16. 160 needs 128 and 32 set with 16 clear,
-                        ' and 48 needs 32 and 16 set with 128 clear.
+                        ' b457 masks b7, b5 and b4. b57 needs b7 and b5 set with b4 clear,
+                        ' and b45 needs b5 and b4 set with b7 clear.
                         If ((Eventdata(6) And b457) = b57) Then 'peak wave
                             Dim chart1 As New chart
                             chart1.evload(Eventdata, ResBmax, TotInCount, "B", 1)
