@@ -3,6 +3,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Threading
 
 Public Class StandIn
     Private Shared Proc As Process
@@ -43,6 +44,57 @@ Public Class StandIn
         Vib9000.TCPUtil.TCPConnect("127.0.0.1", Port, "i")
         TestSupport.Pump(100)
     End Sub
+
+    ''' <summary>Connects the program, as ConnectTcp does, to a relay that passes bytes between it
+    ''' and the stand-in until the first F4 request for an event's blocks (the stand-in keeps its
+    ''' events from 3 * 65536 up, above the index rows and the system log): that request is not
+    ''' passed on, both sides are closed, and the returned handle is set.</summary>
+    Public Shared Function ConnectRelay() As WaitHandle
+        Dim broken As New ManualResetEvent(False)
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim relay As New Thread(
+            Sub()
+                Dim program As TcpClient = l.AcceptTcpClient()
+                l.Stop() ' a reconnect to the relay is refused
+                Dim logger As New TcpClient("127.0.0.1", Port)
+                Dim answers As New Thread(
+                    Sub()
+                        Try
+                            logger.GetStream().CopyTo(program.GetStream())
+                        Catch ex As Exception ' closed by the break
+                        End Try
+                    End Sub)
+                answers.IsBackground = True
+                answers.Start()
+                Dim chunk(4095) As Byte
+                Dim request As New List(Of Byte)
+                Try
+                    Do
+                        Dim n As Integer = program.GetStream().Read(chunk, 0, chunk.Length)
+                        If n <= 0 Then Exit Do
+                        request.AddRange(chunk.Take(n))
+                        If request(0) = AscW("F"c) Then
+                            If request.Count < 6 Then Continue Do
+                            If request(1) = AscW("4"c) AndAlso ((CLng(request(2)) * 256 + request(3)) * 256 + request(4)) * 256 + request(5) >= 3 * 65536 Then Exit Do
+                        End If
+                        logger.GetStream().Write(request.ToArray(), 0, request.Count)
+                        request.Clear()
+                    Loop
+                Catch ex As IOException
+                End Try
+                program.Close()
+                logger.Close()
+                broken.Set()
+            End Sub)
+        relay.IsBackground = True
+        relay.Start()
+        Vib9000.Util1.TCPipaddress = "127.0.0.1"
+        Vib9000.Util1.TCPPort = CType(l.LocalEndpoint, IPEndPoint).Port
+        Vib9000.TCPUtil.TCPConnect("127.0.0.1", Vib9000.Util1.TCPPort, "i")
+        TestSupport.Pump(100)
+        Return broken
+    End Function
 
     ''' <summary>Makes device a serial port of the stand-in listening on port, through
     ''' ../shared/serial/pty-logger (socat); Mono opens it with the shim the test command

@@ -28,14 +28,14 @@ Public Class VaultTests
         StandIn.Stop()
     End Sub
 
-    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end; closeLink: the link is
-    ''' closed (Close Connection) once the index is saved.</summary>
-    Shared Sub AutoSync(Optional ByVal closeLink As Boolean = False)
+    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end; linkBroken: once it is
+    ''' set (StandIn.ConnectRelay), the link is closed (Close Connection).</summary>
+    Shared Sub AutoSync(Optional ByVal linkBroken As Threading.WaitHandle = Nothing)
         TestSupport.Main.AutoSyncToolStripMenuItem.PerformClick()
         Dim until As DateTime = DateTime.Now.AddSeconds(60)
         Do
             TestSupport.Pump(100)
-            If closeLink AndAlso File.Exists(Folder & "index.ind") Then Vib9000.TCPUtil.TCPClose() : closeLink = False
+            If linkBroken IsNot Nothing AndAlso linkBroken.WaitOne(0) Then Vib9000.TCPUtil.TCPClose() : linkBroken = Nothing
         Loop While Vib9000.AutoCollect.CollectThread.IsAlive And DateTime.Now < until
     End Sub
 
@@ -104,12 +104,11 @@ Public Class VaultTests
         Assert.That({4, 5, 6}.Select(Function(n) File.Exists(Ev(n))), [Is].All.True)
         Assert.That(File.ReadAllBytes(Folder & "status.ind")(2), [Is].EqualTo(6))
 
+        ' The link breaks after the index is read, at the first request for an event's blocks.
         Directory.Delete(Folder, True)
-        AutoSync(True)
+        AutoSync(StandIn.ConnectRelay())
         Assert.That(File.Exists(Folder & "status.ind"), [Is].False)
-        For n = 1 To 6
-            If File.Exists(Ev(n)) Then Assert.That(File.ReadAllBytes(Ev(n)), [Is].EqualTo(whole(n - 1)), Ev(n))
-        Next
+        Assert.That(Enumerable.Range(1, 6).Select(Function(n) File.Exists(Ev(n))), [Is].All.False)
         StandIn.ConnectTcp()
         AutoSync()
         Assert.That(Enumerable.Range(1, 6).Select(Function(n) File.ReadAllBytes(Ev(n))), [Is].EqualTo(whole))
