@@ -48,7 +48,9 @@ Public Class StandIn
     ''' <summary>Connects the program, as ConnectTcp does, to a relay that passes bytes between it
     ''' and the stand-in until the first F4 request for an event's blocks (the stand-in keeps its
     ''' events from 3 * 65536 up, above the index rows and the system log): that request is not
-    ''' passed on, both sides are closed, and the returned handle is set.</summary>
+    ''' passed on, the returned handle is set, the program's address is cleared and both sides
+    ''' are closed. With the address cleared, TCPComms ends its wait for the reply at once, where
+    ''' a timeout would reconnect and open message boxes on the collect thread.</summary>
     Public Shared Function ConnectRelay() As WaitHandle
         Dim broken As New ManualResetEvent(False)
         Dim l As New TcpListener(IPAddress.Loopback, 0)
@@ -83,9 +85,10 @@ Public Class StandIn
                     Loop
                 Catch ex As IOException
                 End Try
+                broken.Set()
+                Vib9000.Util1.TCPipaddress = ""
                 program.Close()
                 logger.Close()
-                broken.Set()
             End Sub)
         relay.IsBackground = True
         relay.Start()

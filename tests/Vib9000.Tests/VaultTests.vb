@@ -28,14 +28,12 @@ Public Class VaultTests
         StandIn.Stop()
     End Sub
 
-    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end; linkBroken: once it is
-    ''' set (StandIn.ConnectRelay), the link is closed (Close Connection).</summary>
-    Shared Sub AutoSync(Optional ByVal linkBroken As Threading.WaitHandle = Nothing)
+    ''' <summary>Vault > Auto-Sync, waiting for its collect thread to end.</summary>
+    Shared Sub AutoSync()
         TestSupport.Main.AutoSyncToolStripMenuItem.PerformClick()
         Dim until As DateTime = DateTime.Now.AddSeconds(60)
         Do
             TestSupport.Pump(100)
-            If linkBroken IsNot Nothing AndAlso linkBroken.WaitOne(0) Then Vib9000.TCPUtil.TCPClose() : linkBroken = Nothing
         Loop While Vib9000.AutoCollect.CollectThread.IsAlive And DateTime.Now < until
     End Sub
 
@@ -106,7 +104,9 @@ Public Class VaultTests
 
         ' The link breaks after the index is read, at the first request for an event's blocks.
         Directory.Delete(Folder, True)
-        AutoSync(StandIn.ConnectRelay())
+        Dim broken As Threading.WaitHandle = StandIn.ConnectRelay()
+        AutoSync()
+        Assert.That(broken.WaitOne(0))
         Assert.That(File.Exists(Folder & "status.ind"), [Is].False)
         Assert.That(Enumerable.Range(1, 6).Select(Function(n) File.Exists(Ev(n))), [Is].All.False)
         StandIn.ConnectTcp()
