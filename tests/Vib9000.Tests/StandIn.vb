@@ -37,11 +37,12 @@ Public Class StandIn
         Proc = Nothing
     End Sub
 
-    ''' <summary>Connects the program to the running stand-in: CommPortNumber = "TCP".</summary>
-    Public Shared Sub ConnectTcp()
+    ''' <summary>Connects the program to the running stand-in (or to the relay on relayPort):
+    ''' CommPortNumber = "TCP".</summary>
+    Public Shared Sub ConnectTcp(Optional ByVal relayPort As Integer = 0)
         Vib9000.Util1.TCPipaddress = "127.0.0.1"
-        Vib9000.Util1.TCPPort = Port
-        Vib9000.TCPUtil.TCPConnect("127.0.0.1", Port, "i")
+        Vib9000.Util1.TCPPort = If(relayPort = 0, Port, relayPort)
+        Vib9000.TCPUtil.TCPConnect("127.0.0.1", Vib9000.Util1.TCPPort, "i")
         TestSupport.Pump(100)
     End Sub
 
@@ -92,10 +93,7 @@ Public Class StandIn
             End Sub)
         relay.IsBackground = True
         relay.Start()
-        Vib9000.Util1.TCPipaddress = "127.0.0.1"
-        Vib9000.Util1.TCPPort = CType(l.LocalEndpoint, IPEndPoint).Port
-        Vib9000.TCPUtil.TCPConnect("127.0.0.1", Vib9000.Util1.TCPPort, "i")
-        TestSupport.Pump(100)
+        ConnectTcp(CType(l.LocalEndpoint, IPEndPoint).Port)
         Return broken
     End Function
 
